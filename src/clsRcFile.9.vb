@@ -11,19 +11,12 @@ Partial Class clsRcFile
 
 #Region "members"
 
-    Private mMLProject As clsProject
 
 #End Region
 
 
 #Region "Checking resources"
 
-    Private mBlockList As List(Of BlockInfo)
-    ''' <summary>
-    ''' Filled in phase one by AddTemplate. It must reach phase two before
-    ''' CheckMissingLanguageResources reads PrimaryTemplates.
-    ''' </summary>
-    Private mTemplateMap As TwoLevelTemplateMap
 
     ''' <summary>
     ''' Just goes through the C++ file and detects which resources there are and in which language they are
@@ -245,7 +238,6 @@ Partial Class clsRcFile
 
 #Region "Lexical Analysis"
 
-    Private RegExTokens As Regex
 
     ''' <summary>
     ''' Blocks are ifdefs to conditional compiling in the rc file

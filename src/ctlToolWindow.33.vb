@@ -16,32 +16,6 @@ Imports System.Windows.Forms
 Partial Public Class ctlToolWindow
     Inherits System.Windows.Forms.UserControl
 
-#Region " Declarations "
-
-    ''' <summary>
-    ''' Every menu handler uses this project without a null check, so it must be set before any menu
-    ''' command runs.
-    ''' </summary>
-    Private MenuCommandProject As clsProject
-
-    Private bInternalUpdate As Boolean
-    Private ActiveFoc As clsFormOrControl
-    Private WithEvents ActionList As clsActionList
-
-    Private ReadOnly DelimiterDot() As Char
-
-    ''' <summary>
-    ''' Holds the enabled state that tab switching applies to the grid of the selected tab.
-    ''' </summary>
-    Private mUIEnabled As Boolean
-
-    Friend WithEvents cboLangauges As System.Windows.Forms.ComboBox
-    Friend WithEvents Tabber As FixedTabControl
-    Friend WithEvents tgvControls As TreeGridViewVirtual.TreeGridView
-    Friend WithEvents tgvSource As TreeGridViewVirtual.TreeGridView
-    Friend WithEvents tgvResources As TreeGridViewVirtual.TreeGridView
-
-#End Region
 
     Private Sub tsmiLookInGdbCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try

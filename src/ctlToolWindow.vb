@@ -200,7 +200,7 @@ Partial Public Class ctlToolWindow
 
     Private CompareToResXMode As Boolean
 
-    Public WithEvents ActionList As clsActionList
+    Private WithEvents ActionList As clsActionList
 
     ''' <summary>
     ''' IComponentChangeService raises its change events for every component change in the designer.

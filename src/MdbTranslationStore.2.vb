@@ -157,7 +157,7 @@ Partial Public Class MdbTranslationStore
 
                 ' The deletions must be persisted in the store's own format. In MDB mode the
                 ' adapter sends them to the database, otherwise the XML file is written.
-                If mStorageMode = enumStorageMode.ModeMdb Then
+                If mStorageMode = enumStorageMode.AccessDatabase Then
                     mAdapterGeneralTexts.Update(Me)
                 Else
                     InternalWriteXmlIfNotBulkUpdate()

@@ -134,7 +134,7 @@ Partial Public Class MdbTranslationStore
 
         'Save repaired tables
         If HasChanges() Then
-            If mStorageMode = enumStorageMode.Adapters Then
+            If mStorageMode = enumStorageMode.AccessDatabase Then
                 ' GeneralIds and Languages are written before GeneralTexts so that inserted text
                 ' rows never reference parent rows not yet saved.
                 mAdapterGeneralIDs.Update(Me)

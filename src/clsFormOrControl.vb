@@ -167,15 +167,14 @@ Friend Class clsFormOrControl
     End Property
 
     ''' <summary>
-    ''' Plain, global and standalone resource files have no designer. Every other UI type is
+    ''' Global and ASP.NET Core resource files have no designer. Every other UI type is
     ''' treated as having one.
     ''' </summary>
     Public ReadOnly Property HasDesigner() As Boolean
         Get
             Select Case mUiType
-                Case (enumFormOrControl.ResXFile), _
-                enumFormOrControl.RESXGlobalResourceFile, _
-                enumFormOrControl.StandaloneResource
+                Case enumFormOrControl.GlobalResourceFile, _
+                enumFormOrControl.AspCoreResourceFile
 
                     HasDesigner = False
                 Case Else
@@ -325,7 +324,7 @@ Friend Class clsFormOrControl
     ''' <summary>
     ''' Checks run in order and the first match wins. Web projects, WPF UI types and projects
     ''' with alternative support always get ExplicitGlobal, whatever the add-in setting says.
-    ''' With source code support, only OriginalLanguageOnly is raised to ExplicitLocal; any
+    ''' With source code support, only ImplicitLocal is raised to ExplicitLocal; any
     ''' other setting passes through unchanged.
     ''' </summary>
     Friend ReadOnly Property EffectiveUpdateControlsMode As clsAddInSettings.enumUpdateControlsMode
@@ -337,8 +336,8 @@ Friend Class clsFormOrControl
                 Result = clsAddInSettings.enumUpdateControlsMode.ExplicitGlobal
             ElseIf mMLProject.AlternativeSupport Then
                 Result = clsAddInSettings.enumUpdateControlsMode.ExplicitGlobal
-            ElseIf mMLProject.SourceCodeSupport <> enumMlSourceCodeSupport.clNoSourceCodeSupport Then
-                If Result = clsAddInSettings.enumUpdateControlsMode.OriginalLanguageOnly Then
+            ElseIf mMLProject.SupportSourceCode Then
+                If Result = clsAddInSettings.enumUpdateControlsMode.ImplicitLocal Then
                     Result = clsAddInSettings.enumUpdateControlsMode.ExplicitLocal
                 End If
             End If

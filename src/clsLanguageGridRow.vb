@@ -83,7 +83,7 @@ Friend Class clsLanguageGridRow
       Else
         mRelativeName = mFile.RelativePath
       End If
-      If Me.NodeType = enumNodeType.ntUnknown Then
+      If Me.NodeType = enumNodeType.ntUndefined Then
         ' This runs after the relative name is known, so unknown nodes display the path. SortKey
         ' and FullName keep the Name passed in.
         mName = mRelativeName
@@ -415,7 +415,7 @@ Friend Class clsLanguageGridRow
         StrB.AppendLine(ml_string(1653, "Use the context menu to ignore the whole file (Ctrl+Shift+Space)"))
       End If
       StrB.AppendLine()
-    ElseIf mNodeType = enumNodeType.ntUnknown Then
+    ElseIf mNodeType = enumNodeType.ntUndefined Then
       If IsIgnoredModule Then
         StrB.AppendLine(ml_string(1652, "Use the context menu to stop ignoring this file (Ctrl+Shift+Space)"))
       Else

@@ -810,7 +810,7 @@ Partial Friend Class clsProject
 
     Public ReadOnly Property ReallyShowEscapeSequences() As Boolean
         Get
-            If mProgrammingLanguage = enumProgrammingLanguage.VB Then
+            If mProgrammingLanguage = enumProgrammingLanguage.clVisualBasic Then
                 '-------------------------------------------------------------------
                 '   For VB projects all strings with Unicode characters
                 '   or escape sequences are replaced by lightweight functions.
@@ -947,7 +947,7 @@ Partial Friend Class clsProject
 
             Else
                 Select Case Me.mProgrammingLanguage
-                    Case enumProgrammingLanguage.CSharp, enumProgrammingLanguage.VB
+                    Case enumProgrammingLanguage.clCSharp, enumProgrammingLanguage.clVisualBasic
                         Return True
 
                     Case Else

@@ -36,7 +36,7 @@ Friend Class clsResXUtil
             'Export the neutral file
             ExportToResx_AllStr_Neutral(ResxPitArray)
 
-            If WithProgress = enumProgress.yes Then
+            If WithProgress = enumProgress.WithProgress Then
                 modProgress.IncrementProgressBar()
             End If
 
@@ -45,7 +45,7 @@ Friend Class clsResXUtil
                 'Export to the original language resx file is also in resx format in an LPP project.
                 If mMLProject.ResxForOriginalLang OrElse Not mMLProject.IsOriginalLanguage(mci) Then
                     ExportToResx_AllStr_SingleLang(ResxPitArray, mci)
-                    If WithProgress = enumProgress.yes Then
+                    If WithProgress = enumProgress.WithProgress Then
                         modProgress.IncrementProgressBar()
                     End If
                 End If

@@ -166,7 +166,7 @@ Friend Class clsXamlParser
             ' VB projects expose resources under {root}.My.Resources, all others under
             ' {root}.Properties. Nothing is added when the root namespace is Nothing.
             Select Case MLProject.ProgrammingLanguage
-                Case enumProgrammingLanguage.clVBNET
+                Case enumProgrammingLanguage.clVisualBasic
                     ModuleNamespace = String.Format("clr-namespace:{0}.My.Resources", RootNamespace)
                 Case enumProgrammingLanguage.clCSharp
                     ModuleNamespace = String.Format("clr-namespace:{0}.Properties", RootNamespace)

@@ -181,7 +181,7 @@ Partial Public Class ctlToolWindow
     ''' </summary>
     Private Function SearchCore(Node As clsLanguageGridRow) As Boolean
         If IsTranslatable(Node.NodeType) Then
-            If SearchInfo.SearchForWhat = enumMatchSearchText.ForText Then
+            If SearchInfo.SearchForWhat = enumSearchForWhat.Text Then
 
                 ' Hidden nodes are skipped only for node types that are not enabled, unless
                 ' SearchHidden is set.
@@ -191,7 +191,7 @@ Partial Public Class ctlToolWindow
 
                 ' Both of these modes compare the original text; only the second also looks at the
                 ' translations below.
-                If SearchInfo.LanguageMode = enumSearchLanguages.slCurrentLanguage _
+                If SearchInfo.LanguageMode = enumSearchLanguages.slCurrentText _
                 OrElse SearchInfo.LanguageMode = enumSearchLanguages.slAllLanguagesAndCurrentText Then
                     If CompareToSearchString(Node.OriginalText) Then
                         Return True

@@ -33,7 +33,7 @@ Partial Public Class ctlToolWindow
             Exit Sub
         End If
 
-        If CopyInfo.Scope1 = enumCopyScope.csOnlyCurrentString Then
+        If CopyInfo.Scope1 = enumCopyScope.csSingleText Then
             ' A single node has been selected:
 
             ' First get the original from the source
@@ -147,7 +147,7 @@ Partial Public Class ctlToolWindow
                             IncrementProgressBar()
                         Next
                     Case enumCopySelect.ctCurrentText
-                        If CopyInfo.Scope2 = enumSearchMode.smWindowsControls OrElse _
+                        If CopyInfo.Scope2 = enumSearchMode.smControls OrElse _
                             CopyInfo.Scope2 = enumSearchMode.smAll Then
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
@@ -225,7 +225,7 @@ Partial Public Class ctlToolWindow
                         End If
 
                     Case enumCopySelect.ctCopyToPreview
-                        If CopyInfo.Scope2 = enumSearchMode.smWindowsControls OrElse _
+                        If CopyInfo.Scope2 = enumSearchMode.smControls OrElse _
                             CopyInfo.Scope2 = enumSearchMode.smAll Then
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
@@ -357,7 +357,7 @@ Partial Public Class ctlToolWindow
         If AddInSettings.UseMicrosoftTranslator Then
             ' A test is started only from a blank or not-selected status. Any other status keeps
             ' the current result.
-            If MTStatus = enumMtStatus.mtBlank OrElse MTStatus = enumMtStatus.mtOptionNotSelected Then
+            If MTStatus = enumMtStatus.mtCheckRequired OrElse MTStatus = enumMtStatus.mtOptionNotSelected Then
                 bwTestMicrosoftTranslator.RunWorkerAsync()
             End If
         Else
@@ -367,7 +367,7 @@ Partial Public Class ctlToolWindow
         End If
 
         If AddInSettings.UseGoogleTranslator Then
-            If GTStatus = enumMtStatus.mtBlank OrElse GTStatus = enumMtStatus.mtOptionNotSelected Then
+            If GTStatus = enumMtStatus.mtCheckRequired OrElse GTStatus = enumMtStatus.mtOptionNotSelected Then
                 bwTestGoogleTranslator.RunWorkerAsync()
             End If
         Else

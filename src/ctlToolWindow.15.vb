@@ -124,7 +124,7 @@ Partial Public Class ctlToolWindow
         ' Only these kinds are scanned; anything else jumps to SkipClass, which still runs the
         ' cleanup.
         Select Case FormOrControl
-            Case enumFormOrControl.BaseForm, enumFormOrControl.DerivedForm, enumFormOrControl.Control, enumFormOrControl.DerivedControl, enumFormOrControl.ProdigeDrawingPicture
+            Case enumFormOrControl.Form, enumFormOrControl.DerivedForm, enumFormOrControl.Control, enumFormOrControl.DerivedControl, enumFormOrControl.ProdigeDrawingPicture
                 ' ok continue
             Case Else
                 ' No form or control was identified

@@ -389,7 +389,7 @@ Partial Public Class ctlToolWindow
 
             ' A progress bar is only set up here when the caller has none. In that case the
             ' project list is shown again in the Finally block.
-            If WithProgress = enumProgress.NoProgressBar Then
+            If WithProgress = enumProgress.WithoutProgress Then
                 SetTabIndex(enumTabNumbers.tnControls)
                 InitProgressBar(10, ml_string(242, "Rescanning source of ") & foc.InternalName)
                 ShowProgressBar()
@@ -421,7 +421,7 @@ Partial Public Class ctlToolWindow
             MLProject.TranslationStore.BulkUpdate = False
             tgvControls.ResumeRenumbering()
             MLProject.ProjectInfo.SaveProperties()
-            If WithProgress = enumProgress.NoProgressBar Then
+            If WithProgress = enumProgress.WithoutProgress Then
                 ShowProjectsList()
             End If
 

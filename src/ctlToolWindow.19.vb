@@ -115,10 +115,10 @@ Partial Public Class ctlToolWindow
                         Parser.Parse(cb, Node.MLProject, Nothing, False, Nothing, Nothing)
 
                         ' When hiding, only one of the two blocks below runs: the comment block
-                        ' for the Comment setting, the double-bracket block for
+                        ' for the HideLineWithComment setting, the double-bracket block for
                         ' HideWithDoubleBrackets. When showing, both run, so either kind of hiding
                         ' is undone.
-                        If Not NewHiddenState OrElse (AddInSettings.HideInSourceCode = enumHideInSourceCode.Comment) Then
+                        If Not NewHiddenState OrElse (AddInSettings.HideInSourceCode = enumHideInSourceCode.HideLineWithComment) Then
 
                             'the next step replaces the current code with ML_WEB_ORIGINAL or REM ML_ORIGINAL or similar;
                             'in that case there's no need to also put double brackets in there.
@@ -176,7 +176,7 @@ Partial Public Class ctlToolWindow
                             tsbHideHidden.Image = ProjectResources.sunset
                         End If
 
-                    Case enumNodeType.ntAspScriptPropertyDisabled, enumNodeType.ntAspScriptPropertyHiddenDisabled
+                    Case enumNodeType.ntAspScriptEqualsDisabled, enumNodeType.ntAspScriptHashDisabled
                         'put in or remove a marker, <%--MLHIDE--%>, just before the string itself...
                         Dim StartEditPoint As EditPoint = ViewWrapper.StartEditPoint
                         Dim EndEditPoint As EditPoint = ViewWrapper.StartEditPoint

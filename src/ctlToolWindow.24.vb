@@ -640,7 +640,7 @@ Partial Public Class ctlToolWindow
         ' present, the string mark first and then the line.
         If NewHiddenState Then
             'Hide
-            If HideMode = enumHideInSourceCode.HideLine Then
+            If HideMode = enumHideInSourceCode.HideLineWithComment Then
                 'Hide node
                 ShowOrHideSourceLineCore(True, Node, ViewWrapper, cf)
             Else

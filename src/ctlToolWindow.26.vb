@@ -531,8 +531,8 @@ Partial Public Class ctlToolWindow
                     End If
                 Else
                     ' The prompt is skipped for text from the global database or online
-                    ' translation, unless the behaviour is MultipleUsageAsk.
-                    If Behaviour = enumMultipleUsageBehaviour.MultipleUsageAsk _
+                    ' translation, unless the behaviour is ShowDialogForAnyStatus.
+                    If Behaviour = enumMultipleUsageBehaviour.ShowDialogForAnyStatus _
                        OrElse (TranslationStatus <> ITranslation.enumTranslationStatus.tsGlobalDatabase _
                                AndAlso TranslationStatus <> ITranslation.enumTranslationStatus.tsOnlineTranslation) Then
                         DirtyNodes = CheckForMultipleUse2(MyRow, DirtyNodes, String.Format(MLString.ml_string(1369, "Language: {0}"), mci.CultureInfo.DisplayName), NewText, AllowPersitent, False, tmpID, Cancelled)

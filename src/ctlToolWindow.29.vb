@@ -184,7 +184,7 @@ Partial Public Class ctlToolWindow
     If ml_pit IsNot Nothing Then
       Using tw As New TextViewWrapper(ml_pit, False)
         Select Case MLProject.ProgrammingLanguage
-          Case enumProgrammingLanguage.CSharp, enumProgrammingLanguage.VJSharp
+          Case enumProgrammingLanguage.clCSharp, enumProgrammingLanguage.clVisualJSharp
             Dim FCM = ml_pit.FileCodeModel()
             If FCM Is Nothing Then
               clsMessage.ShowMessage ( _
@@ -195,7 +195,7 @@ Partial Public Class ctlToolWindow
               ' One character back from the namespace end point puts the new class inside the
               ' closing brace of the MultiLang namespace.
               LogicalPoint.CharLeft ( 1 )
-              If MLProject.SourceCodeSupport = enumSourceCodeSupport.scsUsingResources Then
+              If MLProject.SourceCodeSupport = enumSourceCodeSupport.NamedResources Then
                 Dim TextToInsert As New StringBuilder
                 TextToInsert.AppendLine()
                 TextToInsert.AppendLine ( "  internal class " & NewName & " : " & BaseName )
@@ -219,11 +219,11 @@ Partial Public Class ctlToolWindow
                 tw.Insert ( LogicalPoint, TextToInsert.ToString )
               End If
             End If
-          Case enumProgrammingLanguage.VisualBasic
+          Case enumProgrammingLanguage.clVisualBasic
             ' For Visual Basic the class is appended at the end of the file, outside any namespace
             ' block.
             Dim LogicalPoint As EditPoint = tw.TextDoc.EndPoint.CreateEditPoint()
-            If MLProject.SourceCodeSupport = enumSourceCodeSupport.scsUsingResources Then
+            If MLProject.SourceCodeSupport = enumSourceCodeSupport.NamedResources Then
               Dim TextToInsert As New StringBuilder
               TextToInsert.AppendLine()
               TextToInsert.AppendLine ( "Friend Class " & NewName )

@@ -442,7 +442,7 @@ Partial Public Class ctlToolWindow
 
                     ' Need Resource name for next call.
                     Select Case MLProject.ProgrammingLanguage
-                        Case enumProgrammingLanguage.clVBNET
+                        Case enumProgrammingLanguage.clVisualBasic
                             ' VB calls the localizer with parentheses, while C# uses the indexer.
                             ReplacementCode = $"{cf.RazorLocalizer}(""{NewResourceName}"")"
                         Case enumProgrammingLanguage.clCSharp

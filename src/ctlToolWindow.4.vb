@@ -116,7 +116,7 @@ Partial Public Class ctlToolWindow
                 DoubleScan(MLProject, RescanSource, RescanControls, False, CreatedGlobalInfoTable)
 
                 If Not AddMlStringBasModule AndAlso MLProject.UsesJavaScript Then
-                    If Not MLProject.SupportSourceCode OrElse MLProject.SourceCodeSupport <> enumSourceCodeSupport.DllClass Then ' This is what the running project would need
+                    If Not MLProject.SupportSourceCode OrElse MLProject.SourceCodeSupport <> enumSourceCodeSupport.MLString Then ' This is what the running project would need
                         Dim Changed As Boolean = False
                         MLProject.AddMlStringModule(Changed)
                         If Changed Then

@@ -378,9 +378,9 @@ Partial Public Class ctlToolWindow
 
             For Each FormOrControl In FcsToDo
 
-                ' Only forms in UseLanguageId mode get the controls-dirty flag. Every form gets
+                ' Only forms in ExplicitGlobal mode get the controls-dirty flag. Every form gets
                 ' each project language marked dirty.
-                If FormOrControl.EffectiveUpdateControlsMode = enumUseControlsProperty.UseLanguageId Then
+                If FormOrControl.EffectiveUpdateControlsMode = clsAddInSettings.enumUpdateControlsMode.ExplicitGlobal Then
                     FormOrControl.MlUpdateControlsDirty = True
                 End If
 

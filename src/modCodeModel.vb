@@ -461,9 +461,9 @@ Module modCodeModel
 
         Case clsSourceCodeLanguage.cmcUidLanguageCsharp
 
-          ' In EntireString mode the generated C# calls ml.ml_string, so a "using MultiLang;" line
+          ' In MLString mode the generated C# calls ml.ml_string, so a "using MultiLang;" line
           ' is added to the user code file.
-          If MLProject.SourceCodeSupport = clsProject.enumSourceCodeSupport.EntireString Then
+          If MLProject.SourceCodeSupport = enumSourceCodeSupport.MLString Then
             CheckForUsingMultiLang(UserCodePit)
           End If
 
@@ -593,7 +593,7 @@ Module modCodeModel
             Dim CompilerName As String = NodeEx.CompilerName
             Dim ResourceName As String = NodeEx.ResourceName
             If Not MatchesNoCase(NodeEx.ProgID, "System.Windows.Setter") Then
-              If MLProject.SourceCodeSupport <> clsProject.enumSourceCodeSupport.EntireString Then
+              If MLProject.SourceCodeSupport <> enumSourceCodeSupport.MLString Then
                 Dim StringExpression As String = CStr(MLProject.PrefixNamespaceForNamedResources(ResourceName, False))
                 Select Case UserCodePit.FileCodeModel.Language
                   Case clsSourceCodeLanguage.cmcUidLanguageVbNet
@@ -632,12 +632,12 @@ Module modCodeModel
                 CompilerName = Replace(CompilerName, "$this", "Me")
                 Dim Text = Replace(OriginalText, """", """""")
                 Dim StringExpression As String
-                ' ExplicitString reads by string id. With EntireString the original text is
+                ' ExplicitGlobal reads by string id. With MLString support the original text is
                 ' embedded as the second argument; otherwise the generated property "_" plus the
                 ' id is used, for example id 42 gives ml_resources.MultiLang._42. Other modes read
                 ' by resource name from the local "resources" manager.
-                If UpdateControlsMode = clsAddInSettings.enumUpdateControlsMode.ExplicitString Then
-                  If MLProject.SourceCodeSupport = clsProject.enumSourceCodeSupport.EntireString Then
+                If UpdateControlsMode = clsAddInSettings.enumUpdateControlsMode.ExplicitGlobal Then
+                  If MLProject.SourceCodeSupport = enumSourceCodeSupport.MLString Then
                     StringExpression = String.Format("ml_string ( {0}, ""{1}"" )", cstei.StringId, Text)
                   Else
                     StringExpression = String.Format("ml_resources.MultiLang._{0}", cstei.StringId)
@@ -676,8 +676,8 @@ Module modCodeModel
                 Dim Text As String = Replace(OriginalText, "\", "\\")
                 Text = Replace(Text, """", "\""")
                 Dim StringExpression As String
-                If UpdateControlsMode = clsAddInSettings.enumUpdateControlsMode.ExplicitString Then
-                  If MLProject.SourceCodeSupport = clsProject.enumSourceCodeSupport.EntireString Then
+                If UpdateControlsMode = clsAddInSettings.enumUpdateControlsMode.ExplicitGlobal Then
+                  If MLProject.SourceCodeSupport = enumSourceCodeSupport.MLString Then
                     StringExpression = String.Format("ml.ml_string ( {0}, ""{1}"" )", cstei.StringId, Text)
                   Else
                     StringExpression = String.Format("ml_resources.MultiLang._{0}", cstei.StringId)
@@ -714,7 +714,7 @@ Module modCodeModel
                 Dim Text As String = Replace(OriginalText, "\", "\\")
                 Text = Replace(Text, """", "\""")
                 Dim StringExpression As String
-                If UpdateControlsMode = clsAddInSettings.enumUpdateControlsMode.ExplicitString Then
+                If UpdateControlsMode = clsAddInSettings.enumUpdateControlsMode.ExplicitGlobal Then
                   StringExpression = String.Format("ML_STRING ( {0}, ""{1}"" )", cstei.StringId, Text)
                 Else
                   StringExpression = String.Format("resources->GetString(L""{0}"")", ResourceName)

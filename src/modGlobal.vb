@@ -171,12 +171,10 @@ Module modGlobal
         Return (NodeType And enumNodeType.ntMaskAspScript) <> 0
     End Function
     Friend Function IsControlsTab(NodeType As enumNodeType) As Boolean
-        ' In VB, + binds tighter than Or, so ntMaskAscx is added to ntMaskControlNodeControls
-        ' before the Or is applied.
-        Return (NodeType And (enumNodeType.ntMaskFileNodeControls Or enumNodeType.ntMaskFormNodeControls Or enumNodeType.ntMaskAscx + enumNodeType.ntMaskControlNodeControls)) <> 0
+        Return (NodeType And enumNodeType.ntMaskControls) <> 0
     End Function
     Friend Function IsSourceTab(NodeType As enumNodeType) As Boolean
-        Return (NodeType And (enumNodeType.ntMaskFileNodeSource Or enumNodeType.ntMaskFormNodeSource Or enumNodeType.ntMaskAscx + enumNodeType.ntMaskControlNodeSource)) <> 0
+        Return (NodeType And enumNodeType.ntMaskSource) <> 0
     End Function
     Friend Function IsNamedResource(NodeType As enumNodeType) As Boolean
         Return (NodeType And enumNodeType.ntMaskNamedResource) <> 0

@@ -733,7 +733,7 @@ Partial Public Class ctlToolWindow
         End Select
     End Sub
 
-    Private Sub F3Ev_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean)
+    Private Sub F3Ev_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean) Handles F3Ev.BeforeExecute
         If lblTip.Visible AndAlso LangEdit IsNot Nothing Then
             'if we get here it means F3 was hit while editing a cell...so, simulate a FIND NEXT
             Dim windowKind = oDte.ActiveWindow.ObjectKind
@@ -749,7 +749,7 @@ Partial Public Class ctlToolWindow
         End If
     End Sub
 
-    Private Sub EscapeEv_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean)
+    Private Sub EscapeEv_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean) Handles EscapeEv.BeforeExecute
         If lblTip.Visible AndAlso LangEdit IsNot Nothing Then
             Dim tgv As TreeGridViewVirtual.TreeGridView = LangEdit.EditingControlDataGridView
             'if we get here it means Escape was hit while editing a cell
@@ -763,7 +763,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Standard VS events
-    Private Sub OptionsEv_AfterExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object)
+    Private Sub OptionsEv_AfterExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object) Handles OptionsEv.AfterExecute
         ' re-read the text editor colours if the tool window uses them
         If AddInSettings.ColourConfig = clsAddInSettings.enumColourConfig.UseTextEditorColours Then
             ' Colours are re-read before they are reapplied, so the grid follows changes made in

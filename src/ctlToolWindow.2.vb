@@ -92,7 +92,7 @@ Partial Public Class ctlToolWindow
         End If
     End Sub
 
-    Private Sub SolutionEv_ProjectAdded(ByVal Proj As EnvDTE.Project)
+    Private Sub SolutionEv_ProjectAdded(ByVal Proj As EnvDTE.Project) Handles SolutionEv.ProjectAdded
         ' Errors are reported here instead of being thrown back into the IDE event that called
         ' this handler.
         Try
@@ -102,7 +102,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub SolutionEv_ProjectRemoved(ByVal Proj As EnvDTE.Project)
+    Private Sub SolutionEv_ProjectRemoved(ByVal Proj As EnvDTE.Project) Handles SolutionEv.ProjectRemoved
         Try
             ' The kind is upper-cased so it matches the upper-case GUIDs below. Projects of any
             ' other kind are ignored.

@@ -13,7 +13,7 @@ Imports System.ComponentModel
 Partial Public Class ctlToolWindow
     Inherits System.Windows.Forms.UserControl
 
-    Private Sub tgv_CellValueNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValueEventArgs) Handles tgvControls.CellValueNeeded, tgvSource.CellValueNeeded
+    Private Sub tgv_CellValueNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValueEventArgs) Handles tgvControls.CellValueNeeded, tgvSource.CellValueNeeded, tgvResources.CellValueNeeded
         Dim gv As TreeGridView = Nothing
         Dim cell As DataGridViewCell = Nothing
         Dim node As clsLanguageGridRow = Nothing
@@ -185,7 +185,7 @@ Partial Public Class ctlToolWindow
         End If
     End Sub
 
-    Private Sub tgv_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles tgvControls.CellBeginEdit, tgvSource.CellBeginEdit
+    Private Sub tgv_CellBeginEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles tgvControls.CellBeginEdit, tgvSource.CellBeginEdit, tgvResources.CellBeginEdit
         Try
             If mUIEnabled And ActiveProjects.Count > 0 Then
                 Dim cell As DataGridViewCell = Nothing
@@ -218,7 +218,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tgv_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles tgvControls.CellContentClick, tgvSource.CellContentClick
+    Private Sub tgv_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles tgvControls.CellContentClick, tgvSource.CellContentClick, tgvResources.CellContentClick
         Try
             If e.ColumnIndex = 0 Then
                 If mUIEnabled And ActiveProjects.Count > 0 Then
@@ -265,7 +265,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tgv_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles tgvControls.CellEndEdit, tgvSource.CellEndEdit
+    Private Sub tgv_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles tgvControls.CellEndEdit, tgvSource.CellEndEdit, tgvResources.CellEndEdit
         Try
             If e.ColumnIndex >= 4 AndAlso e.ColumnIndex <> gCommentCol Then
                 Dim proj As clsProject = Nothing
@@ -322,7 +322,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tgv_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles tgvControls.CellPainting, tgvSource.CellPainting
+    Private Sub tgv_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles tgvControls.CellPainting, tgvSource.CellPainting, tgvResources.CellPainting
         ' RowIndex -1 is the header. Column 3's header is drawn without its text and shows a
         ' 16-pixel image centred by the -8 offsets: a cell 24 wide at X 100 puts the image at X
         ' 104.
@@ -338,7 +338,7 @@ Partial Public Class ctlToolWindow
         End If
     End Sub
 
-    Private Sub tgv_CellValuePushed(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValueEventArgs) Handles tgvControls.CellValuePushed, tgvSource.CellValuePushed
+    Private Sub tgv_CellValuePushed(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValueEventArgs) Handles tgvControls.CellValuePushed, tgvSource.CellValuePushed, tgvResources.CellValuePushed
         Try
             If mUIEnabled Then
                 If Not mEditCancelled Then
@@ -482,7 +482,7 @@ Partial Public Class ctlToolWindow
     ''' Having this handler stops DataGridView from showing its default error dialog, so data errors
     ''' are only logged.
     ''' </summary>
-    Private Sub tgv_DataError(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles tgvControls.DataError, tgvSource.DataError
+    Private Sub tgv_DataError(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles tgvControls.DataError, tgvSource.DataError, tgvResources.DataError
         Log(String.Format("Data error in {0}, row={1}, col={2}", sender.ToString, e.RowIndex, e.ColumnIndex))
     End Sub
 
@@ -490,7 +490,7 @@ Partial Public Class ctlToolWindow
     ''' Records which cell is being edited and clears the cancel flag. NewEditStatus starts equal to
     ''' EditStatus, so ending the edit changes nothing unless the status is changed during the edit.
     ''' </summary>
-    Private Sub tgv_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles tgvControls.EditingControlShowing, tgvSource.EditingControlShowing
+    Private Sub tgv_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles tgvControls.EditingControlShowing, tgvSource.EditingControlShowing, tgvResources.EditingControlShowing
         LangEdit = TryCast(e.Control, DataGridViewTextBoxEditingControl)
         Dim gv As TreeGridView = CType(sender, TreeGridView)
         mEditCell = gv.CurrentCell
@@ -501,7 +501,7 @@ Partial Public Class ctlToolWindow
         End If
     End Sub
 
-    Private Sub tgv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tgvControls.KeyDown, tgvSource.KeyDown
+    Private Sub tgv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tgvControls.KeyDown, tgvSource.KeyDown, tgvResources.KeyDown
         Try
             If e.KeyCode = Keys.Space Then
                 Dim tgv As TreeGridView = CType(sender, TreeGridView)
@@ -593,7 +593,7 @@ Partial Public Class ctlToolWindow
     ''' Only letters and digits start or extend the search. Focus moves to the search box, so
     ''' further keys are typed there.
     ''' </summary>
-    Private Sub tgv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tgvControls.KeyPress, tgvSource.KeyPress
+    Private Sub tgv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles tgvControls.KeyPress, tgvSource.KeyPress, tgvResources.KeyPress
         If GeneralSettings.IncrementalSearch Then
             If Char.IsLetterOrDigit(e.KeyChar) Then
                 panelIncrementalSearch.Visible = True

@@ -15,7 +15,7 @@ Partial Public Class ctlToolWindow
     ''' menus: sun/moon (column 0), check box (the image in column 1), or the general grid menu. Any
     ''' exception is reported instead of leaving the event handler.
     ''' </summary>
-    Private Sub tgv_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles tgvSource.MouseUp, tgvControls.MouseUp
+    Private Sub tgv_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles tgvSource.MouseUp, tgvControls.MouseUp, tgvResources.MouseUp
         Try
             ' did we really click the right mouse button?
             If e.Button <> Windows.Forms.MouseButtons.Right Then
@@ -422,7 +422,7 @@ Partial Public Class ctlToolWindow
     ''' expanding sets 86, so the two handlers must be changed together.
     ''' </summary>
     Private Sub tgv_NodeCollapsing(ByVal sender As Object, ByVal e As TreeGridViewVirtual.CollapsingEventArgs) _
-            Handles tgvSource.NodeCollapsing, tgvControls.NodeCollapsing
+            Handles tgvSource.NodeCollapsing, tgvControls.NodeCollapsing, tgvResources.NodeCollapsing
         Dim node As clsLanguageGridRow = CType(e.Node, clsLanguageGridRow)
         Select Case node.NodeType
             Case enumNodeType.ntProject, enumNodeType.ntChildObject, enumNodeType.ntStringArrayObject
@@ -440,7 +440,7 @@ Partial Public Class ctlToolWindow
     ''' Mirror of the collapsing handler, using the other image index.
     ''' </summary>
     Private Sub tgv_NodeExpanding(ByVal sender As Object, ByVal e As TreeGridViewVirtual.ExpandingEventArgs) _
-            Handles tgvSource.NodeExpanding, tgvControls.NodeExpanding
+            Handles tgvSource.NodeExpanding, tgvControls.NodeExpanding, tgvResources.NodeExpanding
 
         Dim node As clsLanguageGridRow = CType(e.Node, clsLanguageGridRow)
         Select Case node.NodeType
@@ -459,7 +459,7 @@ Partial Public Class ctlToolWindow
     ''' </summary>
     Private Sub tgv_RowPrePaint(ByVal sender As System.Object, _
                                 ByVal e As System.Windows.Forms.DataGridViewRowPrePaintEventArgs) _
-            Handles tgvSource.RowPrePaint, tgvControls.RowPrePaint
+            Handles tgvSource.RowPrePaint, tgvControls.RowPrePaint, tgvResources.RowPrePaint
         ' Exceptions are swallowed so that one bad row does not stop the grid painting.
         Try
             ' A negative index means no data row is being painted, so there is nothing to update.
@@ -497,7 +497,7 @@ Partial Public Class ctlToolWindow
     ''' <summary>
     ''' Toggles selection when the node's image is clicked. Only optional-translation nodes react.
     ''' </summary>
-    Private Sub tgv_TreeGridCellImageClick(ByVal sender As Object, ByVal e As TreeGridViewVirtual.TreeGridCellImageClickEventArgs) Handles tgvSource.TreeGridCellImageClick, tgvControls.TreeGridCellImageClick
+    Private Sub tgv_TreeGridCellImageClick(ByVal sender As Object, ByVal e As TreeGridViewVirtual.TreeGridCellImageClickEventArgs) Handles tgvSource.TreeGridCellImageClick, tgvControls.TreeGridCellImageClick, tgvResources.TreeGridCellImageClick
         Try
             Dim oGrid As TreeGridViewVirtual.TreeGridView = DirectCast(sender, TreeGridViewVirtual.TreeGridView)
             Dim iGridRow As clsLanguageGridRow = CType(e.Node, clsLanguageGridRow)
@@ -537,7 +537,7 @@ Partial Public Class ctlToolWindow
     ''' Keeps column order the same across the grids and stores each language's display position in
     ''' every project.
     ''' </summary>
-    Private Sub tgvControls_ColumnDisplayIndexChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles tgvControls.ColumnDisplayIndexChanged, tgvSource.ColumnDisplayIndexChanged
+    Private Sub tgvControls_ColumnDisplayIndexChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles tgvControls.ColumnDisplayIndexChanged, tgvSource.ColumnDisplayIndexChanged, tgvResources.ColumnDisplayIndexChanged
         ' Setting DisplayIndex on another grid raises this same event there. The flag stops that
         ' from re-entering.
         If Not bInternalUpdate Then

@@ -12,7 +12,7 @@ Partial Public Class ctlToolWindow
     Inherits System.Windows.Forms.UserControl
 
 #Region "Context Menu for Resources Tree, Delete Resource"
-    Private Sub cmiDeleteResource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmiDeleteResource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmiDeleteResource.Click
         Try
             Dim MyProject As clsProject = MouseClickNode.MLProject
             Dim ResId As String = MouseClickNode.Name
@@ -52,7 +52,7 @@ Partial Public Class ctlToolWindow
 #End Region
 
 #Region "Exclude String Resource Files from String Extraction"
-    Private Sub cmiIgnoreThisComponent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmiIgnoreThisComponent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmiIgnoreThisComponent.Click
         Try
             Dim MyNodes As New List(Of clsLanguageGridRow)
             ' The menu item's Tag gives the direction: True ignores modules, False restores them.
@@ -212,7 +212,7 @@ Partial Public Class ctlToolWindow
 #End Region
 
 #Region "Rescan Single Component"
-    Private Sub cmiRescanThisModule_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmiRescanThisModule_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmiRescanThisModule.Click
         Try
             If Not MouseClickNode Is Nothing AndAlso Not MouseClickNode.MLProject Is Nothing Then
                 Dim MyProject As clsProject = MouseClickNode.MLProject

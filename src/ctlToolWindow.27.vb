@@ -306,7 +306,7 @@ Partial Public Class ctlToolWindow
 
 #Region "context menu helpers - select/hide all non-hidden"
 
-    Private Sub cmiSelectAllNonHidden_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmiSelectAllNonHidden_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiSelectAllNonHidden.Click
         Try
             ' The list is replaced, not appended to, so a later store covers only the rows of this
             ' action.
@@ -327,7 +327,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub cmiHideAllNonSelected_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmiHideAllNonSelected_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiHideAllNonSelected.Click, cmiSMHideAllNonSelected.Click
         Try
             ' Hiding uses a local list and leaves DirtyNodes unchanged.
             Dim nodes As New List(Of clsLanguageGridRow)
@@ -371,7 +371,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub cmiCBDeselectText_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmiCBDeselectText_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiCBDeselectText.Click
         Try
             Dim sNodeOriginalText As String = MouseClickNode.OriginalText
             DirtyNodes = New List(Of clsLanguageGridRow)
@@ -391,7 +391,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub cmiSMHideText_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmiSMHideText_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiSMHideText.Click
         Try
             Dim sNodeOriginalText As String = MouseClickNode.OriginalText
             Dim nodes As New List(Of clsLanguageGridRow)
@@ -411,7 +411,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub cmiSMShowText_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmiSMShowText_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiSMShowText.Click
         Try
             Dim sNodeOriginalText As String = MouseClickNode.OriginalText
             Dim nodes As New List(Of clsLanguageGridRow)
@@ -478,7 +478,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub cmiSMHideProperty_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmiSMHideProperty_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiSMHideProperty.Click
         Try
             Dim sSimpleName As String
             Dim nodes As New List(Of clsLanguageGridRow)
@@ -499,7 +499,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub cmiSMShowProperty_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmiSMShowProperty_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiSMShowProperty.Click
         Try
             Dim sSimpleName As String
             Dim nodes As New List(Of clsLanguageGridRow)
@@ -662,7 +662,7 @@ Partial Public Class ctlToolWindow
 
 #Region "translation status"
 
-    Private Sub cmiTranslationStatus_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiOutOfDate.Click
+    Private Sub cmiTranslationStatus_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmiOutOfDate.Click, cmiOriginalText.Click, cmiEdited.Click, cmiGlobalDatabase.Click, cmiSpreadsheetImport.Click, cmiOnlineTranslation.Click, cmiImportedLocalization.Click
 
         Try
             Dim bTrialVersion As Boolean = False

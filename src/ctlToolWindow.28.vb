@@ -267,7 +267,7 @@ Partial Public Class ctlToolWindow
 
 	End Sub
 
-	Private Sub cmiLanguageMicrosoftTranslator_Click(sender As Object, e As EventArgs)
+	Private Sub cmiLanguageMicrosoftTranslator_Click(sender As Object, e As EventArgs) Handles cmiLanguageMicrosoftTranslator.Click
 		Try
 			For Each MLProject In ActiveProjects
 
@@ -467,7 +467,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Change original language"
 
-	Private Sub cmiLanguageOriginal_Click(sender As Object, e As EventArgs)
+	Private Sub cmiLanguageOriginal_Click(sender As Object, e As EventArgs) Handles cmiLanguageOriginal.Click
 
 		Try
 
@@ -490,7 +490,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Display Options"
 
-	Private Sub cmiUseBackgroundColours_Click(sender As Object, e As EventArgs)
+	Private Sub cmiUseBackgroundColours_Click(sender As Object, e As EventArgs) Handles cmiUseBackgroundColours.Click
 		Try
 			' toggle the setting value
 			AddInSettings.TranslationStatusColours = Not AddInSettings.TranslationStatusColours

@@ -12,7 +12,7 @@ Partial Public Class ctlToolWindow
 
 #Region "SolutionEvents"
 
-   Private Sub SolutionEv_ProjectRenamed(ByVal Proj As EnvDTE.Project, ByVal OldName As String)
+   Private Sub SolutionEv_ProjectRenamed(ByVal Proj As EnvDTE.Project, ByVal OldName As String) Handles SolutionEv.ProjectRenamed
       ' Dispatches the call depending on the project type
       Try
          ' Only handle the supported project types
@@ -61,7 +61,7 @@ Partial Public Class ctlToolWindow
       End Try
    End Sub
 
-   Private Sub SolutionEv_Opened()
+   Private Sub SolutionEv_Opened() Handles SolutionEv.Opened
       ' find all projects in the active solution
       Try
          ' Close all projects
@@ -90,7 +90,7 @@ Partial Public Class ctlToolWindow
       End Try
    End Sub
 
-   Private Sub SolutionEv_AfterClosing()
+   Private Sub SolutionEv_AfterClosing() Handles SolutionEv.AfterClosing
       Try
          ' An edit still open in the grid is ended before the projects go away.
          If LangEdit IsNot Nothing Then
@@ -125,10 +125,10 @@ Partial Public Class ctlToolWindow
 
 #Region "Events of ProjectItems"
 
-   Private Sub ProjectItemsEv_ItemAdded(ByVal ProjectItem As EnvDTE.ProjectItem)
+   Private Sub ProjectItemsEv_ItemAdded(ByVal ProjectItem As EnvDTE.ProjectItem) Handles ProjectItemsEv.ItemAdded
    End Sub
 
-   Private Sub ProjectItemsEv_ItemRemoved(ByVal ProjectItem As EnvDTE.ProjectItem)
+   Private Sub ProjectItemsEv_ItemRemoved(ByVal ProjectItem As EnvDTE.ProjectItem) Handles ProjectItemsEv.ItemRemoved
       ' Dissociate the file from forms and the project
       Try
          ' Only active projects are looked at. Items removed from inactive projects leave their
@@ -165,7 +165,7 @@ Partial Public Class ctlToolWindow
       End Try
    End Sub
 
-   Private Sub ProjectItemsEv_ItemRenamed(ByVal ProjectItem As EnvDTE.ProjectItem, ByVal OldName As String)
+   Private Sub ProjectItemsEv_ItemRenamed(ByVal ProjectItem As EnvDTE.ProjectItem, ByVal OldName As String) Handles ProjectItemsEv.ItemRenamed
       Try
          For Each MLProject As clsProject In ActiveProjects
             If MLProject.Project Is ContainingProjectOrNothing(ProjectItem) Then
@@ -200,7 +200,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Events of CodeModel"
 
-   Private Sub CodeModelEv_ElementChanged(ByVal Element As CodeElement, ByVal Change As vsCMChangeKind)
+   Private Sub CodeModelEv_ElementChanged(ByVal Element As CodeElement, ByVal Change As vsCMChangeKind) Handles CodeModelEv.ElementChanged
    End Sub
 
 #End Region
@@ -210,7 +210,7 @@ Partial Public Class ctlToolWindow
    '  Find the MLProject of the window's project, and select the active form
    '  It is called when the window is activated or the Language field is clicked by the user
    '
-   Private Sub WindowEv_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window)
+   Private Sub WindowEv_WindowActivated(ByVal GotFocus As EnvDTE.Window, ByVal LostFocus As EnvDTE.Window) Handles WindowEv.WindowActivated
       ' A window is now active
       Try
          ' Work out if the user has moved the Activation within Language field
@@ -351,7 +351,7 @@ Partial Public Class ctlToolWindow
       End Try
    End Sub
 
-   Private Sub WindowEv_WindowClosing(ByVal Window As EnvDTE.Window)
+   Private Sub WindowEv_WindowClosing(ByVal Window As EnvDTE.Window) Handles WindowEv.WindowClosing
       Dim adoc As EnvDTE.Document
       Dim aWin As EnvDTE.Window
       ' A window has been closed
@@ -392,7 +392,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Events of Build"
 
-   Private Sub BuildEv_OnBuildBegin(ByVal Scope As EnvDTE.vsBuildScope, ByVal Action As EnvDTE.vsBuildAction)
+   Private Sub BuildEv_OnBuildBegin(ByVal Scope As EnvDTE.vsBuildScope, ByVal Action As EnvDTE.vsBuildAction) Handles BuildEv.OnBuildBegin
       ' A build action has started, so disable the Language controls
       Try
          ' Free all the control's and forms meta data
@@ -407,7 +407,7 @@ Partial Public Class ctlToolWindow
       End Try
    End Sub
 
-   Private Sub BuildEv_OnBuildDone(ByVal Scope As EnvDTE.vsBuildScope, ByVal Action As EnvDTE.vsBuildAction)
+   Private Sub BuildEv_OnBuildDone(ByVal Scope As EnvDTE.vsBuildScope, ByVal Action As EnvDTE.vsBuildAction) Handles BuildEv.OnBuildDone
       ' A build action has finished, so check the condition of the Language field and enable it if appropriate
       Try
          ' The activation logic is re-run for the current window with LostFocus as Nothing. With
@@ -422,7 +422,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Events of Debugger"
 
-   Private Sub DebuggerEv_OnEnterDesignMode(ByVal Reason As EnvDTE.dbgEventReason)
+   Private Sub DebuggerEv_OnEnterDesignMode(ByVal Reason As EnvDTE.dbgEventReason) Handles DebuggerEv.OnEnterDesignMode
       ' The debugger has entered design mode, so check the condition of the Language field and enable it if appropriate
       Try
          WindowEv_WindowActivated(oDte.ActiveWindow, Nothing)
@@ -431,7 +431,7 @@ Partial Public Class ctlToolWindow
       End Try
    End Sub
 
-   Private Sub DebuggerEv_OnEnterRunMode(ByVal Reason As EnvDTE.dbgEventReason)
+   Private Sub DebuggerEv_OnEnterRunMode(ByVal Reason As EnvDTE.dbgEventReason) Handles DebuggerEv.OnEnterRunMode
       ' The debugger has entered run mode, so disable the language controls
       Try
          cboLangauges.Enabled = False
@@ -444,7 +444,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Events of Command Bar Buttons"
 
-   Private Sub GotoLineEv_Click(ByVal CommandBarControl As Object, ByRef Handled As Boolean, ByRef CancelDefault As Boolean)
+   Private Sub GotoLineEv_Click(ByVal CommandBarControl As Object, ByRef Handled As Boolean, ByRef CancelDefault As Boolean) Handles GotoLineEv.Click
       ' A command bar button that's associated with this event handler has been clicked, so execute the action
       Try
          GotoLine()
@@ -603,7 +603,7 @@ Partial Public Class ctlToolWindow
 
 #End Region
 
-   Private Sub cboProjects_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+   Private Sub cboProjects_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboProjects.SelectedIndexChanged
       Try
          Dim ProjectsGF As System.ComponentModel.BindingList(Of clsProject)
          Dim NewActiveProjects As List(Of clsProject)

@@ -446,7 +446,7 @@ Partial Public Class ctlToolWindow
     ''' applies to the completion handler and the menu handlers below.
     ''' </summary>
     Private Sub bwTestGoogleTranslator_DoWork(
-     ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+     ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwTestGoogleTranslator.DoWork
 
         e.Result = Nothing
 
@@ -469,7 +469,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     Private Sub bwTestGoogleTranslator_RunWorkerCompleted(
-    ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwTestGoogleTranslator.RunWorkerCompleted
         ' This is run on the main UI thread, and so we can use the statusbar, and also
         ' the project and language context menus.
 
@@ -763,7 +763,7 @@ Partial Public Class ctlToolWindow
     ''' <summary>
     ''' Set menu item caption and enabled, based on whether we have more than one project, and 
     ''' </summary>
-    Private Sub tsbRefreshMenu_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub tsbRefreshMenu_DropDownOpening(sender As Object, e As EventArgs) Handles tsbRefreshMenu.DropDownOpening
         Try
             Dim pitTest As ProjectItem = Nothing
             ' Rescanning all projects is offered only when there is more than one project.
@@ -838,7 +838,7 @@ Partial Public Class ctlToolWindow
     ''' changed resource files are detected (that means the user has belatedly
     ''' branched or has changed .ml files in some other way).
     ''' </summary>
-    Private Sub tsmiFullRescanAllProjects_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiFullRescanAllProjects_Click(sender As Object, e As EventArgs) Handles tsmiFullRescanAllProjects.Click
         Try
             DoubleScanAllProjects(enumScanRestore.Rescan, enumScanRestore.Rescan, True, False)
         Catch ex As Exception
@@ -849,7 +849,7 @@ Partial Public Class ctlToolWindow
     ''' <summary>
     ''' Rescan current project
     ''' </summary>
-    Private Sub tsmiFullRescanCurrentProject_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiFullRescanCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiFullRescanCurrentProject.Click
         Try
             If MenuCommandProject IsNot Nothing Then
                 Try
@@ -868,7 +868,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRescanControlsCurrentProject_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRescanControlsCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiRescanControlsCurrentProject.Click
         Try
             ' This item is enabled only when DropDownOpening found a project, so
             ' MenuCommandProject is not tested here.
@@ -883,7 +883,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRescanSourceCodeCurrentProject_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRescanSourceCodeCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiRescanSourceCodeCurrentProject.Click
         Try
             SourceScanOnly(MenuCommandProject)
         Catch ex As Exception
@@ -891,7 +891,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRescanAdditionalResourcesCurrentProject_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRescanAdditionalResourcesCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiRescanAdditionalResourcesCurrentProject.Click
         Try
             AdditionalResourcesScanOnly(MenuCommandProject)
         Catch ex As Exception
@@ -899,7 +899,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRescanCurrentComponent_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRescanCurrentComponent_Click(sender As Object, e As EventArgs) Handles tsmiRescanCurrentComponent.Click
         Try
             RescanCurrentComponent()
         Catch ex As Exception
@@ -907,7 +907,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRescanSelectedComponents_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRescanSelectedComponents_Click(sender As Object, e As EventArgs) Handles tsmiRescanSelectedComponents.Click
         Try
             RescanSelectedComponents(MenuCommandProject)
         Catch ex As Exception

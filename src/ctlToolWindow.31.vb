@@ -13,7 +13,7 @@ Partial Public Class ctlToolWindow
     ''' Every toolbar handler catches all exceptions and reports them through ShowErrorAndCleanUp,
     ''' so no exception escapes into the host's event loop.
     ''' </summary>
-    Private Sub tsbAddLanguage_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsbAddLanguage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbAddLanguage.Click
         Try
             Dim lReturn As DialogResult = DialogResult.Cancel
             ' The scan-existing-texts option starts from the global setting, and the dialog may
@@ -77,7 +77,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Runtime Language Support Menu"
 
-    Private Sub tsbRuntimeSupportMenu_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsbRuntimeSupportMenu_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbRuntimeSupportMenu.DropDownOpening
         Try
             tsmiStoreResourcesAllProjects.Enabled = ActiveProjects.Count > 1
 
@@ -168,7 +168,7 @@ Partial Public Class ctlToolWindow
     ''' For each project the first matching flag decides the export: web, Windows Store, unmanaged,
     ''' alternative support, then standard resources.
     ''' </summary>
-    Private Sub tsmiStoreResourcesAllProjects_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsmiStoreResourcesAllProjects_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiStoreResourcesAllProjects.Click
         Try
             For Each lProject As clsProject In ActiveProjects
                 If lProject.WebProject Then
@@ -190,7 +190,7 @@ Partial Public Class ctlToolWindow
 
     Private Sub tsmiStoreResourcesCurrentProject_Click( _
     ByVal sender As System.Object, _
-    ByVal e As System.EventArgs)
+    ByVal e As System.EventArgs) Handles tsmiStoreResourcesCurrentProject.Click
 
         Try
             If MenuCommandProject.WebProject Then
@@ -236,7 +236,7 @@ Partial Public Class ctlToolWindow
 
     Private Sub tsmiSupportForRuntimeLanguageSwitching_Click( _
         ByVal sender As System.Object, _
-        ByVal e As System.EventArgs)
+        ByVal e As System.EventArgs) Handles tsmiSupportForRuntimeLanguageSwitching.Click
 
         Try
             ContextMenuRuntimeSupport(MenuCommandProject)
@@ -248,7 +248,7 @@ Partial Public Class ctlToolWindow
 
     Private Sub tsmiAddLanguageSelectionFormOrControl_Click( _
     ByVal sender As System.Object, _
-    ByVal e As System.EventArgs)
+    ByVal e As System.EventArgs) Handles tsmiAddLanguageSelectionFormOrControl.Click
         Try
             If MenuCommandProject.WebProject Then
                 AddSelectLanguageCombo(MenuCommandProject)
@@ -265,7 +265,7 @@ Partial Public Class ctlToolWindow
 
     Private Sub tsmiImportResources_Click( _
     ByVal sender As System.Object, _
-    ByVal e As System.EventArgs)
+    ByVal e As System.EventArgs) Handles tsmiImportResources.Click
 
         Try
             ' An edit may still be open in a language cell. The flag must be set before
@@ -291,7 +291,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsbExcelMenu_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsbExcelMenu_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbExcelMenu.DropDownOpening
         Try
             Dim lProjectItem As EnvDTE.ProjectItem = Nothing
             ' The project item is not used. The call is made to fill MenuCommandProject for the
@@ -302,7 +302,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiExcelExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsmiExcelExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiExcelExport.Click
         Try
             Using lExport As New frmExcelCommonExport
                 lExport.ShowExcelExport(MenuCommandProject, IsLicensed)
@@ -312,7 +312,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiExceIImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsmiExceIImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiExceIImport.Click
         Dim lNewLanguageAdded As Boolean
         Try
             Using lExcelImport As New frmExcelCommonImport
@@ -345,7 +345,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiOpenDocumentExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsmiOpenDocumentExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiOpenDocumentExport.Click
         Try
             Using lExport As New frmOpenDocumentExport
                 Dim lListOfUsedIDs As List(Of Integer) = ListOfUsedIDs(MenuCommandProject)
@@ -358,7 +358,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiOpenDocumentImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsmiOpenDocumentImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiOpenDocumentImport.Click
         Dim lNewLanguageAdded As Boolean
         Try
             Dim lReturn As DialogResult
@@ -387,7 +387,7 @@ Partial Public Class ctlToolWindow
     ''' The settings are snapshotted before the dialog, and after OK only the ones that changed are
     ''' acted on. Resources are stored even when the dialog is cancelled.
     ''' </summary>
-    Private Sub tsbProjectProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsbProjectProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbProjectProperties.Click
         Try
             Dim lProject As clsProject = PseudoCurrentProject()
             If lProject Is Nothing Then
@@ -523,7 +523,7 @@ Partial Public Class ctlToolWindow
 
 #Region "Tree Menu"
 
-    Private Sub tsbPlusMinusMenu_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub tsbPlusMinusMenu_DropDownOpening(sender As Object, e As EventArgs) Handles tsbPlusMinusMenu.DropDownOpening
         Try
             If Tabber.SelectedIndex = enumTabNumbers.tnControls Then
                 tsmiExpandOneLevel.Enabled = True
@@ -549,7 +549,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiExpandAllItems_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiExpandAllItems_Click(sender As Object, e As EventArgs) Handles tsmiExpandAllItems.Click
         Try
             ' Only the grid on the selected tab is expanded. Any other tab does nothing.
             Select Case Tabber.SelectedIndex
@@ -565,7 +565,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiCollapseAllItems_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiCollapseAllItems_Click(sender As Object, e As EventArgs) Handles tsmiCollapseAllItems.Click
         Try
             Select Case Tabber.SelectedIndex
                 Case enumTabNumbers.tnControls
@@ -580,7 +580,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiExpandOneLevel_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiExpandOneLevel_Click(sender As Object, e As EventArgs) Handles tsmiExpandOneLevel.Click
         Try
             Select Case Tabber.SelectedIndex
                 Case enumTabNumbers.tnControls
@@ -619,7 +619,7 @@ Partial Public Class ctlToolWindow
 #End Region
 
 
-    Private Sub tsbGotoLine_Click(sender As Object, e As EventArgs)
+    Private Sub tsbGotoLine_Click(sender As Object, e As EventArgs) Handles tsbGotoLine.Click
         Try
             GotoLine()
         Catch ex As Exception
@@ -633,7 +633,7 @@ Partial Public Class ctlToolWindow
     ''' The sunset image marks the state before the first toggle. That first click always hides
     ''' hidden properties. Later clicks take the state from Checked.
     ''' </summary>
-    Private Sub tsbHideHidden_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tsbHideHidden_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbHideHidden.Click
         Try
             If tsbHideHidden.Image Is ProjectResources.sunset Then
                 AddInSettings.ShowHiddenProperties = False    ' questionable, but then sun_16_16 et al. are available at first execution of SetHiddenStateOfNonde() as well as in subsequent calls.

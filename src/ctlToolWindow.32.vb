@@ -15,7 +15,7 @@ Partial Public Class ctlToolWindow
     ''' gets 250 pixels and every column from index 4 on gets 200; columns 0, 2 and 3 keep whatever
     ''' width they already have.
     ''' </summary>
-    Private Sub tsbColumnSizeMode_Click(sender As Object, e As EventArgs)
+    Private Sub tsbColumnSizeMode_Click(sender As Object, e As EventArgs) Handles tsbColumnSizeMode.Click
         Try
             If tsbColumnSizeMode.Checked Then
                 ' The grids are switched out of Fill mode before any width is set. In Fill mode
@@ -43,7 +43,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsbWrapMode_Click(sender As Object, e As EventArgs)
+    Private Sub tsbWrapMode_Click(sender As Object, e As EventArgs) Handles tsbWrapMode.Click
         Try
             ' The setting is saved to the registry before word wrap is applied, so the choice is
             ' kept even if applying it fails.
@@ -55,7 +55,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsbSearch_Click(sender As Object, e As EventArgs)
+    Private Sub tsbSearch_Click(sender As Object, e As EventArgs) Handles tsbSearch.Click
         Try
             ' Forwards is reset before the dialog opens, so each new search starts forwards unless
             ' the dialog changes it.
@@ -79,7 +79,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsbSearchNext_Click(sender As Object, e As EventArgs)
+    Private Sub tsbSearchNext_Click(sender As Object, e As EventArgs) Handles tsbSearchNext.Click
         Try
             SearchNext(True)
         Catch ex As Exception
@@ -87,7 +87,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsbSearchPrev_Click(sender As Object, e As EventArgs)
+    Private Sub tsbSearchPrev_Click(sender As Object, e As EventArgs) Handles tsbSearchPrev.Click
         Try
             SearchPrev()
         Catch ex As Exception
@@ -95,7 +95,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsbAdvancedCopy_Click(sender As Object, e As EventArgs)
+    Private Sub tsbAdvancedCopy_Click(sender As Object, e As EventArgs) Handles tsbAdvancedCopy.Click
         Try
             ' The selected tab index is cast straight to enumTabNumbers, so the tab order must
             ' match the enum values. On any other tab no case matches: CurrentNode and TheProject
@@ -179,7 +179,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsbProperties_Click(sender As Object, e As EventArgs)
+    Private Sub tsbProperties_Click(sender As Object, e As EventArgs) Handles tsbProperties.Click
         Try
             ' Show the Options dialog
             MLPackage.ShowOptionPage(GetType(GeneralOptions))
@@ -309,7 +309,7 @@ Partial Public Class ctlToolWindow
     ''' MenuCommandProject is passed here before it is tested below, so the menu reflects the
     ''' project current at the moment the menu opens.
     ''' </summary>
-    Private Sub tsbToolsMenu_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub tsbToolsMenu_DropDownOpening(sender As Object, e As EventArgs) Handles tsbToolsMenu.DropDownOpening
         Try
             Dim projItem As ProjectItem = Nothing
             GetCurrentProjectItemAndProject(projItem, MenuCommandProject)
@@ -376,7 +376,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiFilterUsingRegularExpressionsCurrentProject_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiFilterUsingRegularExpressionsCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiFilterUsingRegularExpressions.Click, cmiFilterUsingRegex.Click, cmiCBFilterRegEx.Click, cmiSMFilterRegEx.Click
         Try
             Dim pattern As String = Nothing
             Dim bHideInHtml As enumFilterAction
@@ -441,7 +441,7 @@ Partial Public Class ctlToolWindow
         ContextMenuHideString(enumHideInSourceCode.HideLineWithComment)
     End Sub
 
-    Private Sub tsmiViewGlobalDatabase_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiViewGlobalDatabase_Click(sender As Object, e As EventArgs) Handles tsmiViewGlobalDatabase.Click
         Try
             Using frmGlobalTranslations As New frmGlobalTranslations
                 frmGlobalTranslations.ShowGlobalDatabase()
@@ -451,7 +451,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRemoveSupportAllProjects_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRemoveSupportAllProjects_Click(sender As Object, e As EventArgs) Handles tsmiRemoveSupportAllProjects.Click
         Try
             Using frmRemoveSupportAllProjects As New frmRemoveSupportAllProjects
 
@@ -467,7 +467,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRemoveUnusedStringIDsAllProjects_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRemoveUnusedStringIDsAllProjects_Click(sender As Object, e As EventArgs) Handles tsmiRemoveUnusedStringIDsAllProjects.Click
         Try
             Dim arrUsedStringIDs As New Dictionary(Of ITranslationStore, UsedIDsInStore)
 
@@ -482,7 +482,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiLookInGdbAllProjects_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiLookInGdbAllProjects_Click(sender As Object, e As EventArgs) Handles tsmiLookInGdbAllProjects.Click
         Try
             For Each TheProject In ActiveProjects
                 ' BulkUpdate is switched off in Finally, so a failing lookup cannot leave a
@@ -505,7 +505,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiSaveAllToGdbAllProjects_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiSaveAllToGdbAllProjects_Click(sender As Object, e As EventArgs) Handles tsmiSaveAllToGdbAllProjects.Click
         Try
             For Each TheProject In ActiveProjects
                 SaveAllToGlobalDB(TheProject)
@@ -515,7 +515,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiMicrosoftTranslatorAllProjects_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiMicrosoftTranslatorAllProjects_Click(sender As Object, e As EventArgs) Handles tsmiMicrosoftTranslatorAllProjects.Click
         Try
             Dim ans As DialogResult = DialogResult.Cancel
 
@@ -564,7 +564,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiGoogleTranslatorAllProjects_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiGoogleTranslatorAllProjects_Click(sender As Object, e As EventArgs) Handles tsmiGoogleTranslatorAllProjects.Click
         Try
             Dim ans As DialogResult = DialogResult.Cancel
 
@@ -610,7 +610,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRemoveSupportCurrentProject_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRemoveSupportCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiRemoveSupportCurrentProject.Click
         Try
             Using frmRemoveSupportAllProjects As New frmRemoveSupportAllProjects
 
@@ -626,7 +626,7 @@ Partial Public Class ctlToolWindow
         End Try
     End Sub
 
-    Private Sub tsmiRemoveUnusedStringIDsCurrentProject_Click(sender As Object, e As EventArgs)
+    Private Sub tsmiRemoveUnusedStringIDsCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiRemoveUnusedStringIDsCurrentProject.Click
         Try
             Dim arrUsedStringIDs As New Dictionary(Of ITranslationStore, UsedIDsInStore)
 

@@ -17,7 +17,7 @@ Partial Public Class ctlToolWindow
     Inherits System.Windows.Forms.UserControl
 
 
-    Private Sub tsmiLookInGdbCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiLookInGdbCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiLookInGdbCurrentProject.Click
         Try
 
             Try
@@ -43,7 +43,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Save all resources to the global DB for the current project
-    Private Sub tsmiSaveAllToGdbCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiSaveAllToGdbCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiSaveAllToGdbCurrentProject.Click
         Try
 
             SaveAllToGlobalDB(MenuCommandProject)
@@ -55,7 +55,7 @@ Partial Public Class ctlToolWindow
 
     'Perform machine translation on all languages for strings which are
     'not present in all existing languages of the current project
-    Private Sub tsmiMicrosoftTranslatorCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiMicrosoftTranslatorCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiMicrosoftTranslatorCurrentProject.Click
         Try
 
             ' The default of Cancel means nothing is translated unless the dialog returns OK.
@@ -86,7 +86,7 @@ Partial Public Class ctlToolWindow
 
     End Sub
 
-  Private Sub tsmiGoogleTranslatorCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub tsmiGoogleTranslatorCurrentProject_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiGoogleTranslatorCurrentProject.Click
         Try
 
             Dim translator = DialogResult.Cancel
@@ -129,7 +129,7 @@ Partial Public Class ctlToolWindow
     'Then, open each of your designers in turn, choose the various languages
     'and do 'Look in ResX' to automatically translate those controls to be in sync
     'with your existing localization
-    Private Sub tsmiImportExistingLocalization_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiImportExistingLocalization_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiImportExistingLocalization.Click
         Try
 
             Dim bLanguagesAdded As Boolean
@@ -159,7 +159,7 @@ Partial Public Class ctlToolWindow
 
 
     'Update list of supported cultures and root namespace in module Ml_Language
-    Private Sub tsmiUpdateSupportedCultures_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiUpdateSupportedCultures_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiUpdateSupportedCultures.Click
 
         Try
             If clsMessage.ShowMessage("This is a test function, which will update the definitions of SupportedCultures and RootNamespace in the MlString module." & vbCrLf & _
@@ -179,7 +179,7 @@ Partial Public Class ctlToolWindow
 
 
     'Display the integrated help
-    Private Sub tsmiHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiHelp.Click
         Try
             Help.ShowHelp(Me, AddInSettings.HelpFileName, "Introducing_the_Multi-Language_Add-In_for_VisualStudio.NET.htm")
         Catch Ex As Exception
@@ -189,7 +189,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Display the About dialog
-    Private Sub tsmiAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiAbout.Click
         Try
             Using frmInfo As New frmAbout()
                 frmInfo.ShowAboutBox()
@@ -202,7 +202,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Display the user language selection dialog
-    Private Sub tsmiChangeLanguage_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiChangeLanguage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiChangeLanguage.Click
         Try
             Using frmSelectLanguage As New SelectLanguage
                 frmSelectLanguage.LoadSettingsAndShow(True)
@@ -214,7 +214,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Display the Tutorials directory
-    Private Sub tsmiTutorialsDirectory_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiTutorialsDirectory_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiTutorialsDirectory.Click
         Try
             Dim LogDir As String
 
@@ -233,7 +233,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Display the Log directory
-    Private Sub tsmiOpenLogDirectory_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiOpenLogDirectory_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiOpenLogDirectory.Click
         Try
             Dim LogDir As String
 
@@ -254,7 +254,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Display the Log file
-    Private Sub tsmiOpenLogFile_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiOpenLogFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiOpenLogFile.Click
         Try
             Dim p2 As Process = New Process
             ' The shell opens the log file with whatever program is associated with its extension.
@@ -270,7 +270,7 @@ Partial Public Class ctlToolWindow
 
 
     'Visit the product website
-    Private Sub tsmiVisitSolritecCom_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiVisitSolritecCom_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiVisitSolritecCom.Click
         Try
             Dim URL As String = "http://www.addin-vendor.example"
             Dim p As Process = New Process
@@ -285,7 +285,7 @@ Partial Public Class ctlToolWindow
 
 
     'Send feedback by email
-    Private Sub tsmiSendFeedback_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiSendFeedback_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiSendFeedback.Click
         Try
             Dim email As Process = New Process
             ' The shell hands the mailto URI to the default mail client, with the subject taken
@@ -301,7 +301,7 @@ Partial Public Class ctlToolWindow
 
 
     'Send feedback by email and append log file
-    Private Sub tsmiSendFeedbackWithLogFile_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsmiSendFeedbackWithLogFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiSendFeedbackWithLogFile.Click
         Try
             Dim mail As MAPI = New MAPI
 
@@ -320,7 +320,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
 
-    Private Sub tsbBackToNeutral_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsbBackToNeutral_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbBackToNeutral.Click
         Try
             ' Web projects and projects with alternative support are reset designer by designer
             ' through copy operations. All other projects go through the queued designer actions
@@ -411,7 +411,7 @@ Partial Public Class ctlToolWindow
         ' LanguageChanged is reached through the type name, so it is a Shared event. Without this
         ' removal the event would keep the disposed control reachable and keep calling
         ' ml_UpdateControls on it.
-        RemoveHandler MlRuntime.MlRuntime.LanguageChanged, AddressOf ml_UpdateControls
+        RemoveHandler MlRuntime.MlRuntime.LanguageChanged, AddressOf LanguageChangedHandler
     End Sub
 
     Private Sub Tabber_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tabber.SelectedIndexChanged
@@ -757,6 +757,6 @@ Partial Public Class ctlToolWindow
         MLProject.SaveSourceScanResults()
     End Sub
 
-    Private Sub tsbTestCommand_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tsbTestCommand_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbTestCommand.Click
     End Sub
 End Class

@@ -11,7 +11,7 @@ Partial Public Class ctlToolWindow
     ''' Inserts meta resource keys for every enabled node in each ASP file of the active web
     ''' projects.
     ''' </summary>
-    Private Sub tsbUpgradeASP_1p1_Click(sender As Object, e As EventArgs)
+    Private Sub tsbUpgradeASP_1p1_Click(sender As Object, e As EventArgs) Handles tsmiUpgradeASP_1p1.Click
 
         EnableUserInterface(False, True)
         Me.ShowProgressBar()

@@ -29,6 +29,6 @@ End Class
     Friend Class FunctionsInProjectItem
         Public Blocked As New [Set](Of BlockedFunction)
 
-        Public Functions As New OrderedDictionary(Of Integer, String)
+        Public Functions As New Wintellect.PowerCollections.OrderedDictionary(Of Integer, String)
 
     End Class

@@ -167,8 +167,7 @@ Partial Class clsRcFile
                 If WholeMissingResults.MissingResources.Count > 0 Then
 
                     ' launch dialog for input to missing resources.
-                    Dim wndCheck As New wndMissingUnmanagedResources
-                    wndCheck.ShowWithVM(WholeMissingResults)
+                    modWpfWindows.ShowMissingUnmanagedResources(WholeMissingResults)
 
                     ' The project is marked changed only when the dialog leaves OK in the view
                     ' model's Result.

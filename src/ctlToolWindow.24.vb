@@ -61,7 +61,7 @@ Partial Public Class ctlToolWindow
                     If (pr.SuppportModeInClass.ContainsKey(SourceNode.ClassName)) Then
                         SupportMode = pr.SuppportModeInClass.Item(SourceNode.ClassName)
                     Else
-                        SupportMode = New wndUseStringLocalizerInClass().QuerySupportMode(SourceNode.ClassName)
+                        SupportMode = modWpfWindows.QuerySupportMode(SourceNode.ClassName)
                         pr.SuppportModeInClass.Add(SourceNode.ClassName, SupportMode)
                     End If
                 End If

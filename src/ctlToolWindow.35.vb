@@ -90,13 +90,7 @@ Partial Public Class ctlToolWindow
                     End If
                 Next
 
-                Dim ViewModel As New vmUpdateOldXamlLocalization()
-                Dim Window As New wndUpdateOldXamlLocalization(ViewModel)
-
-                ListComponents.ForEach(Sub(x) ViewModel.ComponentList.Add(x))
-
-                Dim Result As Boolean? = Window.ShowDialog()
-                ViewModel = Nothing
+                Dim Result As Boolean? = modWpfWindows.QueryUpdateOldXamlLocalization(ListComponents)
 
                 ' Only True continues. False or Nothing leaves nodes and files unchanged, and the
                 ' flag is still cleared.

@@ -453,8 +453,8 @@ Partial Public Class ctlToolWindow
 		End If
 
 		If MLProject.WindowsForms AndAlso MLProject.NativeSupport AndAlso AddInSettings.RefreshLocalization Then
-			If (New wndQueryRefreshLocalizable).QueryRefreshLocalizable Then
-				Call (New wndRefreshLocalizable).ShowWithProject(MLProject)
+			If modWpfWindows.QueryRefreshLocalizable() Then
+				modWpfWindows.ShowRefreshLocalizable(MLProject)
 			End If
 		End If
 
@@ -504,8 +504,8 @@ Partial Public Class ctlToolWindow
         CheckForModifiedTexts(MLProject)
 
         If MLProject.WindowsForms AndAlso MLProject.NativeSupport AndAlso AddInSettings.RefreshLocalization Then
-            If (New wndQueryRefreshLocalizable).QueryRefreshLocalizable Then
-                Call (New wndRefreshLocalizable).ShowWithProject(MLProject)
+            If modWpfWindows.QueryRefreshLocalizable() Then
+                modWpfWindows.ShowRefreshLocalizable(MLProject)
             End If
         End If
 

@@ -44,7 +44,7 @@ Module modGlobal
 
     Friend ActiveProjects As List(Of clsProject)        ' list of active projects selected by client code
     Friend ActiveLanguages As MyCultureInfoCollection         ' active languages selected by client code
-    Friend SearchInfo As clsSearchInfo
+    Friend SearchInfo As New clsSearchInfo
     Friend CopyInfo As typeCopyInfo ' Information about copy operation
     Friend MultiUseInfo As typeMultipleUsageInfo  'Information about multiple usage
     Friend gdb As IGlobalDatabase

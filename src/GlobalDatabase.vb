@@ -438,7 +438,7 @@ Partial Public Class GlobalDatabase
 
 
     Public Function RemoveString(ByVal StringID As Integer) As DialogResult
-        RemoveString = Windows.Forms.DialogResult.OK
+        RemoveString = System.Windows.Forms.DialogResult.OK
         ' -1 stands for a string that was never saved, so nothing is deleted and OK is returned.
         If StringID = -1 Then
             Exit Function
@@ -491,7 +491,7 @@ Partial Public Class GlobalDatabase
                     ml_string(862, "Text: ") & vbCrLf & LanguageText, _
                     MessageBoxButtons.OKCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
             End If
-            If RemoveString = Windows.Forms.DialogResult.OK Then
+            If RemoveString = System.Windows.Forms.DialogResult.OK Then
                 Dim cmd As OleDbCommand
                 Dim Command As String
 

@@ -232,7 +232,7 @@ Friend Class clsDgvSunMoonStarsCell
 
       ' Only a left click inside the icon's horizontal span [ImageLeft, ImageRight) counts as a
       ' content click; clicks elsewhere in the cell raise nothing extra.
-      If e.Button = Windows.Forms.MouseButtons.Left _
+      If e.Button = System.Windows.Forms.MouseButtons.Left _
       AndAlso e.X >= Column.ImageLeft _
       AndAlso e.X < Column.ImageRight Then
         RaiseCellContentClick(New DataGridViewCellEventArgs(ColumnIndex, e.RowIndex))

@@ -133,12 +133,12 @@ Retry:
                 If mManagedCode Then
                     ' The header is added and included only when the .cpp was added with OK;
                     ' otherwise neither happens.
-                    If AddFileFromTemplate("MlString.cpp", AddInSettings.CPPMlStringTemplate_cpp, MlStringModuleAdded) = Windows.Forms.DialogResult.OK Then
+                    If AddFileFromTemplate("MlString.cpp", AddInSettings.CPPMlStringTemplate_cpp, MlStringModuleAdded) = System.Windows.Forms.DialogResult.OK Then
                         AddFileFromTemplate("MlString.h", AddInSettings.CPPMlStringTemplate_h, MlStringModuleAdded)
                         IncludeMlHeaderFile("MlString.h")
                     End If
                 Else
-                    If AddFileFromTemplate("MlString.cpp", AddInSettings.Unmanaged_MlString_cpp, MlStringModuleAdded) = Windows.Forms.DialogResult.OK Then
+                    If AddFileFromTemplate("MlString.cpp", AddInSettings.Unmanaged_MlString_cpp, MlStringModuleAdded) = System.Windows.Forms.DialogResult.OK Then
                         AddFileFromTemplate("MlString.h", AddInSettings.Unmanaged_MlString_h, MlStringModuleAdded)
                         IncludeMlHeaderFile("MlString.h")
                     End If
@@ -409,7 +409,7 @@ Retry:
     End Function
 
     Private Function GetOriginalLanguage(ByVal MultipleProjectDialogShown As Boolean, ByRef WizardWasShown As Boolean) As DialogResult
-        Dim DlgResult As DialogResult = Windows.Forms.DialogResult.OK
+        Dim DlgResult As DialogResult = System.Windows.Forms.DialogResult.OK
         ' Sources are tried in order: project info, then the project file's DefaultLanguage for
         ' Windows Store apps, then defaults or the wizard. Each later step runs only while no
         ' culture is known.

@@ -377,7 +377,7 @@ Partial Public Class ctlToolWindow
                                                                                            Source.LineNumber + 1)
                                 End Select
                                 If Regx.Match(SearchString).Success Then
-                                    Dim MBS As DialogResult = Windows.Forms.DialogResult.Yes
+                                    Dim MBS As DialogResult = System.Windows.Forms.DialogResult.Yes
                                     If Prompted Then
                                         Node.ExpandParent()
                                         tgvSource.ClearSelection()
@@ -455,7 +455,7 @@ NextComponent:
             Using ResX As New frmExportToResX
                 MBS = ResX.ExportResx(MLProject, mSelectedLanguages, ScanResourceNames, CleanUpResourceStrings)
             End Using
-            If MBS = Windows.Forms.DialogResult.OK Then
+            If MBS = System.Windows.Forms.DialogResult.OK Then
                 Log("Exporting resources (native mode) ScanResourceNames = {0}, CleanUpResourceStrings = {1}",
                     ScanResourceNames, CleanUpResourceStrings)
                 ClearCompareToResXMode()
@@ -512,7 +512,7 @@ NextComponent:
         Dim SelectedTab As Integer = Tabber.SelectedIndex
 
         Using ResX As New frmImportFromResX
-            If ResX.ImportResx(MLProject, mSelectedLanguages) = Windows.Forms.DialogResult.OK Then
+            If ResX.ImportResx(MLProject, mSelectedLanguages) = System.Windows.Forms.DialogResult.OK Then
                 Dim Added As Boolean = False
                 Dim Langs As MyCultureInfoCollection = MLProject.Languages
                 For Each Culture As MyCultureInfo In mSelectedLanguages

@@ -582,7 +582,7 @@ NextRazorFile:
             FontSize = CInt(mci.Font.Size)
 
             frmFont = New frmSelectFont
-            If frmFont.SelectFont(mci.CultureInfo.DisplayName, FontName, FontSize, SampleString, MLString.ml_string(293, "For use in Multi-Language for Visual Studio's grid")) = Windows.Forms.DialogResult.OK Then
+            If frmFont.SelectFont(mci.CultureInfo.DisplayName, FontName, FontSize, SampleString, MLString.ml_string(293, "For use in Multi-Language for Visual Studio's grid")) = System.Windows.Forms.DialogResult.OK Then
                 ' Only the columns showing this language change font, in all three grids. Other
                 ' languages keep theirs.
                 mci.Font = New System.Drawing.Font(FontName, FontSize)

@@ -23,13 +23,13 @@ Partial Public Class ctlToolWindow
         If CopyInfo.SourceSelect = enumCopySelect.ctSelectedLang AndAlso CopyInfo.SourceLang Is Nothing Then
             clsMessage.ShowMessage("Internal error in copy operation." & vbNewLine & _
                        "Copy from ""Selected Language"" was specified, but no language was selected.", _
-                       Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Exclamation, Windows.Forms.MessageBoxDefaultButton.Button1)
+                       System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
         If CopyInfo.DestSelect = enumCopySelect.ctSelectedLang AndAlso CopyInfo.DestLang Is Nothing Then
             clsMessage.ShowMessage("Internal error in copy operation." & vbNewLine & _
                        "Copy to ""Selected Language"" was specifued, but no language was selected.", _
-                       Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Exclamation, Windows.Forms.MessageBoxDefaultButton.Button1)
+                       System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
 

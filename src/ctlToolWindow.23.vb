@@ -18,7 +18,7 @@ Partial Public Class ctlToolWindow
     Private Sub tgv_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles tgvSource.MouseUp, tgvControls.MouseUp, tgvResources.MouseUp
         Try
             ' did we really click the right mouse button?
-            If e.Button <> Windows.Forms.MouseButtons.Right Then
+            If e.Button <> System.Windows.Forms.MouseButtons.Right Then
                 Exit Sub
             End If
             If modGlobal.ActiveProjects.Count < 1 Then
@@ -78,13 +78,13 @@ Partial Public Class ctlToolWindow
             End If
 
             ' Is this a column for a language (not the comment column)?
-            If e.Button = Windows.Forms.MouseButtons.Right AndAlso
+            If e.Button = System.Windows.Forms.MouseButtons.Right AndAlso
                hit.ColumnIndex >= 4 AndAlso
                hit.ColumnIndex <> gCommentCol Then
                 bLanguageColumn = True
             ElseIf MouseClickNode IsNot Nothing AndAlso modGlobal.IsTranslatable(MouseClickNode.NodeType) Then
                 ' A right-click on the first column shows the sun/moon menu
-                If e.Button = Windows.Forms.MouseButtons.Right AndAlso
+                If e.Button = System.Windows.Forms.MouseButtons.Right AndAlso
                    hit.ColumnIndex = 0 Then
                     bOnSunMoon = True
                 ElseIf hit.ColumnIndex = 1 Then
@@ -551,7 +551,7 @@ Partial Public Class ctlToolWindow
                 Next
 
                 'synch the other grids' display index with this grid
-                Dim iColumn As Windows.Forms.DataGridViewColumn
+                Dim iColumn As System.Windows.Forms.DataGridViewColumn
                 ' Columns are matched by Index, so all grids must have the same column layout.
                 For Each iColumn In oGrid.Columns
                     If oGrid Is tgvSource Then

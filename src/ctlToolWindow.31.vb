@@ -317,7 +317,7 @@ Partial Public Class ctlToolWindow
         Try
             Using lExcelImport As New frmExcelCommonImport
                 Dim lReturn As DialogResult = lExcelImport.ShowExcelImport(MenuCommandProject, IsLicensed, lNewLanguageAdded)
-                If lReturn = Windows.Forms.DialogResult.OK Then
+                If lReturn = System.Windows.Forms.DialogResult.OK Then
                     ' Language columns are rebuilt first, so that storing below includes the
                     ' language the import added.
                     If lNewLanguageAdded Then
@@ -367,7 +367,7 @@ Partial Public Class ctlToolWindow
             End Using
             ' The dialog is disposed before the result is acted on. Only its return value and the
             ' new-language flag are used.
-            If lReturn = Windows.Forms.DialogResult.OK Then
+            If lReturn = System.Windows.Forms.DialogResult.OK Then
                 If lNewLanguageAdded Then
                     ReinitAfterAddingLanguage(MenuCommandProject, True)
                 End If
@@ -410,7 +410,7 @@ Partial Public Class ctlToolWindow
             Using lProjectProperties As New frmProjectProperties
                 lReturn = lProjectProperties.ShowProperties(lProject)
             End Using
-            If lReturn = Windows.Forms.DialogResult.OK Then
+            If lReturn = System.Windows.Forms.DialogResult.OK Then
                 If lProject.GenerateMultilangResx <> lCurrentGenerateMultilangResx Then
                     ' When the setting is turned on, the project and every language are marked
                     ' dirty, so the final store regenerates everything.
@@ -490,7 +490,7 @@ Partial Public Class ctlToolWindow
                             lAnswer = clsMessage.ShowMessage(MLString.ml_string(3656, "Do you want to replace named resources with calls to the ml_string() function?"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                         End If
                     End If
-                    If lAnswer = Windows.Forms.DialogResult.Yes Then
+                    If lAnswer = System.Windows.Forms.DialogResult.Yes Then
                         If lProject.SourceCodeSupport = enumSourceCodeSupport.NamedResources Then
                             If AnyMlStringNodes(lProject) Then
                                 ConvertToNamedResources(lProject)

@@ -139,7 +139,7 @@ Partial Public Class ctlToolWindow
                 dlgResult = frmLocalization.ShowImportLocalization(MenuCommandProject, bLanguagesAdded)
             End Using
 
-            If dlgResult = Windows.Forms.DialogResult.OK Then
+            If dlgResult = System.Windows.Forms.DialogResult.OK Then
                 Log("Reinitialising after ImportExistingLocalization()")
                 ' Reinitialising is done only when the import added languages. The source scan and
                 ' the switch to the Source tab happen after every OK.
@@ -163,7 +163,7 @@ Partial Public Class ctlToolWindow
 
         Try
             If clsMessage.ShowMessage("This is a test function, which will update the definitions of SupportedCultures and RootNamespace in the MlString module." & vbCrLf & _
-                         "These updates are performed automatically when you add or remove a language, so there should be no need to use this function.", MessageBoxButtons.OKCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.OK Then
+                         "These updates are performed automatically when you add or remove a language, so there should be no need to use this function.", MessageBoxButtons.OKCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = System.Windows.Forms.DialogResult.OK Then
                 MenuCommandProject.GenerateSupportedCulturesList()
                 ' The root namespace is generated only for WPF projects. The supported cultures
                 ' list is generated for every project.

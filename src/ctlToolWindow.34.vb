@@ -77,14 +77,14 @@ Partial Public Class ctlToolWindow
     ''' </summary>
     Private Sub ShowMergeTranslations(OriginalCulture As CultureInfo, Optional SpecificProject As clsProject = Nothing, Optional SpecificStringID As Integer = -1, Optional CaseSensitive As Boolean = False)
 
-        Dim dr As DialogResult = Windows.Forms.DialogResult.Cancel
+        Dim dr As DialogResult = System.Windows.Forms.DialogResult.Cancel
         Dim MergeItemList As IList(Of clsMergeItem) = Nothing
         Using dlgMerge As New frmMergeDuplicateStringIDs2
             dr = dlgMerge.MergeTranslations(OriginalCulture, MergeItemList, SpecificProject, SpecificStringID, CaseSensitive)
         End Using
 
         ' Nothing changes on Cancel or when no list comes back.
-        If dr = Windows.Forms.DialogResult.OK AndAlso MergeItemList IsNot Nothing Then
+        If dr = System.Windows.Forms.DialogResult.OK AndAlso MergeItemList IsNot Nothing Then
             'Normalize strings
             For Each MergeItem In MergeItemList
                 Dim OldStringID As Integer = MergeItem.Translation.ID

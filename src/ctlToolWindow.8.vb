@@ -35,7 +35,7 @@ Partial Public Class ctlToolWindow
     Private Sub cmiChangeLanguageIdentification_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmiChangeLanguageIdentification.Click
         Try
             Dim NewMci As MyCultureInfo = Nothing
-            Dim dr As Windows.Forms.DialogResult
+            Dim dr As System.Windows.Forms.DialogResult
             Dim OldLanguage As System.Globalization.CultureInfo
 
             ' The old tag is kept so the columns and resource files still tagged with it can be

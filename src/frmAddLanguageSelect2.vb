@@ -1595,9 +1595,9 @@ Friend Class frmAddLanguageSelect2
                   & MLString.ml_string(234, "Do you want to use this file?") _
                   , MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
-        If Result = Windows.Forms.DialogResult.Yes Then
+        If Result = System.Windows.Forms.DialogResult.Yes Then
           Pit = Pits.AddFromFile(ExistName)
-        ElseIf Result = Windows.Forms.DialogResult.No Then
+        ElseIf Result = System.Windows.Forms.DialogResult.No Then
           ' The old file is removed first so that the copy made from the template takes its place.
           File.Delete(ExistName)
           Pit = Pits.AddFromTemplate(TemplName, BaseName)

@@ -158,7 +158,7 @@ Friend Class frmGlobalAlternatives
                         Next
                         gdb.GeneralTexts_Update()
                     End If
-                    Response = Windows.Forms.DialogResult.OK
+                    Response = System.Windows.Forms.DialogResult.OK
 
                     CurrentNode.Parent.Nodes.Remove(CurrentNode)
                 End If
@@ -232,7 +232,7 @@ Friend Class frmGlobalAlternatives
                         If GText.TextID = CurrentNode.TextId Then GText.PreferredTranslation = True Else GText.PreferredTranslation = False
                     Next
                     gdb.GeneralTexts_Update()
-                    Response = Windows.Forms.DialogResult.OK
+                    Response = System.Windows.Forms.DialogResult.OK
                 End If
             End If
 
@@ -258,7 +258,7 @@ Friend Class frmGlobalAlternatives
                         ' The grid runs in virtual mode and reads text through CellValueNeeded, so
                         ' DisplayText must be updated or the old text comes back.
                         Node.DisplayText = e.FormattedValue
-                        Response = Windows.Forms.DialogResult.OK
+                        Response = System.Windows.Forms.DialogResult.OK
                     End If
                 End If
 

@@ -357,9 +357,9 @@ Partial Friend Class frmGlobalExcel
                     If optImport.Checked Then
                         ' An import may only pick an existing sheet. An export may type a new
                         ' name.
-                        cboWorksheet.DropDownStyle = Windows.Forms.ComboBoxStyle.DropDownList
+                        cboWorksheet.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
                     Else
-                        cboWorksheet.DropDownStyle = Windows.Forms.ComboBoxStyle.DropDown
+                        cboWorksheet.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDown
                     End If
                     cboWorksheet.Items.Clear()
 

@@ -5,9 +5,9 @@ Friend Class frmGoogleTranslateApiKey
     ''' were. Checking "Don't show again" clears ShowGoogleTranslatorInfo.
     ''' </summary>
     Public Function ShowGoogleApiInfo() As DialogResult
-        Response = Windows.Forms.DialogResult.Cancel
+        Response = System.Windows.Forms.DialogResult.Cancel
         Response = Me.ShowDialog(controlToolWindow)
-        If Response = Windows.Forms.DialogResult.OK Then
+        If Response = System.Windows.Forms.DialogResult.OK Then
             GeneralSettings.GoogleApiKey = Me.txtGoogleApiKey.Text
             GeneralSettings.ShowGoogleTranslatorInfo = Not Me.cbDontShowAgain.Checked
             GeneralSettings.SaveSettingsToStorage()

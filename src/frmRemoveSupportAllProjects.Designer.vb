@@ -133,9 +133,9 @@ Partial Class frmRemoveSupportAllProjects
 
     Friend WithEvents btOK As System.Windows.Forms.Button
     Friend WithEvents btCancel As System.Windows.Forms.Button
-    Friend WithEvents dgvActions As Windows.Forms.DataGridView
-    Friend WithEvents ActionName As Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents dgvActions As System.Windows.Forms.DataGridView
+    Friend WithEvents ActionName As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Selected As clsDgvCheckboxColumn
-    Friend WithEvents DataGridViewTextBoxColumn1 As Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents ClsDgvCheckboxColumn1 As clsDgvCheckboxColumn
 End Class

@@ -94,7 +94,7 @@ Friend Class frmTranslationMemory
 
         Response = ShowDialog(controlToolWindow)
 
-        If (Response = Windows.Forms.DialogResult.OK) Then
+        If (Response = System.Windows.Forms.DialogResult.OK) Then
             ' If the box was never touched, the text given to ShowTranslation is returned, with
             ' its original line endings rather than the CRLF form in the box.
             If (mTranslationEdited) Then

@@ -101,9 +101,9 @@ Friend Class frmUnusedStringIDs
         ' The result reports whether anything was deleted, not which button closed the dialog: OK
         ' only when at least one ID was removed.
         If mRemoved.Count = 0 Then
-            ShowUnusedIDs = Windows.Forms.DialogResult.Cancel
+            ShowUnusedIDs = System.Windows.Forms.DialogResult.Cancel
         Else
-            ShowUnusedIDs = Windows.Forms.DialogResult.OK
+            ShowUnusedIDs = System.Windows.Forms.DialogResult.OK
         End If
 
     End Function

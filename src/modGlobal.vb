@@ -217,7 +217,7 @@ Module modGlobal
         Return (CInt(NodeType) And CInt(enumNodeType.ntMaskBasicType)) = (CInt(CompareType) And CInt(enumNodeType.ntMaskBasicType))
     End Function
     'Return self reference via the InheritedFlatNode through the Node property of the row
-    Friend Function GetVirtualNode(dgv As Windows.Forms.DataGridView, RowIndex As Integer) As TreeGridNode
+    Friend Function GetVirtualNode(dgv As System.Windows.Forms.DataGridView, RowIndex As Integer) As TreeGridNode
         Dim tgv As TreeGridView = TryCast(dgv, TreeGridView)
         GetVirtualNode = Nothing
         If tgv IsNot Nothing Then

@@ -9,7 +9,7 @@ End Class
 ''' </summary>
 Public Class vmMissingUnmanagedResources
     Private _MissingResources As New List(Of ResourceAndLanguage)
-    Private _Result As System.Windows.Forms.DialogResult = Windows.Forms.DialogResult.Cancel
+    Private _Result As System.Windows.Forms.DialogResult = System.Windows.Forms.DialogResult.Cancel
 
     ''' <summary>
     ''' The same list instance is returned, so callers fill it before the dialog is shown.
@@ -19,7 +19,7 @@ Public Class vmMissingUnmanagedResources
             Return _MissingResources
         End Get
     End Property
-    Public ReadOnly Property Result() As Windows.Forms.DialogResult
+    Public ReadOnly Property Result() As System.Windows.Forms.DialogResult
         Get
             Return _Result
         End Get
@@ -45,7 +45,7 @@ Public Class vmMissingUnmanagedResources
     ''' </summary>
     Private Sub Execute_OKCommand(ByVal obj As Object)
         Try
-            _Result = Windows.Forms.DialogResult.OK
+            _Result = System.Windows.Forms.DialogResult.OK
             TryCast(obj, Window).Close()
         Catch ex As Exception
             Using ex2 As New frmError
@@ -56,7 +56,7 @@ Public Class vmMissingUnmanagedResources
 
     Private Sub Execute_CancelCommand(ByVal obj As Object)
         Try
-            _Result = Windows.Forms.DialogResult.Cancel
+            _Result = System.Windows.Forms.DialogResult.Cancel
             TryCast(obj, Window).Close()
         Catch ex As Exception
             Using ex2 As New frmError

@@ -11,7 +11,7 @@ Partial Public Class ctlToolWindow
     ''' Inserts meta resource keys for every enabled node in each ASP file of the active web
     ''' projects.
     ''' </summary>
-    Private Sub tsbUpgradeASP_1p1_Click(sender As Object, e As EventArgs)
+    Private Sub tsbUpgradeASP_1p1_Click(sender As Object, e As EventArgs) Handles tsmiUpgradeASP_1p1.Click
 
         EnableUserInterface(False, True)
         Me.ShowProgressBar()
@@ -77,14 +77,14 @@ Partial Public Class ctlToolWindow
     ''' </summary>
     Private Sub ShowMergeTranslations(OriginalCulture As CultureInfo, Optional SpecificProject As clsProject = Nothing, Optional SpecificStringID As Integer = -1, Optional CaseSensitive As Boolean = False)
 
-        Dim dr As DialogResult = Windows.Forms.DialogResult.Cancel
+        Dim dr As DialogResult = System.Windows.Forms.DialogResult.Cancel
         Dim MergeItemList As IList(Of clsMergeItem) = Nothing
         Using dlgMerge As New frmMergeDuplicateStringIDs2
             dr = dlgMerge.MergeTranslations(OriginalCulture, MergeItemList, SpecificProject, SpecificStringID, CaseSensitive)
         End Using
 
         ' Nothing changes on Cancel or when no list comes back.
-        If dr = Windows.Forms.DialogResult.OK AndAlso MergeItemList IsNot Nothing Then
+        If dr = System.Windows.Forms.DialogResult.OK AndAlso MergeItemList IsNot Nothing Then
             'Normalize strings
             For Each MergeItem In MergeItemList
                 Dim OldStringID As Integer = MergeItem.Translation.ID
@@ -442,7 +442,7 @@ Partial Public Class ctlToolWindow
 
                     ' Need Resource name for next call.
                     Select Case MLProject.ProgrammingLanguage
-                        Case enumProgrammingLanguage.clVBNET
+                        Case enumProgrammingLanguage.clVisualBasic
                             ' VB calls the localizer with parentheses, while C# uses the indexer.
                             ReplacementCode = $"{cf.RazorLocalizer}(""{NewResourceName}"")"
                         Case enumProgrammingLanguage.clCSharp

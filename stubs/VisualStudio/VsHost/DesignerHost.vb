@@ -6,7 +6,7 @@
 ' and Language properties; setting Language shows the form in that language (values of
 ' Form.<lang>.resx). Property values changed through the designer are written back on save: into
 ' the assignment in InitializeComponent (or a new one), or, for a localizable form or another
-' language, into the .resx. Only string, number, boolean and enum values are written back.
+' language, into the .resx. Only text (String) properties are written back.
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports System.Globalization
@@ -126,7 +126,7 @@ Public Class DesignerHostStandIn
         RaiseEvent ComponentChanged(Me, New ComponentChangedEventArgs(mRoot, TypeDescriptor.GetProperties(mRoot)("Language"), Old, value))
     End Sub
 
-    ''' <summary>The simple property values of every component ("Name.Property" / "$this.Property").</summary>
+    ''' <summary>The text property values of every component ("Name.Property" / "$this.Property"), which the package changes.</summary>
     Private Function TakeSnapshot() As Dictionary(Of String, Object)
         Dim D As New Dictionary(Of String, Object)
         For Each C As IComponent In mContainer.Components
@@ -144,7 +144,7 @@ Public Class DesignerHostStandIn
     End Function
 
     Private Shared Function IsSimple(t As Type) As Boolean
-        Return t Is GetType(String) OrElse t Is GetType(Boolean) OrElse t Is GetType(Integer) OrElse t.IsEnum
+        Return t Is GetType(String)
     End Function
 
     ''' <summary>True when a component's value differs from what the files hold.</summary>

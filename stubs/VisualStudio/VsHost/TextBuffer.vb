@@ -18,6 +18,7 @@ Public Class TextBuffer
     Private mEncoding As Encoding = New UTF8Encoding(True)
     Private mStamp As DateTime
     Private mLineStarts As List(Of Integer)
+    Private mTextCache As String
     Private ReadOnly mPoints As New List(Of WeakReference)
     Private mDocument As DocumentStandIn
 
@@ -108,13 +109,15 @@ Public Class TextBuffer
 
     Private Sub Changed()
         mLineStarts = Nothing
+        mTextCache = Nothing
         Version += 1
     End Sub
 
     ''' <summary>The text with line breaks as single vbLf characters.</summary>
     Public ReadOnly Property Text As String
         Get
-            Return mText.ToString()
+            If mTextCache Is Nothing Then mTextCache = mText.ToString()
+            Return mTextCache
         End Get
     End Property
 

@@ -6,6 +6,7 @@
 ' declarations of a class (CodeClass2.Parts) across the project's files. Nothing is added or
 ' removed through the code model (the package edits the text through edit points).
 Imports System.Runtime.InteropServices
+Imports System.Xml.Linq
 
 Public Module CodeElementFactory
 
@@ -131,7 +132,7 @@ Public MustInherit Class CodeElementBase
     Protected Function BaseElements() As EnvDTE.CodeElements
         Dim L As New List(Of CodeNode)
         For Each P As CodeNode In AllParts()
-            Dim E As CodeElementBase = CType(CodeElementFactory.Make(P), Object)
+            Dim E As CodeElementBase = CType(CObj(CodeElementFactory.Make(P)), CodeElementBase)
             For Each B As CodeNode In E.ResolvedBases()
                 If Not L.Exists(Function(x) x.FullName = B.FullName) Then L.Add(B)
             Next
@@ -1303,7 +1304,7 @@ Public Class CodeParameterStandIn
     End Function
     Public ReadOnly Property Parent As EnvDTE.CodeElement Implements EnvDTE80.CodeParameter2.Parent, EnvDTE.CodeParameter.Parent
         Get
-            Return Node.ParentElement
+            Return CType(Node.ParentElement, EnvDTE.CodeElement)
         End Get
     End Property
     Public Property Type As EnvDTE.CodeTypeRef Implements EnvDTE80.CodeParameter2.Type, EnvDTE.CodeParameter.Type

@@ -10,6 +10,7 @@
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports System.Globalization
+Imports System.Xml.Linq
 
 Public Class DesignerHostStandIn
     Implements IDesignerHost, ISelectionService, IComponentChangeService, IResourceService, IDisposable

@@ -28,7 +28,6 @@ Public Class DocumentsStandIn
     ''' </summary>
     Public Function OpenFile(path As String, pit As EnvDTE.ProjectItem, viewKind As String) As DocumentWindowStandIn
         Dim Buffer As TextBuffer = TextBuffer.ForFile(path)
-        If pit Is Nothing Then pit = FindProjectItem(Buffer.FullName)
         If pit IsNot Nothing Then Buffer.ProjectItem = pit
         Dim Doc As DocumentStandIn = Buffer.Document
         Dim WantDesigner As Boolean = String.Equals(viewKind, EnvDTE.Constants.vsViewKindDesigner, StringComparison.OrdinalIgnoreCase)
@@ -72,35 +71,9 @@ Public Class DocumentsStandIn
         End If
     End Sub
 
-    ''' <summary>
-    ''' The document commands of DTE.ExecuteCommand: File.OpenFile "path", View.ViewDesigner (of the
-    ''' active document) and File.SaveAll. False for any other command.
-    ''' </summary>
-    Public Function ExecuteCommand(command As String, args As String) As Boolean
-        Dim Cmd As String = command.Trim()
-        Dim Rest As String = ""
-        Dim Sp As Integer = Cmd.IndexOf(" "c)
-        If Sp > 0 Then Rest = Cmd.Substring(Sp + 1).Trim() : Cmd = Cmd.Substring(0, Sp)
-        If Rest.Length = 0 AndAlso args IsNot Nothing Then Rest = args.Trim()
-        Select Case Cmd.ToLowerInvariant()
-            Case "file.openfile"
-                OpenFile(Rest.Trim(""""c), Nothing, EnvDTE.Constants.vsViewKindPrimary)
-            Case "view.viewdesigner"
-                If ActiveDocument IsNot Nothing Then OpenFile(ActiveDocument.FullName, ActiveDocument.ProjectItem, EnvDTE.Constants.vsViewKindDesigner)
-            Case "file.saveall"
-                SaveAll()
-            Case Else
-                Return False
-        End Select
-        Return True
-    End Function
-
-    Private Shared Function FindProjectItem(path As String) As EnvDTE.ProjectItem
-        Try
-            Return TextBuffer.HostDte.Solution.FindProjectItem(path)
-        Catch ex As Exception
-            Return Nothing
-        End Try
+    ''' <summary>The windows of the open documents (for DTE.Windows).</summary>
+    Public Function Windows() As List(Of EnvDTE.Window)
+        Return Open.SelectMany(Function(d) d.WindowList).Cast(Of EnvDTE.Window)().ToList()
     End Function
 
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements EnvDTE.Documents.GetEnumerator, System.Collections.IEnumerable.GetEnumerator

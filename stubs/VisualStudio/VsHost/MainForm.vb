@@ -1,0 +1,89 @@
+' Part of the Visual Studio stand-in (VsHost): the main window: a Tools menu (the package's command and
+' its options pages), the area where a tool window's pane is shown, and the output pane.
+Imports System.Windows.Forms
+Imports Microsoft.VisualStudio.Shell
+
+Public Class MainForm
+
+    Private WithEvents mSession As HostSession
+    Private WithEvents mOutput As OutputWindowStandIn
+
+    Public Sub New(session As HostSession)
+        InitializeComponent()
+        mSession = session
+        mOutput = session.Dte.OutputWindow
+        Text = "VsHost - " & IO.Path.GetFileName(session.Dte.Solution.FullName)
+    End Sub
+
+    Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        WriteOutput("Solution " & mSession.Dte.Solution.FullName & ": " & mSession.Dte.SolutionStandIn.AllProjects.Count & " project(s)." & vbCrLf)
+        Dim problem As String
+        Try
+            problem = mSession.LoadPackage()
+        Catch ex As Exception
+            problem = "The package failed to start: " & ex.ToString()
+        End Try
+        If problem IsNot Nothing Then
+            WriteOutput(problem & vbCrLf)
+            Console.Error.WriteLine("VsHost: " & problem)
+        Else
+            WriteOutput("Package " & HostSession.PackageTypeName & " loaded; " & mSession.PackageCommands().Count & " command(s)." & vbCrLf)
+        End If
+        mnuToolsMultiLanguage.Enabled = mSession.PackageCommands().Count > 0
+        mnuToolsOptions.Enabled = mSession.OptionPages().Count > 0
+    End Sub
+
+    Private Sub WriteOutput(text As String)
+        txtOutput.AppendText(text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf))
+    End Sub
+
+    Private Sub mOutput_TextWritten(paneName As String, text As String) Handles mOutput.TextWritten
+        WriteOutput(text)
+    End Sub
+
+    ''' <summary>Tools > Multi-Language: the first command the package registered (the menu item's).</summary>
+    Private Sub mnuToolsMultiLanguage_Click(sender As Object, e As EventArgs) Handles mnuToolsMultiLanguage.Click
+        Try
+            mSession.PackageCommands()(0).Invoke()
+        Catch ex As Exception
+            WriteOutput("The command failed: " & ex.ToString() & vbCrLf)
+            Console.Error.WriteLine("VsHost: " & ex.ToString())
+        End Try
+    End Sub
+
+    Private Sub mnuToolsOptions_Click(sender As Object, e As EventArgs) Handles mnuToolsOptions.Click
+        ShowOptions(Nothing)
+    End Sub
+
+    Private Sub mSession_OptionPageRequested(pageType As Type) Handles mSession.OptionPageRequested
+        ShowOptions(pageType)
+    End Sub
+
+    Private Sub ShowOptions(pageType As Type)
+        Using frm As New OptionsForm(mSession, pageType)
+            frm.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>Puts the tool window's pane into the main window.</summary>
+    Private Sub mSession_ToolWindowShown(pane As ToolWindowPane) Handles mSession.ToolWindowShown
+        Dim control = TryCast(pane.Window, Control)
+        If control Is Nothing Then
+            WriteOutput("The tool window " & pane.Caption & " has no window." & vbCrLf)
+            Return
+        End If
+        lblToolWindow.Text = pane.Caption
+        If Not pnlToolWindow.Controls.Contains(control) Then
+            pnlToolWindow.Controls.Clear()
+            control.Dock = DockStyle.Fill
+            pnlToolWindow.Controls.Add(control)
+        End If
+        control.Show()
+        control.BringToFront()
+    End Sub
+
+    Private Sub mnuFileExit_Click(sender As Object, e As EventArgs) Handles mnuFileExit.Click
+        Close()
+    End Sub
+
+End Class

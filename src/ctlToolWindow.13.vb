@@ -23,17 +23,17 @@ Partial Public Class ctlToolWindow
         If CopyInfo.SourceSelect = enumCopySelect.ctSelectedLang AndAlso CopyInfo.SourceLang Is Nothing Then
             clsMessage.ShowMessage("Internal error in copy operation." & vbNewLine & _
                        "Copy from ""Selected Language"" was specified, but no language was selected.", _
-                       Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Exclamation, Windows.Forms.MessageBoxDefaultButton.Button1)
+                       System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
         If CopyInfo.DestSelect = enumCopySelect.ctSelectedLang AndAlso CopyInfo.DestLang Is Nothing Then
             clsMessage.ShowMessage("Internal error in copy operation." & vbNewLine & _
                        "Copy to ""Selected Language"" was specifued, but no language was selected.", _
-                       Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Exclamation, Windows.Forms.MessageBoxDefaultButton.Button1)
+                       System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
 
-        If CopyInfo.Scope1 = enumCopyScope.csOnlyCurrentString Then
+        If CopyInfo.Scope1 = enumCopyScope.csSingleText Then
             ' A single node has been selected:
 
             ' First get the original from the source
@@ -147,7 +147,7 @@ Partial Public Class ctlToolWindow
                             IncrementProgressBar()
                         Next
                     Case enumCopySelect.ctCurrentText
-                        If CopyInfo.Scope2 = enumSearchMode.smWindowsControls OrElse _
+                        If CopyInfo.Scope2 = enumSearchMode.smControls OrElse _
                             CopyInfo.Scope2 = enumSearchMode.smAll Then
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
@@ -225,7 +225,7 @@ Partial Public Class ctlToolWindow
                         End If
 
                     Case enumCopySelect.ctCopyToPreview
-                        If CopyInfo.Scope2 = enumSearchMode.smWindowsControls OrElse _
+                        If CopyInfo.Scope2 = enumSearchMode.smControls OrElse _
                             CopyInfo.Scope2 = enumSearchMode.smAll Then
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
@@ -357,7 +357,7 @@ Partial Public Class ctlToolWindow
         If AddInSettings.UseMicrosoftTranslator Then
             ' A test is started only from a blank or not-selected status. Any other status keeps
             ' the current result.
-            If MTStatus = enumMtStatus.mtBlank OrElse MTStatus = enumMtStatus.mtOptionNotSelected Then
+            If MTStatus = enumMtStatus.mtCheckRequired OrElse MTStatus = enumMtStatus.mtOptionNotSelected Then
                 bwTestMicrosoftTranslator.RunWorkerAsync()
             End If
         Else
@@ -367,7 +367,7 @@ Partial Public Class ctlToolWindow
         End If
 
         If AddInSettings.UseGoogleTranslator Then
-            If GTStatus = enumMtStatus.mtBlank OrElse GTStatus = enumMtStatus.mtOptionNotSelected Then
+            If GTStatus = enumMtStatus.mtCheckRequired OrElse GTStatus = enumMtStatus.mtOptionNotSelected Then
                 bwTestGoogleTranslator.RunWorkerAsync()
             End If
         Else

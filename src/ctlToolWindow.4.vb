@@ -116,7 +116,7 @@ Partial Public Class ctlToolWindow
                 DoubleScan(MLProject, RescanSource, RescanControls, False, CreatedGlobalInfoTable)
 
                 If Not AddMlStringBasModule AndAlso MLProject.UsesJavaScript Then
-                    If Not MLProject.SupportSourceCode OrElse MLProject.SourceCodeSupport <> enumSourceCodeSupport.DllClass Then ' This is what the running project would need
+                    If Not MLProject.SupportSourceCode OrElse MLProject.SourceCodeSupport <> enumSourceCodeSupport.MLString Then ' This is what the running project would need
                         Dim Changed As Boolean = False
                         MLProject.AddMlStringModule(Changed)
                         If Changed Then
@@ -453,8 +453,8 @@ Partial Public Class ctlToolWindow
 		End If
 
 		If MLProject.WindowsForms AndAlso MLProject.NativeSupport AndAlso AddInSettings.RefreshLocalization Then
-			If (New wndQueryRefreshLocalizable).QueryRefreshLocalizable Then
-				Call (New wndRefreshLocalizable).ShowWithProject(MLProject)
+			If modWpfWindows.QueryRefreshLocalizable() Then
+				modWpfWindows.ShowRefreshLocalizable(MLProject)
 			End If
 		End If
 
@@ -504,8 +504,8 @@ Partial Public Class ctlToolWindow
         CheckForModifiedTexts(MLProject)
 
         If MLProject.WindowsForms AndAlso MLProject.NativeSupport AndAlso AddInSettings.RefreshLocalization Then
-            If (New wndQueryRefreshLocalizable).QueryRefreshLocalizable Then
-                Call (New wndRefreshLocalizable).ShowWithProject(MLProject)
+            If modWpfWindows.QueryRefreshLocalizable() Then
+                modWpfWindows.ShowRefreshLocalizable(MLProject)
             End If
         End If
 

@@ -136,7 +136,7 @@ Friend Class frmCopy
             .DestLang = DestLang
 
             If rbThisText.Checked Then
-                .Scope1 = enumCopyScope.csOnlyCurrentString
+                .Scope1 = enumCopyScope.csSingleText
             ElseIf rbComponent.Checked Then
                 .Scope1 = enumCopyScope.csComponent
             ElseIf rbProject.Checked Then
@@ -146,7 +146,7 @@ Friend Class frmCopy
             End If
 
             If rbControls.Checked Then
-                .Scope2 = enumSearchMode.smWindowsControls
+                .Scope2 = enumSearchMode.smControls
             ElseIf rbSourceCode.Checked Then
                 .Scope2 = enumSearchMode.smSourceCode
             ElseIf rbResources.Checked Then

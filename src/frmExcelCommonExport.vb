@@ -233,12 +233,12 @@ Friend Class frmExcelCommonExport
 
     Private Sub ExcelFormat_ProgressInit(ByVal Value As Integer, ByVal Max As Integer) Handles ExcelFormat.ProgressInit
         pbProgress.Minimum = 0
-        pbProgress.Maximum = Math.Max(Max, 1)
-        pbProgress.Value = Math.Max(0, Math.Min(Value, pbProgress.Maximum))
+        pbProgress.Maximum = System.Math.Max(Max, 1)
+        pbProgress.Value = System.Math.Max(0, System.Math.Min(Value, pbProgress.Maximum))
     End Sub
 
     Private Sub ExcelFormat_ProgressValue(ByVal Value As Integer) Handles ExcelFormat.ProgressValue
-        pbProgress.Value = Math.Max(0, Math.Min(Value, pbProgress.Maximum))
+        pbProgress.Value = System.Math.Max(0, System.Math.Min(Value, pbProgress.Maximum))
     End Sub
 
     Private Sub btHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btHelp.Click

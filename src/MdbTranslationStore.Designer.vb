@@ -219,7 +219,7 @@ Partial Public Class MdbTranslationStore
         Log("Attribute {0} = {1}", Name, GetBooleanAttribute)
     End Function
 
-    Private Function GetIntegerAttrbute(Name As String, Optional DefaultValue As Integer = 0) As Integer Implements IProjectInfo.GetIntegerAttribute
+    Private Function GetIntegerAttribute(Name As String, Optional DefaultValue As Integer = 0) As Integer Implements IProjectInfo.GetIntegerAttribute
         Dim arow As GeneralAttributesRow = GeneralAttributes.FindByName(Name)
         If arow Is Nothing Then
             Log("Attribute {0} not present.", Name)
@@ -229,8 +229,8 @@ Partial Public Class MdbTranslationStore
             Log("Attribute {0} is NULL.", Name)
             Return 0
         End If
-        GetIntegerAttrbute = arow.NumValue
-        Log("Attribute {0} = {1}", Name, GetIntegerAttrbute)
+        GetIntegerAttribute = arow.NumValue
+        Log("Attribute {0} = {1}", Name, GetIntegerAttribute)
     End Function
 
     Private Function GetStringAttribute(Name As String, Optional DefaultValue As String = "") As String Implements IProjectInfo.GetStringAttribute

@@ -115,10 +115,10 @@ Partial Public Class ctlToolWindow
                         Parser.Parse(cb, Node.MLProject, Nothing, False, Nothing, Nothing)
 
                         ' When hiding, only one of the two blocks below runs: the comment block
-                        ' for the Comment setting, the double-bracket block for
+                        ' for the HideLineWithComment setting, the double-bracket block for
                         ' HideWithDoubleBrackets. When showing, both run, so either kind of hiding
                         ' is undone.
-                        If Not NewHiddenState OrElse (AddInSettings.HideInSourceCode = enumHideInSourceCode.Comment) Then
+                        If Not NewHiddenState OrElse (AddInSettings.HideInSourceCode = enumHideInSourceCode.HideLineWithComment) Then
 
                             'the next step replaces the current code with ML_WEB_ORIGINAL or REM ML_ORIGINAL or similar;
                             'in that case there's no need to also put double brackets in there.
@@ -176,7 +176,7 @@ Partial Public Class ctlToolWindow
                             tsbHideHidden.Image = ProjectResources.sunset
                         End If
 
-                    Case enumNodeType.ntAspScriptPropertyDisabled, enumNodeType.ntAspScriptPropertyHiddenDisabled
+                    Case enumNodeType.ntAspScriptEqualsDisabled, enumNodeType.ntAspScriptHashDisabled
                         'put in or remove a marker, <%--MLHIDE--%>, just before the string itself...
                         Dim StartEditPoint As EditPoint = ViewWrapper.StartEditPoint
                         Dim EndEditPoint As EditPoint = ViewWrapper.StartEditPoint
@@ -733,7 +733,7 @@ Partial Public Class ctlToolWindow
         End Select
     End Sub
 
-    Private Sub F3Ev_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean)
+    Private Sub F3Ev_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean) Handles F3Ev.BeforeExecute
         If lblTip.Visible AndAlso LangEdit IsNot Nothing Then
             'if we get here it means F3 was hit while editing a cell...so, simulate a FIND NEXT
             Dim windowKind = oDte.ActiveWindow.ObjectKind
@@ -749,7 +749,7 @@ Partial Public Class ctlToolWindow
         End If
     End Sub
 
-    Private Sub EscapeEv_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean)
+    Private Sub EscapeEv_BeforeExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object, ByRef CancelDefault As Boolean) Handles EscapeEv.BeforeExecute
         If lblTip.Visible AndAlso LangEdit IsNot Nothing Then
             Dim tgv As TreeGridViewVirtual.TreeGridView = LangEdit.EditingControlDataGridView
             'if we get here it means Escape was hit while editing a cell
@@ -763,7 +763,7 @@ Partial Public Class ctlToolWindow
     End Sub
 
     'Standard VS events
-    Private Sub OptionsEv_AfterExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object)
+    Private Sub OptionsEv_AfterExecute(ByVal Guid As String, ByVal ID As Integer, ByVal CustomIn As Object, ByVal CustomOut As Object) Handles OptionsEv.AfterExecute
         ' re-read the text editor colours if the tool window uses them
         If AddInSettings.ColourConfig = clsAddInSettings.enumColourConfig.UseTextEditorColours Then
             ' Colours are re-read before they are reapplied, so the grid follows changes made in

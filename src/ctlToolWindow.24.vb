@@ -61,7 +61,7 @@ Partial Public Class ctlToolWindow
                     If (pr.SuppportModeInClass.ContainsKey(SourceNode.ClassName)) Then
                         SupportMode = pr.SuppportModeInClass.Item(SourceNode.ClassName)
                     Else
-                        SupportMode = New wndUseStringLocalizerInClass().QuerySupportMode(SourceNode.ClassName)
+                        SupportMode = modWpfWindows.QuerySupportMode(SourceNode.ClassName)
                         pr.SuppportModeInClass.Add(SourceNode.ClassName, SupportMode)
                     End If
                 End If
@@ -640,7 +640,7 @@ Partial Public Class ctlToolWindow
         ' present, the string mark first and then the line.
         If NewHiddenState Then
             'Hide
-            If HideMode = enumHideInSourceCode.HideLine Then
+            If HideMode = enumHideInSourceCode.HideLineWithComment Then
                 'Hide node
                 ShowOrHideSourceLineCore(True, Node, ViewWrapper, cf)
             Else

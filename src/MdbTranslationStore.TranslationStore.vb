@@ -11,17 +11,6 @@ Imports System.Globalization
 ''' </summary>
 Partial Public Class MdbTranslationStore
 
-    ''' <summary>
-    ''' The engine behind the store. Adapters and ModeMdb are the names the other parts use for the
-    ''' Access database, which is read and written through the table adapters.
-    ''' </summary>
-    Friend Enum enumStorageMode
-        XML
-        AccessDatabase
-        Adapters = AccessDatabase
-        ModeMdb = AccessDatabase
-    End Enum
-
 #Region "Rows seen through the store interfaces"
 
     Partial Public Class LanguagesRow

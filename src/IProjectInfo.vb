@@ -64,6 +64,9 @@ Interface IProjectInfo
     ''' One method both sets and clears the flag, chosen by the Ignore argument.
     ''' </summary>
     Sub IgnoreModule(ByVal ModuleName As String, ByVal Ignore As Boolean)
+    Function IgnoredModules() As ICollection(Of String)
+
+    ReadOnly Property IsReadOnly() As Boolean
 
     Sub SaveProperty(ByVal pirogue As IControlProperty)
 

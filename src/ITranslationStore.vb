@@ -38,6 +38,15 @@ Interface ITranslationStore
 
 #End Region
 
+#Region " IsReadOnly "
+
+    ''' <summary>
+    ''' True when the store's file cannot be written; nothing is then stored.
+    ''' </summary>
+    ReadOnly Property IsReadOnly() As Boolean
+
+#End Region
+
 #Region " MaxStringID "
 
     ''' <summary>

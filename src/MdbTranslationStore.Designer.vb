@@ -349,7 +349,7 @@ Partial Public Class MdbTranslationStore
 #Enable Warning BC42105,BC42106
 
     'The dataset may contain the IgnoredModules table. Make accessing it more convenient
-    Public Function IgnoredModuleNames() As ICollection(Of String)
+    Public Function IgnoredModuleNames() As ICollection(Of String) Implements IProjectInfo.IgnoredModules
         Dim mrow As IgnoredModulesRow
         Dim NameSet As New [Set](Of String)
         For Each mrow In Me.IgnoredModules.Rows

@@ -212,6 +212,12 @@ Partial Public Class MdbTranslationStore
         End Set
     End Property
 
+    Private ReadOnly Property IsReadOnly As Boolean Implements ITranslationStore.IsReadOnly, IProjectInfo.IsReadOnly
+        Get
+            Return mPdbReadOnly
+        End Get
+    End Property
+
     Private ReadOnly Property TS_MaxStringID As Integer Implements ITranslationStore.MaxStringID
         Get
             Dim MaxID As Integer = 0

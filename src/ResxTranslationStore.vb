@@ -232,7 +232,7 @@ Friend Class ResxTranslationStore
         Return Nothing
     End Function
 
-    Public ReadOnly Property IsReadOnly As Boolean
+    Public ReadOnly Property IsReadOnly As Boolean Implements ITranslationStore.IsReadOnly
         Get
             Return mIsReadOnly
         End Get

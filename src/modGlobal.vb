@@ -171,12 +171,10 @@ Module modGlobal
         Return (NodeType And enumNodeType.ntMaskAspScript) <> 0
     End Function
     Friend Function IsControlsTab(NodeType As enumNodeType) As Boolean
-        ' In VB, + binds tighter than Or, so ntMaskAscx is added to ntMaskControlNodeControls
-        ' before the Or is applied.
-        Return (NodeType And (enumNodeType.ntMaskFileNodeControls Or enumNodeType.ntMaskFormNodeControls Or enumNodeType.ntMaskAscx + enumNodeType.ntMaskControlNodeControls)) <> 0
+        Return (NodeType And enumNodeType.ntMaskControls) <> 0
     End Function
     Friend Function IsSourceTab(NodeType As enumNodeType) As Boolean
-        Return (NodeType And (enumNodeType.ntMaskFileNodeSource Or enumNodeType.ntMaskFormNodeSource Or enumNodeType.ntMaskAscx + enumNodeType.ntMaskControlNodeSource)) <> 0
+        Return (NodeType And enumNodeType.ntMaskSource) <> 0
     End Function
     Friend Function IsNamedResource(NodeType As enumNodeType) As Boolean
         Return (NodeType And enumNodeType.ntMaskNamedResource) <> 0
@@ -219,7 +217,7 @@ Module modGlobal
         Return (CInt(NodeType) And CInt(enumNodeType.ntMaskBasicType)) = (CInt(CompareType) And CInt(enumNodeType.ntMaskBasicType))
     End Function
     'Return self reference via the InheritedFlatNode through the Node property of the row
-    Friend Function GetVirtualNode(dgv As Windows.Forms.DataGridView, RowIndex As Integer) As TreeGridNode
+    Friend Function GetVirtualNode(dgv As System.Windows.Forms.DataGridView, RowIndex As Integer) As TreeGridNode
         Dim tgv As TreeGridView = TryCast(dgv, TreeGridView)
         GetVirtualNode = Nothing
         If tgv IsNot Nothing Then

@@ -3,7 +3,7 @@
 ''' show the row's (clsGdbRow) text in this language; edits are saved by the form while the cell
 ''' validates.
 ''' </summary>
-Public Class clsDgvGdbTextColumn
+Friend Class clsDgvGdbTextColumn
   Inherits clsDgvLanguageTextColumn
 
   Private mRow As IGdbLanguagesRow

@@ -345,7 +345,7 @@ Partial Public Class ctlToolWindow
         For Each child As clsLanguageGridRow In CompNode.Nodes.Where(Function(x As clsLanguageGridRow) IsNotEnabled(x.NodeType))
             Dim c As clsControlsNodeBase = TryCast(child, clsControlsNodeBase)
             If c IsNot Nothing Then
-                Dim line As clsLanguageGridRow = CType(ResCompNode.Nodes.FirstOrDefault(Function(y) y.FullName = c.ResourceName), clsLanguageGridRow)
+                Dim line As clsLanguageGridRow = CType(ResCompNode.Nodes.FirstOrDefault(Function(y As clsLanguageGridRow) y.FullName = c.ResourceName), clsLanguageGridRow)
                 If line IsNot Nothing Then
                     ResCompNode.Nodes.Remove(line)
                 End If

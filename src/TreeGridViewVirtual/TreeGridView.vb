@@ -234,6 +234,14 @@ Namespace Global.TreeGridViewVirtual
       If mSuspendCount = 0 Then NumberVirtualRows()
     End Sub
 
+    ''' <summary>
+    ''' Rows need a column; nodes added before the first column get their rows with it.
+    ''' </summary>
+    Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
+      MyBase.OnColumnAdded(e)
+      If RowCount = 0 AndAlso mRows.Count > 0 AndAlso mSuspendCount = 0 Then RowCount = mRows.Count
+    End Sub
+
     Friend Sub RaiseNodeExpanding(ByVal e As ExpandingEventArgs)
       RaiseEvent NodeExpanding(Me, e)
     End Sub

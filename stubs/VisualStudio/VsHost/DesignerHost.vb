@@ -13,7 +13,7 @@ Imports System.Globalization
 Imports System.Xml.Linq
 
 Public Class DesignerHostStandIn
-    Implements IDesignerHost, ISelectionService, IComponentChangeService, IResourceService, IDisposable
+    Implements IDesignerHost, ISelectionService, IComponentChangeService, IResourceService, IExtenderListService, IDisposable
 
     Public ReadOnly MainFile As String
     Public ReadOnly DesignerFile As String
@@ -345,6 +345,11 @@ Public Class DesignerHostStandIn
     End Function
 
 #End Region
+
+    ''' <summary>The form's extender providers (ToolTip, ErrorProvider, HelpProvider): their properties show on the controls.</summary>
+    Public Function GetExtenderProviders() As IExtenderProvider() Implements IExtenderListService.GetExtenderProviders
+        Return mContainer.Components.OfType(Of IExtenderProvider)().ToArray()
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each C As IComponent In mContainer.Components.Cast(Of IComponent)().ToList()

@@ -44,7 +44,7 @@ Module modGlobal
 
     Friend ActiveProjects As List(Of clsProject)        ' list of active projects selected by client code
     Friend ActiveLanguages As MyCultureInfoCollection         ' active languages selected by client code
-    Friend SearchInfo As clsSearchInfo
+    Friend SearchInfo As New clsSearchInfo
     Friend CopyInfo As typeCopyInfo ' Information about copy operation
     Friend MultiUseInfo As typeMultipleUsageInfo  'Information about multiple usage
     Friend gdb As IGlobalDatabase
@@ -171,12 +171,10 @@ Module modGlobal
         Return (NodeType And enumNodeType.ntMaskAspScript) <> 0
     End Function
     Friend Function IsControlsTab(NodeType As enumNodeType) As Boolean
-        ' In VB, + binds tighter than Or, so ntMaskAscx is added to ntMaskControlNodeControls
-        ' before the Or is applied.
-        Return (NodeType And (enumNodeType.ntMaskFileNodeControls Or enumNodeType.ntMaskFormNodeControls Or enumNodeType.ntMaskAscx + enumNodeType.ntMaskControlNodeControls)) <> 0
+        Return (NodeType And enumNodeType.ntMaskControls) <> 0
     End Function
     Friend Function IsSourceTab(NodeType As enumNodeType) As Boolean
-        Return (NodeType And (enumNodeType.ntMaskFileNodeSource Or enumNodeType.ntMaskFormNodeSource Or enumNodeType.ntMaskAscx + enumNodeType.ntMaskControlNodeSource)) <> 0
+        Return (NodeType And enumNodeType.ntMaskSource) <> 0
     End Function
     Friend Function IsNamedResource(NodeType As enumNodeType) As Boolean
         Return (NodeType And enumNodeType.ntMaskNamedResource) <> 0

@@ -552,4 +552,19 @@ Friend Class clsLanguageGridRow
     End If
   End Function
 
+  ''' <summary>
+  ''' The image a new row of this type gets: for translatable types the one the NodeType setter
+  ''' gives, a component (resource file) row the resource file image.
+  ''' </summary>
+  Public Shared Function ImageIndexOfType(ByVal NType As enumNodeType) As Integer
+    If IsTranslatable(NType) Then
+      If IsRequired(NType) Then Return 108
+      If IsEnabled(NType) Then Return 89
+      Return 88
+    ElseIf NType = enumNodeType.ntComponent Then
+      Return 87
+    End If
+    Return enumImageIndex.iiProject
+  End Function
+
 End Class

@@ -758,7 +758,7 @@ UpdateIds:
         Dim Cel As Cell
         Cel = mUtil.InsertCellInWorksheet(enumWorksheetColumns.wcLocation, Line, ExlWorksheet)
         Cel.CellValue = New CellValue(Location)
-        Cel.DataType = CellValues.SharedString
+        Cel.DataType = CellValues.String
         Cel.StyleIndex = mUtil.CellFormat_Location_UI
 
         'Comment
@@ -771,11 +771,11 @@ UpdateIds:
         ' mUsageMap must hold every exported ID; a missing key throws KeyNotFoundException.
         If mUsageMap(Prop.StringId) = 1 Then
           Cel.CellValue = New CellValue(ml_string(146, "No"))
-          Cel.DataType = CellValues.SharedString
+          Cel.DataType = CellValues.String
           Cel.StyleIndex = mUtil.CellFormat_DefaultLeftAligned
         Else
           Cel.CellValue = New CellValue(ml_string(145, "Yes"))
-          Cel.DataType = CellValues.SharedString
+          Cel.DataType = CellValues.String
           Cel.StyleIndex = mUtil.CellFormat_MultipleUsageTrue
         End If
 
@@ -829,7 +829,7 @@ UpdateIds:
 
             Cel = mUtil.InsertCellInWorksheet(Col, Line, ExlWorksheet)
             Cel.CellValue = New CellValue(Val)
-            Cel.DataType = CellValues.SharedString
+            Cel.DataType = CellValues.String
             Cel.StyleIndex = CelFormat
 
           End If
@@ -883,7 +883,7 @@ NextProperty:
         Dim Cel As Cell
         Cel = mUtil.InsertCellInWorksheet(enumWorksheetColumns.wcLocation, Line, ExlWorksheet)
         Cel.CellValue = New CellValue(Location)
-        Cel.DataType = CellValues.SharedString
+        Cel.DataType = CellValues.String
         Cel.StyleIndex = mUtil.CellFormat_Location_Code
 
         'Comment
@@ -895,11 +895,11 @@ NextProperty:
         Cel = mUtil.InsertCellInWorksheet(enumWorksheetColumns.wcMultiple, Line, ExlWorksheet)
         If mUsageMap(src.StringId) = 1 Then
           Cel.CellValue = New CellValue(ml_string(146, "No"))
-          Cel.DataType = CellValues.SharedString
+          Cel.DataType = CellValues.String
           Cel.StyleIndex = mUtil.CellFormat_DefaultLeftAligned
         Else
           Cel.CellValue = New CellValue(ml_string(145, "Yes"))
-          Cel.DataType = CellValues.SharedString
+          Cel.DataType = CellValues.String
           Cel.StyleIndex = mUtil.CellFormat_MultipleUsageTrue
         End If
 
@@ -948,7 +948,7 @@ NextProperty:
 
             Cel = mUtil.InsertCellInWorksheet(Col, Line, ExlWorksheet)
             Cel.CellValue = New CellValue(Val)
-            Cel.DataType = CellValues.SharedString
+            Cel.DataType = CellValues.String
             Cel.StyleIndex = CelFormat
 
           End If
@@ -996,7 +996,7 @@ NextSourceText:
 
         Cel = mUtil.InsertCellInWorksheet(enumWorksheetColumns.wcLocation, Line, ExlWorksheet)
         Cel.CellValue = New CellValue(Location)
-        Cel.DataType = CellValues.SharedString
+        Cel.DataType = CellValues.String
         Cel.StyleIndex = mUtil.CellFormat_Location_Resource
 
         'Comment
@@ -1008,11 +1008,11 @@ NextSourceText:
         Cel = mUtil.InsertCellInWorksheet(enumWorksheetColumns.wcMultiple, Line, ExlWorksheet)
         If mUsageMap(rs.StringId) = 1 Then
           Cel.CellValue = New CellValue(ml_string(146, "No"))
-          Cel.DataType = CellValues.SharedString
+          Cel.DataType = CellValues.String
           Cel.StyleIndex = mUtil.CellFormat_DefaultLeftAligned
         Else
           Cel.CellValue = New CellValue(ml_string(145, "Yes"))
-          Cel.DataType = CellValues.SharedString
+          Cel.DataType = CellValues.String
           Cel.StyleIndex = mUtil.CellFormat_MultipleUsageTrue
         End If
 
@@ -1059,7 +1059,7 @@ NextSourceText:
 
             Cel = mUtil.InsertCellInWorksheet(Col, Line, ExlWorksheet)
             Cel.CellValue = New CellValue(Val)
-            Cel.DataType = CellValues.SharedString
+            Cel.DataType = CellValues.String
             Cel.StyleIndex = CelFormat
 
           End If

@@ -219,7 +219,7 @@ Retry:
         If Not mProjectInfo Is Nothing Then
             Dim IgnoredModules As ICollection(Of String) = mProjectInfo.IgnoredModules
             Dim ModulesInProj As New List(Of String)
-            Dim srcFileInfo As clsFileBase
+            Dim srcFileInfo As clsFormOrControl
             For Each srcFileInfo In mFacs
                 ModulesInProj.Add(srcFileInfo.InternalName)
             Next

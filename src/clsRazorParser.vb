@@ -796,4 +796,13 @@ Friend Class clsRazorParser
         mResSetChecked = False
     End Sub
 
+    ''' <summary>
+    ''' The C# kind of a Razor symbol; Unknown for a symbol of the markup.
+    ''' </summary>
+    Private Shared Function GetCSharpSymbolType(ByVal Symbol As ISymbol) As CSharpSymbolType
+        Dim CsSymbol As CSharpSymbol = TryCast(Symbol, CSharpSymbol)
+        If CsSymbol Is Nothing Then Return CSharpSymbolType.Unknown
+        Return CsSymbol.Type
+    End Function
+
 End Class

@@ -67,7 +67,7 @@ Friend Class clsSourceParser
     End Property
 
     'Retrieving substrings
-    Default Public ReadOnly Property SubString(ByVal Index As Integer) As SubStringInfo
+    Default Public ReadOnly Property Item(ByVal Index As Integer) As SubStringInfo
         Get
             ' Index must be in 0 to SubStrings.Count - 1; List throws ArgumentOutOfRangeException
             ' otherwise.

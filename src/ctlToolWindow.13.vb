@@ -539,7 +539,7 @@ Partial Public Class ctlToolWindow
             ' same resource twice leaves a single row.
             If ResourceRow Is Nothing Then
                 ' Create row if it doesn't exist
-                ResourceRow = New clsLanguageGridRow(enumNodeType.ntNamedResourceRequired, MLProject, ResourceName, LocalResourceFile.InternalName, LocalResourceFile, Nothing)
+                ResourceRow = New clsWindowsFormsResourceRow(enumNodeType.ntNamedResourceRequired, MLProject, ResourceName, LocalResourceFile.InternalName, LocalResourceFile)
                 FileNode.Nodes.Add(ResourceRow)
             End If
             ' Refresh row

@@ -288,7 +288,7 @@ Partial Public Class ctlToolWindow
             prj.RootNodeControls.Nodes,
             ComponentName,
             foc.MainFile,
-            AddressOf CreateHtmlNode), clsHtmlNode)
+            Function() New clsHtmlNode(enumNodeType.ntComponent, prj, ComponentName, ComponentName, foc.MainFile, Nothing)), clsHtmlNode)
 
         ComponentNode.Collapse()
         ComponentNode.SortKey = ComponentName

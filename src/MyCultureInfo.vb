@@ -234,7 +234,7 @@ Friend Class MyCultureInfo
     ''' Same as FallbackIetfTag, but the parent is returned only when it is also a project language,
     ''' otherwise "".
     ''' </summary>
-    Public ReadOnly Property FallbackIetfTagInProject(MLProject As clsProject) As String
+    Default Public ReadOnly Property FallbackIetfTagInProject(MLProject As clsProject) As String
         Get
             Dim sChild As String
             If mCultureInfo.IsNeutralCulture Then

@@ -12,6 +12,10 @@ Friend Class clsFormsAndControls
 
     Private mFiles As clsFiles
 
+    ' Local resources of a web page lie in this folder beside it; resources of a form or page are resx files.
+    Private Const FormResourcesDirectory As String = "App_LocalResources"
+    Private Const FormResourcesExtension As String = ".resx"
+
     ' List of forms and controls according to class name, not file name
     ' Used to avoid treating multiply-instanced forms as multiple forms
     Private mClassNames As List(Of String)

@@ -332,6 +332,26 @@ Friend Class clsOpenXmlMultipleProjectSimple
         RaiseEvent ProgressText(ml_string(337, "Import complete"))
     End Sub
 
+    ''' <summary>
+    ''' Writes this format into the sheet WorksheetName of DestinationFile, a new workbook when the
+    ''' file does not exist; an existing sheet of that name is overwritten.
+    ''' </summary>
+    Public Function ExportToWorksheet(MLProject As clsProject, DestinationFile As String, WorksheetName As String, UseResourceFallback As Boolean, OnlySelectedStatus As Boolean, UseBackgroundColour As Boolean, UseEscapeSequences As Boolean, ExportNonSelectedTexts As Boolean) As Boolean Implements ifSpreadsheet.ExportToWorksheet
+        Log("Excel multiple project simple format export started (OpenXML)")
+        Dim Doc As SpreadsheetDocument = Nothing
+        Try
+            Dim SheetPart As WorksheetPart = mUtil.OpenWorksheetForExport(DestinationFile, WorksheetName, Doc)
+            mUtil.CreateStyleSheet(Doc.WorkbookPart)
+            ExportToOpenWorkbook(MLProject, SheetPart, UseResourceFallback, OnlySelectedStatus, UseBackgroundColour, UseEscapeSequences)
+            SheetPart.Worksheet.Save()
+            Doc.WorkbookPart.Workbook.Save()
+        Finally
+            If Doc IsNot Nothing Then Doc.Close()
+        End Try
+        Return True
+    End Function
+
+
     Public Sub ExportToOpenWorkbook(
         NotUsedProjectParam As clsProject,
         ExlSheet As WorksheetPart,
@@ -450,7 +470,7 @@ Friend Class clsOpenXmlMultipleProjectSimple
                     ' language. Without the flag, a missing text leaves the cell empty, and the
                     ' import reads an empty cell as a request to drop the text.
                     If Txt Is Nothing AndAlso UseResourceFallback Then
-                        Dim FallbackIetf = Lang.ResourceFallbackIetf(MLProj)
+                        Dim FallbackIetf = Lang.FallbackIetfTagInProject(MLProj)
                         If FallbackIetf.Length > 0 Then
                             Txt = MLProj.TranslationStore.TranslationForIDAndLang(ID, FallbackIetf)
                         End If

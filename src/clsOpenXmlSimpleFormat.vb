@@ -383,6 +383,25 @@ Partial Friend Class clsOpenXmlSimpleFormat
             MLProject.TranslationStore.BulkUpdate = False
         End Try
     End Sub
+    ''' <summary>
+    ''' Writes this format into the sheet WorksheetName of DestinationFile, a new workbook when the
+    ''' file does not exist; an existing sheet of that name is overwritten.
+    ''' </summary>
+    Public Function ExportToWorksheet(MLProject As clsProject, DestinationFile As String, WorksheetName As String, UseResourceFallback As Boolean, OnlySelectedStatus As Boolean, UseBackgroundColour As Boolean, UseEscapeSequences As Boolean, ExportNonSelectedTexts As Boolean) As Boolean Implements ifSpreadsheet.ExportToWorksheet
+        Log("Excel simple format export started (OpenXML)")
+        Dim Doc As SpreadsheetDocument = Nothing
+        Try
+            Dim SheetPart As WorksheetPart = mUtil.OpenWorksheetForExport(DestinationFile, WorksheetName, Doc)
+            mUtil.CreateStyleSheet(Doc.WorkbookPart)
+            ExportToOpenWorkbook(MLProject, SheetPart, UseResourceFallback, OnlySelectedStatus, UseBackgroundColour, UseEscapeSequences)
+            SheetPart.Worksheet.Save()
+            Doc.WorkbookPart.Workbook.Save()
+        Finally
+            If Doc IsNot Nothing Then Doc.Close()
+        End Try
+        Return True
+    End Function
+
 
     ''' <summary>
     ''' Replaces the whole sheet content. Row 1 holds language names, row 2 language codes,

@@ -792,7 +792,7 @@ UpdateIds:
           If Tr Is Nothing Then
             If UseResourceFallback Then
               Dim Res As String
-              Res = Lang.ResourceFallbackLang(MLProject)
+              Res = Lang.FallbackIetfTagInProject(MLProject)
               If Res.Length > 0 Then
                 Tr = MLProject.TranslationStore.TranslationForIDAndLang(Prop.StringId, Res)
               End If
@@ -912,7 +912,7 @@ NextProperty:
           If Tr Is Nothing Then
             If UseResourceFallback Then
               Dim Res As String
-              Res = Lang.ResourceFallbackLang(MLProject)
+              Res = Lang.FallbackIetfTagInProject(MLProject)
               If HasContent(Res) Then
                 Tr = MLProject.TranslationStore.TranslationForIDAndLang(src.StringId, Res)
               End If
@@ -1023,7 +1023,7 @@ NextSourceText:
           If Tr Is Nothing Then
             If UseResourceFallback Then
               Dim Res2 As String
-              Res2 = Lang.ResourceFallbackLang(MLProject)
+              Res2 = Lang.FallbackIetfTagInProject(MLProject)
               If HasContent(Res2) Then
                 Tr = MLProject.TranslationStore.TranslationForIDAndLang(rs.StringId, Res2)
               End If
@@ -1077,9 +1077,63 @@ NextResourceText:
   End Sub
 
 
-  Public Sub ExportToOpenWorkbook(MLProject As clsProject, ExlSheet As WorksheetPart, UseResourceFallback As Boolean, OnlySelectedStatus As Boolean, UseBackgroundColour As Boolean, UseEscapeSequences As Boolean) Implements ifSpreadsheet.ExportToOpenWorkbook
+  ''' <summary>
+  ''' Writes the standard format into the sheet WorksheetName of DestinationFile, a new workbook
+  ''' when the file does not exist; an existing sheet of that name is overwritten.
+  ''' </summary>
+  Public Function ExportToWorksheet(MLProject As clsProject, DestinationFile As String, WorksheetName As String, UseResourceFallback As Boolean, OnlySelectedStatus As Boolean, UseBackgroundColour As Boolean, UseEscapeSequences As Boolean, ExportNonSelectedTexts As Boolean) As Boolean Implements ifSpreadsheet.ExportToWorksheet
+    Log("Excel standard format export started (OpenXML)")
+    Dim Doc As SpreadsheetDocument = Nothing
+    Try
+      Dim SheetPart As WorksheetPart = mUtil.OpenWorksheetForExport(DestinationFile, WorksheetName, Doc)
+      mUtil.CreateStyleSheet(Doc.WorkbookPart)
+      ExportToOpenWorkbook(MLProject, SheetPart, UseResourceFallback, OnlySelectedStatus, UseBackgroundColour, UseEscapeSequences)
+      SheetPart.Worksheet.Save()
+      Doc.WorkbookPart.Workbook.Save()
+    Finally
+      If Doc IsNot Nothing Then Doc.Close()
+    End Try
+    Return True
+  End Function
 
+  ''' <summary>
+  ''' Replaces the sheet's content: the header line, then the controls, source and resource texts.
+  ''' </summary>
+  Public Sub ExportToOpenWorkbook(MLProject As clsProject, ExlSheet As WorksheetPart, UseResourceFallback As Boolean, OnlySelectedStatus As Boolean, UseBackgroundColour As Boolean, UseEscapeSequences As Boolean) Implements ifSpreadsheet.ExportToOpenWorkbook
+    ' Uses are counted over all grids, so the Multiple usage column covers every section.
+    mUsageMap = CreateUsageMap(MLProject)
+
+    ' The original language is left out of the languages an ID must be translated in.
+    If OnlySelectedStatus Then
+      Dim LanguageList As New List(Of String)
+      For Each lang As MyCultureInfo In MLProject.Languages
+        If lang.Selected AndAlso Not MLProject.IsOriginalLanguage(lang) Then
+          LanguageList.Add(lang.IetfTag)
+        End If
+      Next
+      mUntranslatedIds = ListOfUntranslatedIds(MLProject.TranslationStore, ListOfUsedIDs(MLProject), LanguageList)
+    End If
+
+    Dim Sheet As Worksheet = ExlSheet.Worksheet
+    Dim Data As SheetData = Sheet.GetFirstChild(Of SheetData)()
+    If Data Is Nothing Then
+      Data = Sheet.AppendChild(New SheetData())
+    Else
+      Data.RemoveAllChildren()
+    End If
+    Dim OldColumns As Columns = Sheet.GetFirstChild(Of Columns)()
+    If OldColumns IsNot Nothing Then OldColumns.Remove()
+    Dim ExlColumns As New Columns()
+    Sheet.InsertBefore(ExlColumns, Data)
+
+    ' Data rows start under the header; each section continues where the previous one stopped.
+    Dim Line As Integer = 2
+    WriteColumnHeaders(MLProject, Sheet, ExlColumns)
+    ExportControls(MLProject, Sheet, UseResourceFallback, OnlySelectedStatus, UseBackgroundColour, UseEscapeSequences, Line)
+    ExportSource(MLProject, Sheet, UseResourceFallback, OnlySelectedStatus, UseBackgroundColour, UseEscapeSequences, Line)
+    ExportAdditionalResources(MLProject, Sheet, UseResourceFallback, OnlySelectedStatus, UseBackgroundColour, UseEscapeSequences, Line)
   End Sub
+
 
   Public Function GetLanguagesFromWorkbook(MLProject As clsProject, Book As WorkbookPart) As List(Of clsImportLangListItem) Implements ifSpreadsheet.GetLanguagesFromWorkbook
     Return Nothing

@@ -28,61 +28,61 @@ Friend Class clsOpenXmlUtil
     ' Background colour per translation status (tsUnknown ... tsOutOfDate)
     Private Shared ReadOnly StatusColours() As String = {"FFFFFFFF", "FFE0E0E0", "FFCCFFCC", "FFCCE5FF", "FFFFFFCC", "FFFFE5CC", "FFE5CCFF", "FFFFCCCC"}
 
-    Public ReadOnly Property CellFormat_DefaultLeftAligned As UInt32Value
+    Public ReadOnly Property CellFormat_DefaultLeftAligned As UInteger
         Get
             Return cfDefaultLeftAligned
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_ComponentHeader As UInt32Value
+    Public ReadOnly Property CellFormat_ComponentHeader As UInteger
         Get
             Return cfComponentHeader
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_ColumnHeaderSmall As UInt32Value
+    Public ReadOnly Property CellFormat_ColumnHeaderSmall As UInteger
         Get
             Return cfColumnHeaderSmall
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_CommentText As UInt32Value
+    Public ReadOnly Property CellFormat_CommentText As UInteger
         Get
             Return cfCommentText
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_LanguageText As UInt32Value
+    Public ReadOnly Property CellFormat_LanguageText As UInteger
         Get
             Return cfLanguageText
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_MultipleUsageTrue As UInt32Value
+    Public ReadOnly Property CellFormat_MultipleUsageTrue As UInteger
         Get
             Return cfMultipleUsageTrue
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_Location_Code As UInt32Value
+    Public ReadOnly Property CellFormat_Location_Code As UInteger
         Get
             Return cfLocationCode
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_Location_Resource As UInt32Value
+    Public ReadOnly Property CellFormat_Location_Resource As UInteger
         Get
             Return cfLocationResource
         End Get
     End Property
 
-    Public ReadOnly Property CellFormat_Location_UI As UInt32Value
+    Public ReadOnly Property CellFormat_Location_UI As UInteger
         Get
             Return cfLocationUI
         End Get
     End Property
 
-    Public Function GetCellFormatForStatus(ByVal Status As ITranslation.enumTranslationStatus) As UInt32Value
+    Public Function GetCellFormatForStatus(ByVal Status As ITranslation.enumTranslationStatus) As UInteger
         Dim Index As Integer = CInt(Status)
         If Index < 0 OrElse Index >= StatusColours.Length Then Index = 0
         Return CUInt(cfFirstStatus + Index)
@@ -205,11 +205,11 @@ Friend Class clsOpenXmlUtil
             Dim HasValue As Boolean = False
             For Each C As Cell In R.Elements(Of Cell)()
                 If C.CellReference IsNot Nothing AndAlso (C.CellValue IsNot Nothing OrElse C.InlineString IsNot Nothing) Then
-                    LastColumn = Math.Max(LastColumn, ColumnNumberOf(C.CellReference.Value))
+                    LastColumn = System.Math.Max(LastColumn, ColumnNumberOf(C.CellReference.Value))
                     HasValue = True
                 End If
             Next
-            If HasValue Then LastRow = Math.Max(LastRow, RowNumber)
+            If HasValue Then LastRow = System.Math.Max(LastRow, RowNumber)
         Next
     End Sub
 #End Region
@@ -247,7 +247,7 @@ Friend Class clsOpenXmlUtil
         If C.DataType IsNot Nothing AndAlso C.DataType.Value = CellValues.SharedString Then
             Dim Index As Integer
             Dim Table As SharedStringTable = BookPart?.SharedStringTablePart?.SharedStringTable
-            If Table IsNot Nothing AndAlso Integer.TryParse(Value, Index) AndAlso Index >= 0 AndAlso Index < Table.Count() Then
+            If Table IsNot Nothing AndAlso Integer.TryParse(Value, Index) AndAlso Index >= 0 AndAlso Index < Table.Elements(Of SharedStringItem)().Count() Then
                 Return Table.Elements(Of SharedStringItem)().ElementAt(Index).InnerText
             End If
         End If
@@ -315,5 +315,40 @@ Friend Class clsOpenXmlUtil
     Public Sub InsertSubHeaderCellInWorksheet(ByVal Column As Integer, ByVal Sheet As Worksheet, ByVal Text As String)
         InsertTextCellInWorksheetWithFormat(Column, 2, Sheet, Text, cfSubHeader)
     End Sub
+#End Region
+#Region "Files"
+    ''' <summary>
+    ''' Opens DestinationFile for writing, or creates a new workbook there, and returns the worksheet
+    ''' named WorksheetName (created when missing). The name is cut to 31 characters and the
+    ''' characters spreadsheet programs reject in it become spaces.
+    ''' </summary>
+    Public Function OpenWorksheetForExport(ByVal DestinationFile As String, ByVal WorksheetName As String, ByRef Doc As SpreadsheetDocument) As WorksheetPart
+        WorksheetName = Left(If(WorksheetName, "Sheet1"), 31)
+        For Each c As Char In ":\/?*[]"
+            WorksheetName = WorksheetName.Replace(c, " "c)
+        Next
+        If IO.File.Exists(DestinationFile) Then
+            Doc = SpreadsheetDocument.Open(DestinationFile, True)
+        Else
+            Doc = SpreadsheetDocument.Create(DestinationFile, SpreadsheetDocumentType.Workbook)
+            Doc.AddWorkbookPart().Workbook = New Workbook(New Sheets())
+        End If
+        Dim BookPart As WorkbookPart = Doc.WorkbookPart
+        Dim AllSheets As Sheets = BookPart.Workbook.GetFirstChild(Of Sheets)()
+        If AllSheets Is Nothing Then AllSheets = BookPart.Workbook.AppendChild(New Sheets())
+        Dim Name As String = WorksheetName
+        Dim Existing As Sheet = AllSheets.Elements(Of Sheet)().FirstOrDefault(Function(s) String.Equals(CStr(s.Name), Name, StringComparison.OrdinalIgnoreCase))
+        If Existing IsNot Nothing Then
+            Return CType(BookPart.GetPartById(Existing.Id), WorksheetPart)
+        End If
+        Dim SheetPart As WorksheetPart = BookPart.AddNewPart(Of WorksheetPart)()
+        SheetPart.Worksheet = New Worksheet(New SheetData())
+        Dim NewId As UInteger = 1
+        For Each s As Sheet In AllSheets.Elements(Of Sheet)()
+            If s.SheetId IsNot Nothing AndAlso s.SheetId.Value >= NewId Then NewId = s.SheetId.Value + 1UI
+        Next
+        AllSheets.Append(New Sheet() With {.Id = BookPart.GetIdOfPart(SheetPart), .SheetId = NewId, .Name = WorksheetName})
+        Return SheetPart
+    End Function
 #End Region
 End Class

@@ -435,7 +435,7 @@ Retry:
                     Dim Lang As String = Langs(0)
 
                     Try
-                        mOriginalCultureInfo = New Globalization.CultureInfo(Lang)
+                        mOriginalCultureInfo = New CultureInfo(Lang)
                     Catch ex As Exception
                         mOriginalCultureInfo = Nothing
                     End Try

@@ -892,7 +892,7 @@ Friend Class clsXamlParser
                 XPathNode = ExtendXPathWithIndexedElement(CurrentNode, XpPrefix, LocalName, "")
                 With ParentNode
                     .SimpleName = mCompName
-                    .ArrayIndexOrCount = Count.ctSingleObject
+                    .ArrayIndexOrCount = -1 ' a single object, not an array element
                     .ProgID = TypeFullName
                     .XPath = XPathNode
                     If LineInfo IsNot Nothing AndAlso LineInfo.HasLineInfo Then

@@ -152,7 +152,7 @@ Partial Public Class ctlToolWindow
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
                                 Case enumCopyScope.csComponent
-                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControlsCollection).FindByInternalName(CopyInfo.ComponentName)
+                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControls).FindByInternalName(CopyInfo.ComponentName)
                                     If foc IsNot Nothing Then
                                         AllForms.Add(foc)
                                     End If
@@ -205,7 +205,7 @@ Partial Public Class ctlToolWindow
                             Dim All As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
                                 Case enumCopyScope.csComponent
-                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControlsCollection).FindByInternalName(CopyInfo.ComponentName)
+                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControls).FindByInternalName(CopyInfo.ComponentName)
                                     If foc IsNot Nothing Then
                                         All.Add(foc)
                                     End If
@@ -230,7 +230,7 @@ Partial Public Class ctlToolWindow
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
                                 Case enumCopyScope.csComponent
-                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControlsCollection).FindByInternalName(CopyInfo.ComponentName)
+                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControls).FindByInternalName(CopyInfo.ComponentName)
                                     If foc IsNot Nothing Then
                                         AllForms.Add(foc)
                                     End If

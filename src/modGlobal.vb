@@ -61,7 +61,7 @@ Module modGlobal
     Friend MTTokenProvider As AzureAuthToken = New AzureAuthToken()
     Friend MTIetfTags As String()
     Friend GTStatus As enumMtStatus = enumMtStatus.mtCheckRequired
-    Friend GTLanguages As List(Of Language)
+    Friend GTLanguages As List(Of Google.Cloud.Translation.V2.Language)
     Friend HtmlParser As clsHtmlParser = New clsHtmlParser
     Friend XamlParser As clsXamlParser = New clsXamlParser
     ''' <summary>

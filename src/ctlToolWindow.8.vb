@@ -449,7 +449,7 @@ Partial Public Class ctlToolWindow
                                 ' then picks the string within it.
                                 Dim cb As New MyCodeBuffer(txt, SourceNode.ParserInfo.StartOfStatement, SourceNode.ParserInfo.EndOfStatement)
 
-                                s.Parse(cb, Proj, fi, False, AttribMap, ICDict)
+                                s.Parse(cb, Proj, fi, False, AttribMap)
                                 If IsAttribute(Node.NodeType) Then
                                     s.item(SourceNode.IndexOnLine).QuickInsertAttribEncoding(StringId, txt)
                                 ElseIf IsNamedResource(Node.NodeType) Then

@@ -14,6 +14,8 @@ Public Class HostSession
 
     Public ReadOnly Dte As DteStandIn
     Private mPackage As Package
+    Private ReadOnly mSolutionService As SolutionServiceStandIn
+    Private ReadOnly mRunningDocuments As RunningDocumentTableStandIn
 
     ''' <summary>Raised when a tool window's frame is shown: the host puts the pane's Window into its main window.</summary>
     Public Event ToolWindowShown(pane As ToolWindowPane)
@@ -27,6 +29,8 @@ Public Class HostSession
     Public Sub New(solutionPath As String)
         Dte = New DteStandIn()
         Dte.SolutionStandIn.Open(solutionPath)
+        mSolutionService = New SolutionServiceStandIn(Dte.SolutionStandIn)
+        mRunningDocuments = New RunningDocumentTableStandIn(Dte)
     End Sub
 
     Public ReadOnly Property Package As Package
@@ -73,6 +77,8 @@ Public Class HostSession
         If serviceType Is GetType(EnvDTE.DTE) OrElse serviceType Is GetType(EnvDTE._DTE) OrElse serviceType Is GetType(EnvDTE80.DTE2) Then Return Dte
         If serviceType Is GetType(IStandInHost) Then Return Me
         If serviceType Is GetType(Microsoft.VisualStudio.Shell.Design.DynamicTypeService) Then Return New Microsoft.VisualStudio.Shell.Design.DynamicTypeService()
+        If serviceType Is GetType(Microsoft.VisualStudio.Shell.Interop.SVsSolution) Then Return mSolutionService
+        If serviceType Is GetType(Microsoft.VisualStudio.Shell.Interop.SVsRunningDocumentTable) Then Return mRunningDocuments
         Return Nothing
     End Function
 

@@ -14,6 +14,7 @@ Public Class HostSession
 
     Public ReadOnly Dte As DteStandIn
     Private mPackage As Package
+    Private mClosed As Boolean
     Private ReadOnly mSolutionService As SolutionServiceStandIn
     Private ReadOnly mRunningDocuments As RunningDocumentTableStandIn
 
@@ -91,9 +92,16 @@ Public Class HostSession
         RaiseEvent OptionPageRequested(pageType)
     End Sub
 
-    ''' <summary>Closes the solution (its closing events run) and disposes the package.</summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
+    ''' <summary>Closes the solution once: its BeforeClosing and AfterClosing events run.</summary>
+    Public Sub CloseSolution()
+        If mClosed Then Return
+        mClosed = True
         Dte.EventSource.RaiseSolutionClosing()
+    End Sub
+
+    ''' <summary>Closes the solution (if still open) and disposes the package.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseSolution()
         If mPackage IsNot Nothing Then mPackage.Dispose()
         mPackage = Nothing
     End Sub

@@ -82,6 +82,11 @@ Public Class MainForm
         control.BringToFront()
     End Sub
 
+    ''' <summary>The solution closes while the tool window still exists, as in Visual Studio.</summary>
+    Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        mSession.CloseSolution()
+    End Sub
+
     Private Sub mnuFileExit_Click(sender As Object, e As EventArgs) Handles mnuFileExit.Click
         Close()
     End Sub

@@ -225,7 +225,7 @@ Public Class MsBuildProjectFile
         Dim item As New ProjectFileItem(Me, itemType, fullPath, Nothing)
         If Not (IsSdkStyle AndAlso DefaultTypeOf(fullPath) = itemType) Then
             item.Element = NewItemElement(itemType, "Include", item.RelativePath)
-            If IsSdkStyle AndAlso DefaultTypeOf(fullPath) IsNot Nothing Then
+            If IsSdkStyle AndAlso Not ItemElements().Any(Function(x) x.Name.LocalName = DefaultTypeOf(fullPath) AndAlso x.Attribute("Remove") IsNot Nothing AndAlso SamePath(ToFull(CStr(x.Attribute("Remove"))), fullPath)) Then
                 NewItemElement(DefaultTypeOf(fullPath), "Remove", item.RelativePath)
             End If
         End If

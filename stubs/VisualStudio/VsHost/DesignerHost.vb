@@ -26,6 +26,7 @@ Public Class DesignerHostStandIn
     Private mSnapshot As New Dictionary(Of String, Object)
     Private mSelection As New List(Of Object)
     Private mLoading As Boolean
+    Private mRootProvider As TypeDescriptionProvider
 
     Private Sub New(mainFile As String, designerFile As String, pit As EnvDTE.ProjectItem)
         Me.MainFile = mainFile
@@ -60,13 +61,17 @@ Public Class DesignerHostStandIn
                 mContainer.Remove(C)
                 If C IsNot mRoot Then C.Dispose()
             Next
-            If mRoot IsNot Nothing Then mRoot.Dispose()
+            If mRoot IsNot Nothing Then
+                TypeDescriptor.RemoveProvider(mRootProvider, mRoot)
+                mRoot.Dispose()
+            End If
             mRoot = Nothing
             mReader = New DesignerCodeReader(Me, TextBuffer.ForFile(DesignerFile), Pit)
             If Not mReader.Read() Then Return False
             mRoot = mReader.Root
             mRootClassName = mReader.ClassFullName
-            TypeDescriptor.AddProvider(New RootPropertiesProvider(TypeDescriptor.GetProvider(mRoot), Me), mRoot)
+            mRootProvider = New RootPropertiesProvider(TypeDescriptor.GetProvider(mRoot), Me)
+            TypeDescriptor.AddProvider(mRootProvider, mRoot)
             If Not mLanguage.Equals(CultureInfo.InvariantCulture) Then
                 For Each Culture As CultureInfo In CultureChain(mLanguage)
                     For Each KV As KeyValuePair(Of String, Object) In ResxStandIn.Read(ResxPath(Culture))

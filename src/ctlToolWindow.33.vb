@@ -219,7 +219,7 @@ Partial Public Class ctlToolWindow
             Dim LogDir As String
 
             LogDir = IO.Path.Combine(MultiLangRoot, "Tutorials")
-            Dim p2 As Process = New Process
+            Dim p2 As System.Diagnostics.Process = New System.Diagnostics.Process
             p2.StartInfo.FileName = LogDir
             ' With UseShellExecute the shell opens the folder in its default handler instead of
             ' trying to run it as a program.
@@ -242,7 +242,7 @@ Partial Public Class ctlToolWindow
             ' has a folder to open on first use.
             IO.Directory.CreateDirectory(LogDir)
 
-            Dim p2 As Process = New Process
+            Dim p2 As System.Diagnostics.Process = New System.Diagnostics.Process
             p2.StartInfo.FileName = LogDir
             p2.StartInfo.UseShellExecute = True
             p2.Start()
@@ -256,7 +256,7 @@ Partial Public Class ctlToolWindow
     'Display the Log file
     Private Sub tsmiOpenLogFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiOpenLogFile.Click
         Try
-            Dim p2 As Process = New Process
+            Dim p2 As System.Diagnostics.Process = New System.Diagnostics.Process
             ' The shell opens the log file with whatever program is associated with its extension.
             p2.StartInfo.FileName = LogName
             p2.StartInfo.UseShellExecute = True
@@ -273,7 +273,7 @@ Partial Public Class ctlToolWindow
     Private Sub tsmiVisitSolritecCom_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiVisitSolritecCom.Click
         Try
             Dim URL As String = "http://www.addin-vendor.example"
-            Dim p As Process = New Process
+            Dim p As System.Diagnostics.Process = New System.Diagnostics.Process
             p.StartInfo.FileName = URL
             p.StartInfo.UseShellExecute = True
             p.Start()
@@ -287,7 +287,7 @@ Partial Public Class ctlToolWindow
     'Send feedback by email
     Private Sub tsmiSendFeedback_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiSendFeedback.Click
         Try
-            Dim email As Process = New Process
+            Dim email As System.Diagnostics.Process = New System.Diagnostics.Process
             ' The shell hands the mailto URI to the default mail client, with the subject taken
             ' from the query string.
             email.StartInfo.FileName = "MailTo:support@addin-vendor.example?Subject=Feedback about Multi-Language for Visual Studio"
@@ -366,7 +366,7 @@ Partial Public Class ctlToolWindow
                     ' including ActiveFoc or its window being Nothing. ActiveFoc is used here, not
                     ' the designer from the loop.
                     Try
-                        If TypeOf ActiveFoc.MainPit.Document.ActiveWindow.Object Is HTMLWindow Then
+                        If TypeOf ActiveFoc.MainPit.Document.ActiveWindow.Object Is EnvDTE.HTMLWindow Then
                             oDte.ExecuteCommand("View.ViewDesigner", "")
                         End If
                     Catch ex As Exception

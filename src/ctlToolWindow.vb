@@ -220,7 +220,7 @@ Partial Public Class ctlToolWindow
     ''' its handlers. Any handler still needed must therefore be attached to the instance that is
     ''' current.
     ''' </summary>
-    Public WithEvents UsageForm As frmMultipleUsage2
+    Friend WithEvents UsageForm As frmMultipleUsage2
 
     'String used when form is called with null
     Private NoProject As String

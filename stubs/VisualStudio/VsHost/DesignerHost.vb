@@ -13,7 +13,7 @@ Imports System.Globalization
 Imports System.Xml.Linq
 
 Public Class DesignerHostStandIn
-    Implements IDesignerHost, ISelectionService, IComponentChangeService, IResourceService, IDisposable
+    Implements IDesignerHost, ISelectionService, IComponentChangeService, IResourceService, IExtenderListService, IDisposable
 
     Public ReadOnly MainFile As String
     Public ReadOnly DesignerFile As String
@@ -26,6 +26,7 @@ Public Class DesignerHostStandIn
     Private mSnapshot As New Dictionary(Of String, Object)
     Private mSelection As New List(Of Object)
     Private mLoading As Boolean
+    Private mRootProvider As TypeDescriptionProvider
 
     Private Sub New(mainFile As String, designerFile As String, pit As EnvDTE.ProjectItem)
         Me.MainFile = mainFile
@@ -60,13 +61,17 @@ Public Class DesignerHostStandIn
                 mContainer.Remove(C)
                 If C IsNot mRoot Then C.Dispose()
             Next
-            If mRoot IsNot Nothing Then mRoot.Dispose()
+            If mRoot IsNot Nothing Then
+                TypeDescriptor.RemoveProvider(mRootProvider, mRoot)
+                mRoot.Dispose()
+            End If
             mRoot = Nothing
             mReader = New DesignerCodeReader(Me, TextBuffer.ForFile(DesignerFile), Pit)
             If Not mReader.Read() Then Return False
             mRoot = mReader.Root
             mRootClassName = mReader.ClassFullName
-            TypeDescriptor.AddProvider(New RootPropertiesProvider(TypeDescriptor.GetProvider(mRoot), Me), mRoot)
+            mRootProvider = New RootPropertiesProvider(TypeDescriptor.GetProvider(mRoot), Me)
+            TypeDescriptor.AddProvider(mRootProvider, mRoot)
             If Not mLanguage.Equals(CultureInfo.InvariantCulture) Then
                 For Each Culture As CultureInfo In CultureChain(mLanguage)
                     For Each KV As KeyValuePair(Of String, Object) In ResxStandIn.Read(ResxPath(Culture))
@@ -345,6 +350,11 @@ Public Class DesignerHostStandIn
     End Function
 
 #End Region
+
+    ''' <summary>The form's extender providers (ToolTip, ErrorProvider, HelpProvider): their properties show on the controls.</summary>
+    Public Function GetExtenderProviders() As IExtenderProvider() Implements IExtenderListService.GetExtenderProviders
+        Return mContainer.Components.OfType(Of IExtenderProvider)().ToArray()
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each C As IComponent In mContainer.Components.Cast(Of IComponent)().ToList()

@@ -98,6 +98,12 @@ Friend Enum enumNodeType As Integer
     ntAspInertTag = 16398
     ntUndefined = 15
     ''' <summary>
+    ''' The rows of a source file (Source tab) and of a resource file (Resources tab), whose child
+    ''' rows hold the strings: basic types 25 and 26 with no flag bits, like ntComponent.
+    ''' </summary>
+    ntSourceFile = 25
+    ntMainResourceFile = 26
+    ''' <summary>
     ''' Additional resources share basic type 16 under ntMaskAdditionalResources; Required adds
     ''' 1024 and CanBeRenamed 2048, so ntNamedResourceRequired is 32768 + 2048 + 1024 + 512 +
     ''' 256 + 16 = 36624.

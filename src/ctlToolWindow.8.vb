@@ -442,7 +442,7 @@ Partial Public Class ctlToolWindow
                                 If AttribMap Is Nothing AndAlso IsAttribute(Node.NodeType) Then
                                     AttribMap = GetAttributesMap(p)
                                 End If
-                                If ICDict Is Nothing AndAlso Node.NodeType = enumNodeType.ntConcatString Then
+                                If ICDict Is Nothing AndAlso SourceNode.IsInterpolatedString Then
                                     ICDict = GetICDict(txt)
                                 End If
                                 ' Only the statement that holds this string is parsed. IndexOnLine

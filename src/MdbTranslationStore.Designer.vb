@@ -664,7 +664,7 @@ Partial Public Class MdbTranslationStore
         End If
     End Sub
 
-    Private Sub InternalWriteXml()
+    Protected Overridable Sub InternalWriteXml()
         Try
             WriteXml(mMdbFileName)
         Catch ioex As UnauthorizedAccessException

@@ -530,6 +530,23 @@ Partial Public Class MdbTranslationStore
         Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Lets a store kept in another engine (PdbSqlCompact) work on these tables once it has
+    ''' loaded them: changes are then saved through InternalWriteXml, which it overrides.
+    ''' </summary>
+    Protected Sub InitFromLoadedTables(ByVal FileName As String, ByVal ReadOnlyFile As Boolean)
+        mMdbFileName = FileName
+        mStorageMode = enumStorageMode.XML
+        mPdbReadOnly = ReadOnlyFile
+        mInitialised = True
+    End Sub
+
+    Protected ReadOnly Property Initialised As Boolean
+        Get
+            Return mInitialised
+        End Get
+    End Property
+
     Private Function FindLanguageRow(ByVal IetfTag As String) As LanguagesRow
         If IetfTag Is Nothing Then Return Nothing
         For Each Row As LanguagesRow In Languages.Select()

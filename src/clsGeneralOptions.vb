@@ -329,7 +329,13 @@ Public Class TranslationMemoryOptions
                 ' Existing SQLite data in the application data folder is kept, never
                 ' overwritten.
                 If Not System.IO.File.Exists(NewSQLitePath) Then
-                    System.IO.File.Copy(SQLitePath, NewSQLitePath)
+                    If System.IO.File.Exists(SQLitePath) Then
+                        System.IO.File.Copy(SQLitePath, NewSQLitePath)
+                    Else
+                        ' Without a template an empty file is made; the database creates its
+                        ' tables in it when it is first opened.
+                        System.IO.File.WriteAllBytes(NewSQLitePath, New Byte() {})
+                    End If
                 End If
                 mGlobalDBSQLiteFileName = NewSQLitePath
                 ' This may save a second time in one load when both database paths were

@@ -36,7 +36,7 @@ Partial Public Class ctlToolWindow
         Dim FullName As String
         Dim ComponentNodeX As clsControlsNode
         Dim InternalName As String
-        Dim MLProject As MLProject
+        Dim MLProject As clsProject
         Dim LineInfo As MatchCollection
         Dim IndexInfo As Integer
         Dim CtrlNode_X As clsLanguageGridRow = Nothing
@@ -301,7 +301,7 @@ Partial Public Class ctlToolWindow
                             End If
                         End If
                     Else
-                        If MLProject.ProgrammingLanguage = ProgrammingLanguage.VisualBasic Then
+                        If MLProject.ProgrammingLanguage = enumProgrammingLanguage.clVisualBasic Then
                             ' In vb, unescape double quotes and merge continuation/concat lines with inverse of Add Concatenation Operator. That is,
                             '
                             ' "Some text" & _
@@ -376,7 +376,7 @@ Partial Public Class ctlToolWindow
                     strText = GetStringFromResourceSet(ResX, strResource)
                 End If
             Else
-                If MLProject.ProgrammingLanguage = ProgrammingLanguage.VisualBasic Then
+                If MLProject.ProgrammingLanguage = enumProgrammingLanguage.clVisualBasic Then
                     ' In vb, unescape double quotes and merge continuation/concat lines with inverse of Add Concatenation Operator. That is,
                     '
                     ' "Some text" & _
@@ -483,7 +483,7 @@ Partial Public Class ctlToolWindow
                         End If
                     End If
                 Else
-                    If MLProject.ProgrammingLanguage = ProgrammingLanguage.VisualBasic Then
+                    If MLProject.ProgrammingLanguage = enumProgrammingLanguage.clVisualBasic Then
                         ' In vb, unescape double quotes and merge continuation/concat lines with inverse of Add Concatenation Operator. That is,
                         '
                         ' "Some text" & _

@@ -236,7 +236,7 @@ Partial Public Class ctlToolWindow
         Next
         ' BulkUpdate is set per project and always cleared in Finally, so a failure on one page
         ' cannot leave the stores batching.
-        For Each MLProject In AllProjects
+        For Each MLProject As clsProject In AllProjects
             Try
                 MLProject.TranslationStore.BulkUpdate = True
                 MLProject.ProjectInfo.BulkUpdate = True
@@ -252,7 +252,7 @@ Partial Public Class ctlToolWindow
 
                     Log(String.Format("Hidden={0} for {1} node(s) in {2} ASP pages", NewHiddenState, Nodes.Count, ComponentNames.Count))
 
-                    For Each ComponentName In ComponentNames
+                    For Each ComponentName As String In ComponentNames
                         Dim fac As clsFormOrControl = MLProject.FormsAndControls.FindByInternalName(ComponentName)
                         If fac IsNot Nothing Then
                             Dim pit As EnvDTE.ProjectItem = fac.MainPit
@@ -794,13 +794,13 @@ Partial Public Class ctlToolWindow
                                 ' replacement the text no longer matches, so a second run changes
                                 ' nothing.
                                 td.ReplacePattern("\([ \f\n\r\t\v]*StringID\.ToString\(\)[ \f\n\r\t\v]*\)", "( ""_"" & StringID.ToString() )", _
-                                    vsFindOptions.vsFindOptionsRegularExpression)
+                                    vsFindOptions.vsFindOptionsRegularExpression, Nothing)
                             Case enumProgrammingLanguage.clCSharp
                                 td.ReplacePattern("\([ \f\n\r\t\v]*StringID\.ToString\(\)[ \f\n\r\t\v]*\)", "( ""_"" + StringID.ToString() )", _
-                                vsFindOptions.vsFindOptionsRegularExpression)
+                                vsFindOptions.vsFindOptionsRegularExpression, Nothing)
                             Case enumProgrammingLanguage.clCpp
                                 td.ReplacePattern("\([ \f\n\r\t\v]*StringID\.ToString\(\)[ \f\n\r\t\v]*\)", "( String::Concat ( S""_"", StringID.ToString() ) )", _
-                                vsFindOptions.vsFindOptionsRegularExpression)
+                                vsFindOptions.vsFindOptionsRegularExpression, Nothing)
                         End Select
                         ViewWrapper.SaveConditional()
                     End If

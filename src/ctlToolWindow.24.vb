@@ -318,7 +318,7 @@ Partial Public Class ctlToolWindow
 
                             End Select
 
-                            If OuterText.HasContent() Then
+                            If HasContent(OuterText) Then
                                 si.QuickInsertOuterString(OuterText, ViewWrapper)
                             End If
                             pr.SimilarStuffLocalizerResources(SourceScanID, SourceNode.ClassName, si.Text)
@@ -458,7 +458,7 @@ Partial Public Class ctlToolWindow
                                        pr.SourceCodeSupport = enumSourceCodeSupport.StringLocalizer Then
                                     CheckForLocalisationServices(pr)
                                     Dim LocalizerObject As String = cf.RazorLocalizer
-                                    If LocalizerObject.IsNullOrEmpty Then
+                                    If IsNullOrEmpty(LocalizerObject) Then
                                         Dim ep As EditPoint = ViewWrapper.StartEditPoint
                                         ep.StartOfDocument()
                                         ViewWrapper.InsertLine(ep, "@inject IViewLocalizer Localizer;")

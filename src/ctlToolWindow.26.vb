@@ -416,7 +416,7 @@ Partial Public Class ctlToolWindow
 
                             MyRow.FullName = NewName
                             '-- sourcecode node resource node --
-                            Dim OldResourceNode = DirectCast(MyProject.RootNodeResources.Nodes.FirstOrDefault(Function(t) t.Text = MySourceNode.ClassName), clsLanguageGridRow)
+                            Dim OldResourceNode = DirectCast(MyProject.RootNodeResources.Nodes.FirstOrDefault(Function(t) DirectCast(t, clsLanguageGridRow).ClassName = MySourceNode.ClassName), clsLanguageGridRow)
                             For Each MyResourceNode As clsLanguageGridRow In OldResourceNode.Nodes
                                 If MyResourceNode.FullName = OldName Then
                                     MyResourceNode.Name = NewName
@@ -627,7 +627,7 @@ Partial Public Class ctlToolWindow
             If Translation Is Nothing Then Exit Sub
 
             Dim CurrentText = Translation.Text
-            Dim FallbackLanguageName = mci.GetFallbackIetfTagForTranslation(MyProject)
+            Dim FallbackLanguageName = mci.FallbackIetfTagInProject(MyProject)
 
             Dim FallbackItem As ITranslation = Nothing
             If FallbackLanguageName.Length > 0 Then

@@ -75,7 +75,7 @@ Partial Public Class ctlToolWindow
 							' stored text, so texts saved for languages without a fallback make
 							' later fallback languages skip those nodes.
 							Dim FromIetfTag As String = ToLanguage.IetfTag
-							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTag(MLProject)
+							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTagInProject(MLProject)
 							Dim CurrentTextLength As Integer = 0
 
 							For Each Node In OneEnabledNode
@@ -238,7 +238,7 @@ Partial Public Class ctlToolWindow
 		Dim Translation As ITranslation = Nothing
 		Dim MLProject = Node.MLProject
 
-		Dim ToIetfTag = ToLanguage.IetfTag(MLProject)
+		Dim ToIetfTag = ToLanguage.IetfTag
 
 		' The escapes belong to the text from the last PreProcessOnlineTranslation call. They are
 		' cleared once restored, and the next language's preprocessing sets them again.
@@ -356,7 +356,7 @@ Partial Public Class ctlToolWindow
 							Dim PendingNodes As New List(Of clsLanguageGridRow)
 
 							Dim FromIetfTag As String = ToLanguage.IetfTag
-							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTag(MLProject)
+							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTagInProject(MLProject)
 							Dim CurrentTextLength As Integer = 0
 
 							For Each Node In OneEnabledNode

@@ -27,8 +27,8 @@ Partial Public Class ctlToolWindow
     If System.IO.File.Exists ( ResxFileName ) Then
       Dim ModuleIsIgnored As Boolean = MLProject.ProjectInfo.IsIgnoredModule ( ComponentName )
       Result = FindOrCreateEmptyComponentNode ( MLProject.RootNodeResources.Nodes, ComponentName, cf,
-                                                Function ( ByVal CN As String, ByVal fileForComponent As clsFile ) 
-                                                  Dim NewNode = New clsLanguageGridRow ( enumNodeType.ntMainResourceFile, MLProject, CN, CN, fileForComponent )
+                                                Function ( ) 
+                                                  Dim NewNode = New clsLanguageGridRow ( enumNodeType.ntMainResourceFile, MLProject, ComponentName, ComponentName, cf, Nothing )
                                                   Return NewNode
                                                               End Function)
       Result.AspNetCoreResx = IsAspCore

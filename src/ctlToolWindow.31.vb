@@ -534,7 +534,7 @@ Partial Public Class ctlToolWindow
             Dim lProject As clsProject = PseudoCurrentProject()
             ' The escape-sequence toggle is hidden for C# projects. When there is no current
             ' project it stays visible. Its check mark mirrors the global setting.
-            If lProject IsNot Nothing AndAlso lProject.ProgrammingLanguage = VSLangProj.PrjLangCodeEnum.PrjLangCSharp Then
+            If lProject IsNot Nothing AndAlso lProject.ProgrammingLanguage = enumProgrammingLanguage.clCSharp Then
                 tsmiShowEscapeSequences.Visible = False
             Else
                 tsmiShowEscapeSequences.Visible = True

@@ -381,7 +381,7 @@ Partial Public Class ctlToolWindow
 
                 ' Store a new String ID
                 If MLProject.TranslationStore.IsReadOnly Then
-                    ShowMessage(ml_string(272, "Project database is Read-Only.") & vbCrLf & ml_string(273, "A new StringID cannot be created"))
+                    clsMessage.ShowMessage(ml_string(272, "Project database is Read-Only.") & vbCrLf & ml_string(273, "A new StringID cannot be created"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                     Return False
                 End If
 

@@ -55,7 +55,8 @@ Partial Public Class ctlToolWindow
             DebuggerEv = Ev.DebuggerEvents
             CodeModelEv = CType(oDte2.Events, EnvDTE80.Events2).CodeModelEvents
             F3Ev = Ev.CommandEvents(VSConstants.GUID_VSStandardCommandSet97.ToString("B"), VSConstants.VSStd97CmdID.FindNext)
-            EscapeEv = Ev.CommandEvents(VSConstants.VSStd2K.ToString("B"), VSConstants.VSStd2KCmdID.CANCEL)
+            ' VSStd2KCmdID holds both CANCEL (Esc) and Cancel, which Visual Basic cannot tell apart by name.
+            EscapeEv = Ev.CommandEvents(VSConstants.VSStd2K.ToString("B"), [Enum].Parse(GetType(VSConstants.VSStd2KCmdID), "CANCEL"))
             OptionsEv = Ev.CommandEvents(VSConstants.GUID_VSStandardCommandSet97.ToString("B"), VSConstants.VSStd97CmdID.ToolsOptions)
         Catch ex As Exception
             Log("DTE events not available: " & ex.Message)

@@ -34,7 +34,7 @@ Partial Public Class ctlToolWindow
 
             ' The ml_string update runs only for VS project storage, and only once the data store
             ' has opened successfully.
-            If Proceed = DialogResult.OK AndAlso MLProject.ProjectStorage = VSProjectStorage Then
+            If Proceed = DialogResult.OK AndAlso MLProject.ProjectStorage = enumProjectStorage.AccessDatabase Then
                 UpdateMlStringToUseUnderscore(MLProject)
             End If
 
@@ -127,7 +127,7 @@ Partial Public Class ctlToolWindow
 
                 ' Asked at most once per project. The attribute is set to True whether the user
                 ' answers Yes or No.
-                If MLProject.ProjectStorage = VSProjectStorage AndAlso Not MLProject.ProjectInfo.GetBooleanAttribute("QuerySaveToGlobal", False) Then
+                If MLProject.ProjectStorage = enumProjectStorage.AccessDatabase AndAlso Not MLProject.ProjectInfo.GetBooleanAttribute("QuerySaveToGlobal", False) Then
                     If clsMessage.ShowMessage(ml_string(885, "The normal behaviour of Multi-Language for Visual Studio has") + vbNewLine +
                             ml_string(886, "been changed, so that all translations are automatically") + vbNewLine +
                             ml_string(887, "stored in the Global Database (also known as the") + vbNewLine +
@@ -537,7 +537,7 @@ Partial Public Class ctlToolWindow
             ScanSingleAdditionalResourceFileLocal(MLProject, foc)
 
             If MLProject.WebProject Then
-                Dim FirstHtmlRow As clsLanguageGridRow = RescanSingleHtmlFile(foc)
+                Dim FirstHtmlRow As clsLanguageGridRow = RescanSingleHtmlFile(foc, enumProgress.WithoutProgress)
                 If Not FirstHtmlRow.IsHidden Then
                     EnsureRowVisible(Me.tgvControls, FirstHtmlRow.VirtualIndex)
                 End If

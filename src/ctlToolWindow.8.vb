@@ -473,7 +473,7 @@ Partial Public Class ctlToolWindow
                                             ' No name was given, so one is obtained from the
                                             ' project. A given name refers to an existing
                                             ' resource, which is marked as required instead.
-                                            NewNRForNodes = Proj.GetOrFabricateResourceName(StringId, Node.Text)
+                                            NewNRForNodes = Proj.GetOrFabricateResourceName(StringId, Node.OriginalText)
                                         Else
                                             Dim ResourceComponent As clsLanguageGridRow = FindComponentInResourcesTreeByInternalName(Proj, Proj.FileForNamedResources)
                                             If ResourceComponent IsNot Nothing Then

@@ -217,11 +217,9 @@ Partial Public Class ctlToolWindow
                                             UpdateNodesInDesignerWindow(MLProject, foc.MainPit, Nodes, enumUpdateSource.Language, IetfTag)
                                         End If
                                     Else
-                                        ' Culture files are named from the resource relative
-                                        ' namespace, not from BaseFilename, and are written into
-                                        ' the same directory as the neutral file.
-                                        ResourceComponent = foc.MainFile.ResourceRelativeNamespace
-                                        ResourceFilename = ResourceComponent & "." & IetfTag & ".resx"
+                                        ' Culture files are named from BaseFilename like the
+                                        ' neutral file and are written into the same directory.
+                                        ResourceFilename = BaseFilename & "." & IetfTag & ".resx"
 
                                         Dim CultureFilename As String = System.IO.Path.Combine(Filename, ResourceFilename)
                                         Log("Exporting to " & CultureFilename)

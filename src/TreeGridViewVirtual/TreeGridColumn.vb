@@ -56,6 +56,8 @@ Namespace Global.TreeGridViewVirtual
     Private Const BoxSize As Integer = 9
     Private Const ImageGap As Integer = 3
 
+    Private mLastClickWasOnImage As Boolean
+
 
     '   ==================================================================================================
 
@@ -63,6 +65,15 @@ Namespace Global.TreeGridViewVirtual
     Public Sub New()
       MyBase.New()
     End Sub
+
+    ''' <summary>
+    ''' True when the last mouse press on this cell, with any button, landed on the node image.
+    ''' </summary>
+    Public ReadOnly Property LastClickWasOnImage As Boolean
+      Get
+        Return mLastClickWasOnImage
+      End Get
+    End Property
 
     Protected Overrides Sub Paint(graphics As Graphics, clipBounds As Rectangle, cellBounds As Rectangle, rowIndex As Integer,
                                   cellState As DataGridViewElementStates, value As Object, formattedValue As Object,
@@ -136,9 +147,13 @@ Namespace Global.TreeGridViewVirtual
 
     Protected Overrides Sub OnMouseDown(e As DataGridViewCellMouseEventArgs)
       Dim Node As TreeGridNode = NodeOfRow(e.RowIndex)
+      Dim X As Integer = 0, ImageWidth As Integer = 0
+      If Node IsNot Nothing Then
+        X = e.X - GetInheritedStyle(Nothing, e.RowIndex, False).Padding.Left - GlyphOffset(Node)
+        ImageWidth = NodeImageSize(Node).Width
+      End If
+      mLastClickWasOnImage = ImageWidth > 0 AndAlso X >= GlyphWidth AndAlso X < GlyphWidth + ImageWidth
       If Node IsNot Nothing AndAlso e.Button = MouseButtons.Left Then
-        Dim X As Integer = e.X - GetInheritedStyle(Nothing, e.RowIndex, False).Padding.Left - GlyphOffset(Node)
-        Dim ImageWidth As Integer = NodeImageSize(Node).Width
         If X >= 0 AndAlso X < GlyphWidth Then
           If Node.HasChildren Then
             If Node.IsExpanded Then Node.Collapse() Else Node.Expand()

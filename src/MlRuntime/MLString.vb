@@ -1,5 +1,6 @@
 Imports System.Globalization
 Imports System.Resources
+Imports System.Collections.Generic
 Imports System.Threading
 
 Namespace Global.MlRuntime
@@ -14,6 +15,30 @@ Namespace Global.MlRuntime
 
         Friend StringResources As ResourceManager = New ResourceManager("MultiLang.MultiLang", GetType(MLString).Assembly)
 
+        ' The resource set found for each culture name (Nothing when there is none), so that a
+        ' culture without satellite resources is probed once, not on every call.
+        Private ReadOnly mSets As New Dictionary(Of String, ResourceSet)
+        Private mSetsOwner As ResourceManager
+
+        Private Function SetFor(ByVal ci As CultureInfo) As ResourceSet
+            SyncLock mSets
+                If mSetsOwner IsNot StringResources Then
+                    mSets.Clear()
+                    mSetsOwner = StringResources
+                End If
+                Dim rs As ResourceSet = Nothing
+                If Not mSets.TryGetValue(ci.Name, rs) Then
+                    Try
+                        rs = StringResources.GetResourceSet(ci, True, False)
+                    Catch ex As MissingManifestResourceException
+                        rs = Nothing
+                    End Try
+                    mSets(ci.Name) = rs
+                End If
+                Return rs
+            End SyncLock
+        End Function
+
         ''' <summary>Returns the text for the current UI culture, or Text when no translation exists.</summary>
         Public Function ml_string(ByVal StringID As Integer, ByVal Text As String) As String
             Dim ci As CultureInfo = Thread.CurrentThread.CurrentUICulture
@@ -21,12 +46,7 @@ Namespace Global.MlRuntime
             ' Walk from the specific culture to its neutral parent ("de-AT", then "de"); the
             ' invariant culture's text is Text itself.
             Do While ci IsNot Nothing AndAlso Not String.IsNullOrEmpty(ci.Name)
-                Dim rs As ResourceSet = Nothing
-                Try
-                    rs = StringResources.GetResourceSet(ci, True, False)
-                Catch ex As MissingManifestResourceException
-                    rs = Nothing
-                End Try
+                Dim rs As ResourceSet = SetFor(ci)
                 If rs IsNot Nothing Then
                     Dim Translated As String = rs.GetString(Name)
                     If Not String.IsNullOrEmpty(Translated) Then Return Translated

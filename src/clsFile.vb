@@ -179,4 +179,14 @@ Friend Class clsFile
     Return mInternalName.CompareTo(other.mInternalName)
   End Function
 
+  ''' <summary>
+  ''' A resource of this file got StringId: the form or control the file belongs to marks the
+  ''' languages that have a text for it dirty.
+  ''' </summary>
+  Public Sub SetFileDirty(StringId As Integer)
+    If ParentFOC IsNot Nothing Then
+      ParentFOC.SetItemDirty(StringId)
+    End If
+  End Sub
+
 End Class

@@ -395,6 +395,25 @@ Friend Class clsFormOrControl
         End If
     End Sub
 
+    ''' <summary>
+    ''' A resource of this form's resource file got StringId: every language that has a text for it
+    ''' is marked dirty, so that the resource file is written again for it.
+    ''' </summary>
+    Public Sub SetItemDirty(StringId As Integer)
+        For Each Lang As MyCultureInfo In mMLProject.Languages
+            If mMLProject.TranslationStore.TranslationForIDAndLang(StringId, Lang.IetfTag) IsNot Nothing Then
+                SetDirtyLanguage(Lang.IetfTag)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The same for a resource of the form's own (local) resx file.
+    ''' </summary>
+    Public Sub SetLocalRESXItemDirty(StringId As Integer)
+        SetItemDirty(StringId)
+    End Sub
+
     Public Sub ClearAllDirtyLanguages()
         If mDirtyLanguages IsNot Nothing Then
             mDirtyLanguages.Clear()

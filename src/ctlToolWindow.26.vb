@@ -627,7 +627,7 @@ Partial Public Class ctlToolWindow
             If Translation Is Nothing Then Exit Sub
 
             Dim CurrentText = Translation.Text
-            Dim FallbackLanguageName = mci.GetFallbackIetfTagForTranslation(MyProject)
+            Dim FallbackLanguageName = mci.FallbackIetfTagInProject(MyProject)
 
             Dim FallbackItem As ITranslation = Nothing
             If FallbackLanguageName.Length > 0 Then

@@ -75,7 +75,7 @@ Partial Public Class ctlToolWindow
 							' stored text, so texts saved for languages without a fallback make
 							' later fallback languages skip those nodes.
 							Dim FromIetfTag As String = ToLanguage.IetfTag
-							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTag(MLProject)
+							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTagInProject(MLProject)
 							Dim CurrentTextLength As Integer = 0
 
 							For Each Node In OneEnabledNode
@@ -356,7 +356,7 @@ Partial Public Class ctlToolWindow
 							Dim PendingNodes As New List(Of clsLanguageGridRow)
 
 							Dim FromIetfTag As String = ToLanguage.IetfTag
-							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTag(MLProject)
+							Dim FromLangFallbackIetfTag As String = ToLanguage.FallbackIetfTagInProject(MLProject)
 							Dim CurrentTextLength As Integer = 0
 
 							For Each Node In OneEnabledNode

@@ -220,7 +220,7 @@ Partial Public Class ctlToolWindow
                                         ' Culture files are named from the resource relative
                                         ' namespace, not from BaseFilename, and are written into
                                         ' the same directory as the neutral file.
-                                        ResourceComponent = foc.MainFile.ResourceRelativeNamespace
+                                        ResourceComponent = foc.MainFile.LocalizerRelativeNamespace
                                         ResourceFilename = ResourceComponent & "." & IetfTag & ".resx"
 
                                         Dim CultureFilename As String = System.IO.Path.Combine(Filename, ResourceFilename)

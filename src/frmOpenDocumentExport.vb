@@ -474,7 +474,7 @@ Friend Class frmOpenDocumentExport
                     ' original language. An empty fallback tag goes straight to the original. If
                     ' neither has a text, no cell is written.
                     If Trans Is Nothing AndAlso UseResourceFallback Then
-                        Dim IetfTag As String = lng.ResourceFallbackTag(MLProject)
+                        Dim IetfTag As String = lng.FallbackIetfTagInProject(MLProject)
                         If IetfTag.Length > 0 Then
                             Trans = MLProject.TranslationStore.TranslationForIDAndLang(ID, IetfTag)
                         End If

@@ -903,11 +903,11 @@ Friend Class frmAddLanguageSelect2
                     ' the .cpp and the .h, so the two files end up with the same namespace. The
                     ' pattern uses the editor's regular-expression syntax, selected by
                     ' vsFindOptionsRegularExpression.
-                    tvw1.TextDoc.ReplacePattern("MultiLang~{\:\:ml}", RootNS, CInt(vsFindOptions.vsFindOptionsRegularExpression))
+                    tvw1.TextDoc.ReplacePattern("MultiLang~{\:\:ml}", RootNS, CInt(vsFindOptions.vsFindOptionsRegularExpression), Nothing)
                     tvw1.SaveConditional()
                   End Using
                   Using tvw2 As New TextViewWrapper(pitH, False)
-                    tvw2.TextDoc.ReplacePattern("MultiLang~{\:\:ml}", RootNS, CInt(vsFindOptions.vsFindOptionsRegularExpression))
+                    tvw2.TextDoc.ReplacePattern("MultiLang~{\:\:ml}", RootNS, CInt(vsFindOptions.vsFindOptionsRegularExpression), Nothing)
                     tvw2.SaveConditional()
                   End Using
                 Else ' clCSharp, clVisualBasic

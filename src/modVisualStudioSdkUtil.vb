@@ -11,6 +11,25 @@ Module modVisualStudioSdkUtil
         ' Close document in same way VS shell would if file deleted on disk
         CloseDocument(fullPathOfResourceFile, CType(__VSSLNSAVEOPTIONS.SLNSAVEOPT_NoSave Or __VSSLNSAVEOPTIONS.SLNSAVEOPT_DocClose, __FRAMECLOSE))
     End Sub
+    ''' <summary>
+    ''' Closes the open document of the file, if there is one. Its changes are saved only when the
+    ''' option asks for it; CloseRc closes without saving.
+    ''' </summary>
+    Friend Sub CloseDocument(ByVal FullPathOfFile As String, ByVal CloseOption As __FRAMECLOSE)
+        Try
+            For Each Doc As EnvDTE.Document In oDte.Documents
+                If String.Equals(Doc.FullName, FullPathOfFile, StringComparison.OrdinalIgnoreCase) Then
+                    Select Case CloseOption
+                        Case __FRAMECLOSE.FRAMECLOSE_SaveIfDirty : Doc.Close(EnvDTE.vsSaveChanges.vsSaveChangesYes)
+                        Case __FRAMECLOSE.FRAMECLOSE_PromptSave : Doc.Close(EnvDTE.vsSaveChanges.vsSaveChangesPrompt)
+                        Case Else : Doc.Close(EnvDTE.vsSaveChanges.vsSaveChangesNo)
+                    End Select
+                    Exit For
+                End If
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
     Friend Function IsRunningDocument(ByVal FullPathOfFile As String) As Boolean
         Dim IsRunning As Boolean = False
         Try

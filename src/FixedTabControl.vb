@@ -11,7 +11,11 @@ Public Class FixedTabControl
         ' recreated handle starts without it.
         Dim hwnd As IntPtr = MyBase.Handle
 
-        SetWindowTheme(hwnd, "", "")
+        Try
+            SetWindowTheme(hwnd, "", "")
+        Catch ex As DllNotFoundException
+            ' uxtheme.dll is part of Windows; where it is missing the tabs keep the default look.
+        End Try
     End Sub
 
 

@@ -55,7 +55,7 @@ Partial Public Class ctlToolWindow
             DebuggerEv = Ev.DebuggerEvents
             CodeModelEv = CType(oDte2.Events, EnvDTE80.Events2).CodeModelEvents
             F3Ev = Ev.CommandEvents(VSConstants.GUID_VSStandardCommandSet97.ToString("B"), VSConstants.VSStd97CmdID.FindNext)
-            EscapeEv = Ev.CommandEvents(VSConstants.VSStd2K.ToString("B"), VSConstants.VSStd2KCmdID.CANCEL)
+            EscapeEv = Ev.CommandEvents(VSConstants.VSStd2K.ToString("B"), 103) ' VSStd2KCmdID.CANCEL (the enum also holds Cancel, which Visual Basic cannot tell apart)
             OptionsEv = Ev.CommandEvents(VSConstants.GUID_VSStandardCommandSet97.ToString("B"), VSConstants.VSStd97CmdID.ToolsOptions)
         Catch ex As Exception
             Log("DTE events not available: " & ex.Message)

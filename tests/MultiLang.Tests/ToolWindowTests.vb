@@ -1,0 +1,76 @@
+Imports System.IO
+Imports Microsoft.VisualStudio.Shell
+
+''' <summary>
+''' The tool window as Visual Studio shows it: the host stand-in opens a copy of the sample solution, sites the
+''' package, and runs the command the package registered, which creates MyToolWindow and its ctlToolWindow.
+''' </summary>
+Public Class ToolWindowTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "ToolWindowTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+
+    Public Sub New()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
+        CopyFolder(Sample, mFolder)
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+    End Sub
+
+    Private Shared Sub CopyFolder(ByVal Source As String, ByVal Target As String)
+        Directory.CreateDirectory(Target)
+        For Each f In Directory.GetFiles(Source)
+            File.Copy(f, Path.Combine(Target, Path.GetFileName(f)))
+        Next
+        For Each d In Directory.GetDirectories(Source)
+            CopyFolder(d, Path.Combine(Target, Path.GetFileName(d)))
+        Next
+    End Sub
+
+    ''' <summary>Runs the package's menu command and returns the control of the tool window it showed.</summary>
+    Private Function OpenToolWindow() As ctlToolWindow
+        Assert.Null(mSession.LoadPackage())
+        Assert.Equal(2, mSession.PackageCommands().Count)
+        mSession.PackageCommands()(0).Invoke()
+        Dim Pane As ToolWindowPane = Assert.Single(mSession.ShownToolWindows)
+        Assert.IsType(Of MyToolWindow)(Pane)
+        Return Assert.IsType(Of ctlToolWindow)(Pane.Window)
+    End Function
+
+    <Fact>
+    Public Sub TheToolWindowListsTheProjectsAndItsMenusServeTheirHandlers()
+        Dim Ctl As ctlToolWindow = OpenToolWindow()
+
+        ' Initialize loaded every option page, and the start-up set the globals the handlers read.
+        Assert.IsType(Of GeneralOptions)(GeneralSettings)
+        Assert.IsType(Of CppMfcOptions)(CppMfcSettings)
+        Assert.Same(Ctl, controlToolWindow)
+        Assert.Same(Ctl.tgvSource, tgvSourceGlobal)
+        Assert.NotNull(oOutputPane)
+        Assert.Empty(ActiveProjects)
+
+        Assert.Equal({"Sample"}, Ctl.cboProjects.Items.OfType(Of clsProject)().Select(Function(p) p.ProjectName).ToArray())
+        Assert.Contains(Ctl.tsmiFullRescanCurrentProject, Ctl.tsbRefreshMenu.DropDownItems.Cast(Of ToolStripItem)())
+        Assert.Contains(Ctl.tsmiShowEscapeSequences, Ctl.tsbPlusMinusMenu.DropDownItems.Cast(Of ToolStripItem)())
+
+        Dim Before = AddInSettings.ShowEscapeSequences
+        Ctl.tsmiShowEscapeSequences.PerformClick()
+        Assert.NotEqual(Before, AddInSettings.ShowEscapeSequences)
+        Ctl.tsmiShowEscapeSequences.PerformClick()
+        Assert.Equal(Before, AddInSettings.ShowEscapeSequences)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheSolutionEmptiesTheProjectList()
+        Dim Ctl As ctlToolWindow = OpenToolWindow()
+        Assert.Equal(3, Ctl.cboProjects.Items.Count)
+        mSession.CloseSolution()
+        Assert.Empty(Ctl.cboProjects.Items.OfType(Of clsProject)())
+        Assert.Equal(2, Ctl.cboProjects.Items.Count)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

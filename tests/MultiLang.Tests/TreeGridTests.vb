@@ -68,34 +68,39 @@ Public Class TreeGridTests
     End Sub
 
     <Fact>
-    Public Sub HiddenNodesGetNoRowUnlessShown()
+    Public Sub HiddenTextsKeepTheirRowUntilThePendingMarksAreClearedAndGoUnlessShown()
         Using Grid = NewGrid()
-            Dim Main As New clsGlobalSyncGridRow() With {.GlobalText = "main"}
-            Dim Hidden As New clsGlobalSyncGridRow() With {.GlobalText = "hidden"}
-            Dim Below As New clsGlobalSyncGridRow() With {.GlobalText = "below"}
-            Dim Last As New clsGlobalSyncGridRow() With {.GlobalText = "last"}
-            Grid.Nodes.Add(Main)
-            Main.Nodes.Add(Hidden)
-            Hidden.Nodes.Add(Below)
-            Main.Nodes.Add(Last)
-            Hidden.IsHidden = True
-            Grid.ExpandAll()
+            Dim Project As New clsLanguageGridRow(enumNodeType.ntProject, Nothing, "P", "", Nothing, Nothing)
+            Dim Kept As New clsLanguageGridRow(enumNodeType.ntResourceDisabled, Nothing, "a", "Res", Nothing, Nothing)
+            Dim Hidden As New clsLanguageGridRow(enumNodeType.ntResourceDisabled, Nothing, "b", "Res", Nothing, Nothing)
+            modNewGridsUtil.InsertNodeAlphabetically(Grid.Nodes, Project)
+            Project.Nodes.Add(Kept)
+            Project.Nodes.Add(Hidden)
+            Project.Expand()
+            Assert.Equal(3, Grid.RowCount)
 
+            ' Hiding a text in the shown grid only marks it, so its row stays where the user is.
+            Hidden.IsHidden = True
+            Grid.NumberVirtualRows()
+            Assert.True(Hidden.HiddenPending)
+            Assert.Equal(2, Hidden.VirtualIndex)
+
+            ' The hide button clears the marks and applies the setting (SetHiddenStateOfNodes).
+            modNewGridsUtil.ClearHiddenPendingNodes(Grid)
+            Grid.ShowHiddenNodes = False
             Assert.Equal(2, Grid.RowCount)
             Assert.Equal(-1, Hidden.VirtualIndex)
-            Assert.Equal(-1, Below.VirtualIndex)
-            Assert.Equal(1, Last.VirtualIndex)
-
             Grid.ShowHiddenNodes = True
-            Assert.Equal(4, Grid.RowCount)
-            Assert.Equal({0, 1, 2, 3}, {Main.VirtualIndex, Hidden.VirtualIndex, Below.VirtualIndex, Last.VirtualIndex})
+            Assert.Equal(2, Hidden.VirtualIndex)
 
-            ' Changing the flag alone keeps the rows until the grid renumbers.
+            ' While a scan has renumbering suspended, hiding takes effect at once.
             Grid.ShowHiddenNodes = False
-            Hidden.IsHidden = False
-            Assert.Equal(2, Grid.RowCount)
-            Grid.NumberVirtualRows()
-            Assert.Equal(4, Grid.RowCount)
+            Grid.SuspendRenumbering()
+            Kept.IsHidden = True
+            Grid.ResumeRenumbering()
+            Assert.False(Kept.HiddenPending)
+            Assert.Equal(1, Grid.RowCount)
+            Assert.Same(Project, Grid.GetNodeForVirtualIndex(0))
         End Using
     End Sub
 

@@ -105,8 +105,8 @@ Namespace Global.TreeGridViewVirtual
       If ImageSize.Width > 0 Then
         Dim Location As New Point(Left + GlyphWidth, MidY - ImageSize.Height \ 2)
         Dim Grid As TreeGridView = TryCast(DataGridView, TreeGridView)
-        If HasListImage(Node) Then
-          Grid.ImageList.Draw(graphics, Location, Node.ImageIndex)
+        If Grid.ImageList IsNot Nothing AndAlso Node.ImageIndex >= 0 Then
+          If HasListImage(Node) Then Grid.ImageList.Draw(graphics, Location, Node.ImageIndex)
         Else
           graphics.DrawImage(DefaultNodeImage, New Rectangle(Location, ImageSize))
         End If
@@ -190,8 +190,13 @@ Namespace Global.TreeGridViewVirtual
              AndAlso Node.ImageIndex < Grid.ImageList.Images.Count
     End Function
 
+    ''' <summary>
+    ''' Space of the node image. A node with an ImageIndex gets the ImageList's size even where the
+    ''' list holds no image at that index, so rows keep one layout.
+    ''' </summary>
     Private Function NodeImageSize(ByVal Node As TreeGridNode) As Size
-      If HasListImage(Node) Then Return DirectCast(DataGridView, TreeGridView).ImageList.ImageSize
+      Dim Grid As TreeGridView = TryCast(DataGridView, TreeGridView)
+      If Grid IsNot Nothing AndAlso Grid.ImageList IsNot Nothing AndAlso Node.ImageIndex >= 0 Then Return Grid.ImageList.ImageSize
       If DefaultNodeImage IsNot Nothing Then Return DefaultNodeImage.Size
       Return Size.Empty
     End Function

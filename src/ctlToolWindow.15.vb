@@ -177,7 +177,7 @@ Partial Public Class ctlToolWindow
 
         ' An existing node for this component is reused, so a rescan adds to it instead of
         ' creating a second one.
-        ComponentNodeX = CType(FindOrCreateEmptyComponentNode(MLProject.RootNodeControls.Nodes, InternalName, foc.MainFile, Function() New clsControlsNode(enumNodeType.ntComponent, MLProject, InternalName, InternalName, foc.MainFile)), clsControlsNode)
+        ComponentNodeX = CType(FindOrCreateEmptyComponentNode(MLProject.RootNodeControls.Nodes, InternalName, foc.MainFile, AddressOf CreateComponentNode), clsControlsNode)
         ComponentNodeX.SimpleName = InternalName
         ComponentNodeX.ArrayIndexOrCount = -1 ' All non-arrays have index -1
         SetComponentNodeImageControls(ComponentNodeX, RootName)

@@ -288,7 +288,7 @@ Partial Public Class ctlToolWindow
             prj.RootNodeControls.Nodes,
             ComponentName,
             foc.MainFile,
-            Function() New clsHtmlNode(enumNodeType.ntComponent, prj, ComponentName, ComponentName, foc.MainFile, Nothing)), clsHtmlNode)
+            AddressOf CreateHtmlNode), clsHtmlNode)
 
         ComponentNode.Collapse()
         ComponentNode.SortKey = ComponentName

@@ -11,7 +11,21 @@ Imports Microsoft.VisualBasic
 Module modNewGridsUtil
 #Region "Find component nodes in the grids"
 
-    Friend Delegate Function CreateNodeDelegate() As clsLanguageGridRow
+    Friend Delegate Function CreateNodeDelegate(ComponentName As String, cf As clsFile) As clsLanguageGridRow
+
+    ''' <summary>
+    ''' A new component row of the controls tree for the file cf.
+    ''' </summary>
+    Friend Function CreateComponentNode(ComponentName As String, cf As clsFile) As clsLanguageGridRow
+        Return New clsControlsNode(enumNodeType.ntComponent, cf.MLProject, ComponentName, ComponentName, cf)
+    End Function
+
+    ''' <summary>
+    ''' A new component row for the HTML page or control cf.
+    ''' </summary>
+    Friend Function CreateHtmlNode(ComponentName As String, cf As clsFile) As clsLanguageGridRow
+        Return New clsHtmlNode(enumNodeType.ntComponent, cf.MLProject, ComponentName, ComponentName, cf, Nothing)
+    End Function
 
     ''' <summary>
     ''' Direct children only, matched on Name; returns Nothing when absent.
@@ -59,7 +73,7 @@ Module modNewGridsUtil
         Else
             ' The delegate runs only when neither lookup found a node, so the caller decides the
             ' row's concrete type and its names.
-            Result = CreateNode()
+            Result = CreateNode(ComponentName, cf)
             Result.ImageIndex = enumImageIndex.iiProject
             InsertNodeAlphabetically(Nodes, Result)
         End If

@@ -40,7 +40,7 @@ Friend Class clsSupportActionAllProjects
 	''' Projects never set read as False, so a new action counts as not yet performed for every
 	''' project. Setting adds the project's entry or overwrites it.
 	''' </summary>
-	Default Property Performed(ByVal MLProject As clsProject) As Boolean
+	Default Property Result(ByVal MLProject As clsProject) As Boolean
 		Get
 			If mPerformed.ContainsKey(MLProject) Then
 				Return mPerformed.Item(MLProject)

@@ -32,12 +32,14 @@ Friend Class frmProjectProperties
         Me.DialogResult = DialogResult.Cancel
         Me.ShowDialog(controlToolWindow)
 
-        ClsProjectBindingSource.DataSource = GetType(clsProject)
         If Me.DialogResult = DialogResult.OK Then
             MLProject.EndEdit()
         Else
             MLProject.CancelEdit()
         End If
+        ' Detached only after the edit has ended, since the binding manager ends the edit of the
+        ' item it lets go of.
+        ClsProjectBindingSource.DataSource = GetType(clsProject)
         Return Me.DialogResult
     End Function
 

@@ -41,7 +41,7 @@ Friend Class frmSetLocalizable
         Else
             lblTitle.Text = ml_string(9192, "Making the forms not localizable")
         End If
-        Me.Show(controlToolWindow)
+        Me.Show()
         Try
             For Each foc As clsFormOrControl In Facs
                 lblComponent.Text = foc.InternalName

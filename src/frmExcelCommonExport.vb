@@ -209,8 +209,8 @@ Friend Class frmExcelCommonExport
                 SheetName = System.Text.RegularExpressions.Regex.Replace(mMLProject.ProjectName, "[\[\]\*\?/\\:]", "_")
                 If SheetName.Length > 31 Then SheetName = SheetName.Substring(0, 31)
             End If
-            Dim Sheets As Sheets = BookPart.Workbook.AppendChild(New Sheets())
-            Sheets.Append(New Sheet() With {.Id = BookPart.GetIdOfPart(SheetPart), .SheetId = 1UI, .Name = SheetName})
+            Dim SheetList As Sheets = BookPart.Workbook.AppendChild(New Sheets())
+            SheetList.Append(New Sheet() With {.Id = BookPart.GetIdOfPart(SheetPart), .SheetId = 1UI, .Name = SheetName})
 
             Dim Util As New clsOpenXmlUtil
             Util.CreateStyleSheet(BookPart)

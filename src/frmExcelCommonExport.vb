@@ -1,13 +1,10 @@
 Imports System.IO
-Imports DocumentFormat.OpenXml
-Imports DocumentFormat.OpenXml.Packaging
-Imports DocumentFormat.OpenXml.Spreadsheet
 
 ''' <summary>
 ''' The export twin of frmExcelCommonImport: writes the texts of the project (or, with the
 ''' multiple-project format, of all active projects) into an Excel workbook in one of the
-''' formats the import reads back. The simple formats are written into a new workbook; the
-''' structured format starts from the Excel template.
+''' formats the import reads back. Each format writes its sheet into a new or an existing
+''' workbook; the structured format starts from the Excel template.
 ''' </summary>
 Friend Class frmExcelCommonExport
 
@@ -37,6 +34,7 @@ Friend Class frmExcelCommonExport
             ExcelFormats = New List(Of ifSpreadsheet)
             ExcelFormats.Add(New clsOpenXmlSimpleFormat())
             ExcelFormats.Add(New clsOpenXmlMultipleProjectSimple())
+            ExcelFormats.Add(New clsOpenXmlStandardFormat())
             ExcelFormats.Add(New clsOpenXmlStructuredFormat())
             cboFormat.Items.Clear()
             For Each Format As ifSpreadsheet In ExcelFormats
@@ -140,7 +138,7 @@ Friend Class frmExcelCommonExport
             Exit Sub
         End If
         If File.Exists(FileName) Then
-            If clsMessage.ShowMessage(String.Format(ml_string(9262, "{0} exists already. Do you want to replace it?"), FileName), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then
+            If clsMessage.ShowMessage(String.Format(ml_string(9262, "{0} exists already. Do you want to write into it?"), FileName), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then
                 Exit Sub
             End If
         End If
@@ -169,12 +167,8 @@ Friend Class frmExcelCommonExport
             AddInSettings.SaveToRegistry()
 
             ExcelFormat = Format
-            If TypeOf Format Is clsOpenXmlStructuredFormat Then
-                Format.ExportToWorksheet(mMLProject, FileName, "Texts", cbResourceFallback.Checked, cbOnlyForStatus.Checked, _
-                                         cbBackgroundColours.Checked, cbEscapeSequences.Checked, cbExportNonSelected.Checked)
-            Else
-                ExportToNewWorkbook(Format, FileName)
-            End If
+            Format.ExportToWorksheet(mMLProject, FileName, SheetName(Format), cbResourceFallback.Checked, cbOnlyForStatus.Checked, _
+                                     cbBackgroundColours.Checked, cbEscapeSequences.Checked, cbExportNonSelected.Checked)
             ExcelFormat = Nothing
 
             Log("Excel export to {0} finished", FileName)
@@ -194,37 +188,14 @@ Friend Class frmExcelCommonExport
     End Sub
 
     ''' <summary>
-    ''' A new workbook with one sheet named after the project (or "Texts"), its style sheet, and the
-    ''' texts the format writes into the sheet.
+    ''' The sheet is named after the project, or after the solution for the multiple-project format.
     ''' </summary>
-    Private Sub ExportToNewWorkbook(ByVal Format As ifSpreadsheet, ByVal FileName As String)
-        Using Document As SpreadsheetDocument = SpreadsheetDocument.Create(FileName, SpreadsheetDocumentType.Workbook)
-            Dim BookPart As WorkbookPart = Document.AddWorkbookPart()
-            BookPart.Workbook = New Workbook()
-            Dim SheetPart As WorksheetPart = BookPart.AddNewPart(Of WorksheetPart)()
-            SheetPart.Worksheet = New Worksheet(New SheetData())
-            Dim SheetName As String = "Texts"
-            If Not Format.MultipleProject Then
-                ' Excel sheet names are at most 31 characters and exclude a few characters.
-                SheetName = System.Text.RegularExpressions.Regex.Replace(mMLProject.ProjectName, "[\[\]\*\?/\\:]", "_")
-                If SheetName.Length > 31 Then SheetName = SheetName.Substring(0, 31)
-            End If
-            Dim SheetList As Sheets = BookPart.Workbook.AppendChild(New Sheets())
-            SheetList.Append(New Sheet() With {.Id = BookPart.GetIdOfPart(SheetPart), .SheetId = 1UI, .Name = SheetName})
-
-            Dim Util As New clsOpenXmlUtil
-            Util.CreateStyleSheet(BookPart)
-            Dim Simple As clsOpenXmlSimpleFormat = TryCast(Format, clsOpenXmlSimpleFormat)
-            If Simple IsNot Nothing Then
-                Simple.Util = Util
-            End If
-
-            Format.ExportToOpenWorkbook(mMLProject, SheetPart, cbResourceFallback.Checked, cbOnlyForStatus.Checked, _
-                                        cbBackgroundColours.Checked, cbEscapeSequences.Checked)
-            SheetPart.Worksheet.Save()
-            BookPart.Workbook.Save()
-        End Using
-    End Sub
+    Private Function SheetName(ByVal Format As ifSpreadsheet) As String
+        If Format.MultipleProject Then
+            Return Path.GetFileNameWithoutExtension(oDte.Solution.FileName)
+        End If
+        Return mMLProject.ProjectName
+    End Function
 
     Private Sub ExcelFormat_ProgressText(ByVal Text As String) Handles ExcelFormat.ProgressText
         lblProgress.Text = Text
@@ -233,12 +204,12 @@ Friend Class frmExcelCommonExport
 
     Private Sub ExcelFormat_ProgressInit(ByVal Value As Integer, ByVal Max As Integer) Handles ExcelFormat.ProgressInit
         pbProgress.Minimum = 0
-        pbProgress.Maximum = System.Math.Max(Max, 1)
-        pbProgress.Value = System.Math.Max(0, System.Math.Min(Value, pbProgress.Maximum))
+        pbProgress.Maximum = Math.Max(Max, 1)
+        pbProgress.Value = Math.Max(0, Math.Min(Value, pbProgress.Maximum))
     End Sub
 
     Private Sub ExcelFormat_ProgressValue(ByVal Value As Integer) Handles ExcelFormat.ProgressValue
-        pbProgress.Value = System.Math.Max(0, System.Math.Min(Value, pbProgress.Maximum))
+        pbProgress.Value = Math.Max(0, Math.Min(Value, pbProgress.Maximum))
     End Sub
 
     Private Sub btHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btHelp.Click

@@ -63,9 +63,10 @@ Public Class DteStandIn
         End Get
     End Property
 
+    ''' <summary>The active document window; with none, a tool window is active, as in Visual Studio: the Output window.</summary>
     Public ReadOnly Property ActiveWindow As EnvDTE.Window Implements EnvDTE.DTE.ActiveWindow, EnvDTE80.DTE2.ActiveWindow
         Get
-            Return DocumentHooks.GetActiveWindow(Me)
+            Return If(DocumentHooks.GetActiveWindow(Me), mWindows.Item(EnvDTE.Constants.vsWindowKindOutput))
         End Get
     End Property
 

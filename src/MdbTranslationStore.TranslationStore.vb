@@ -161,6 +161,7 @@ Partial Public Class MdbTranslationStore
             Else
                 CheckXmlDatabaseVersion()
             End If
+            SaveHashIfNoTranslations()
             Return True
         Catch theError As Exception
             Using FormToShow As New frmError()
@@ -528,6 +529,16 @@ Partial Public Class MdbTranslationStore
             mPdbAdoNetConnection = Nothing
         End If
         Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A store without translations gets its status hash when it opens: the trial's
+    ''' CheckHashAttribute takes a store without one for a store edited directly.
+    ''' </summary>
+    Protected Sub SaveHashIfNoTranslations()
+        If GeneralTexts.Select().Length = 0 AndAlso GeneralAttributes.FindByName("StatusHash") Is Nothing Then
+            SaveHashAttribute()
+        End If
     End Sub
 
     ''' <summary>

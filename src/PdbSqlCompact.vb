@@ -75,6 +75,7 @@ Friend Class PdbSqlCompact
             GeneralIds.StringIDColumn.AutoIncrementStep = 1
             GeneralIds.StringIDColumn.AutoIncrementSeed = If(GeneralIds.Rows.Count = 0, 1, CLng(GeneralIds.Compute("Max(StringID)", String.Empty)) + 1)
             InitFromLoadedTables(FileName, ReadOnlyFile)
+            SaveHashIfNoTranslations()
             If IsNew AndAlso Project IsNot Nothing Then
                 Log("Adding file to project: " & FileName)
                 Project.ProjectItems.AddFromFile(FileName)

@@ -238,7 +238,7 @@ Partial Public Class ctlToolWindow
 		Dim Translation As ITranslation = Nothing
 		Dim MLProject = Node.MLProject
 
-		Dim ToIetfTag = ToLanguage.IetfTag(MLProject)
+		Dim ToIetfTag = ToLanguage.IetfTag
 
 		' The escapes belong to the text from the last PreProcessOnlineTranslation call. They are
 		' cleared once restored, and the next language's preprocessing sets them again.

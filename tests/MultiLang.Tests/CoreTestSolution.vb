@@ -32,6 +32,27 @@ Friend NotInheritable Class CoreTestSolution
         MLProject = New MultiLang.clsProject(Session.Dte.Solution.Projects.Item(1))
     End Sub
 
+    ''' <summary>
+    ''' Sites the package (its settings) and opens the project's store: a new XML store with
+    ''' English as the original language and the given other languages.
+    ''' </summary>
+    Public Sub OpenStore(ParamArray ietfTags As String())
+        Session.LoadPackage()
+        Assert.Equal(System.Windows.Forms.DialogResult.OK, MLProject.OpenDataStore())
+        For Each tag In {"en-US"}.Concat(ietfTags)
+            MLProject.Languages.AddToPdb(New MultiLang.MyCultureInfo(New Globalization.CultureInfo(tag)), MLProject.TranslationStore)
+        Next
+    End Sub
+
+    ''' <summary>A new string ID with its text in the given languages (tag, text pairs).</summary>
+    Public Function NewString(ParamArray tagsAndTexts As String()) As Integer
+        Dim id As Integer = MLProject.GetNewStringIDValue()
+        For i As Integer = 0 To tagsAndTexts.Length - 1 Step 2
+            MLProject.StoreText(id, MLProject.Languages.GetByIetfTag(tagsAndTexts(i)), tagsAndTexts(i + 1), MultiLang.ITranslation.enumTranslationStatus.tsEdited)
+        Next
+        Return id
+    End Function
+
     Public Function Item(name As String) As EnvDTE.ProjectItem
         Return MLProject.GetPit(name)
     End Function

@@ -85,6 +85,7 @@ Public Class HostSession
 
     Public Sub ShowToolWindow(pane As ToolWindowPane) Implements IStandInHost.ShowToolWindow
         If Not ShownToolWindows.Contains(pane) Then ShownToolWindows.Add(pane)
+        Dte.ToolWindowShown(pane.Caption, pane.GetType().GUID.ToString("B"), pane.Window)
         RaiseEvent ToolWindowShown(pane)
     End Sub
 

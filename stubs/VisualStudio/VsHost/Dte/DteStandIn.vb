@@ -8,6 +8,7 @@ Public Class DteStandIn
     Private ReadOnly mWindows As WindowsStandIn
     Private ReadOnly mEvents As EventsStandIn
     Private ReadOnly mSourceControl As SourceControlStandIn
+    Private mActiveToolWindow As EnvDTE.Window
 
     ''' <summary>The Output window; its panes write to the host's output pane and standard output.</summary>
     Public ReadOnly OutputWindow As OutputWindowStandIn
@@ -63,11 +64,17 @@ Public Class DteStandIn
         End Get
     End Property
 
+    ''' <summary>The active document's window; else, as some window is always active in Visual Studio, the last tool window shown.</summary>
     Public ReadOnly Property ActiveWindow As EnvDTE.Window Implements EnvDTE.DTE.ActiveWindow, EnvDTE80.DTE2.ActiveWindow
         Get
-            Return DocumentHooks.GetActiveWindow(Me)
+            Return If(DocumentHooks.GetActiveWindow(Me), If(mActiveToolWindow, mWindows.Item(EnvDTE.Constants.vsWindowKindOutput)))
         End Get
     End Property
+
+    ''' <summary>Called when the host shows a package's tool window: it joins the windows and becomes the active one.</summary>
+    Public Sub ToolWindowShown(caption As String, objectKind As String, content As Object)
+        mActiveToolWindow = mWindows.AddToolWindow(caption, objectKind, content)
+    End Sub
 
     ''' <summary>The stand-in is always in design mode: it neither builds nor debugs.</summary>
     Public ReadOnly Property Mode As EnvDTE.vsIDEMode Implements EnvDTE.DTE.Mode, EnvDTE80.DTE2.Mode

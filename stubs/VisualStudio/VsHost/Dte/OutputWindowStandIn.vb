@@ -1,21 +1,31 @@
-' Part of the Visual Studio stand-in (VsHost): the windows collection (EnvDTE.Windows) and the Output
-' tool window (EnvDTE.Window, EnvDTE.OutputWindow) with its named panes (EnvDTE.OutputWindowPanes,
+' Part of the Visual Studio stand-in (VsHost): the windows collection (EnvDTE.Windows), tool windows
+' (EnvDTE.Window: the Output window and the package's tool window), the Output window (EnvDTE.OutputWindow) with its named panes (EnvDTE.OutputWindowPanes,
 ' EnvDTE.OutputWindowPane). Text written to a pane goes to the host's output pane and to standard output.
 
-''' <summary>EnvDTE.Windows: the Output window and the windows of open documents.</summary>
+''' <summary>EnvDTE.Windows: the tool windows and the windows of open documents.</summary>
 Public Class WindowsStandIn
     Implements EnvDTE.Windows
 
     Private ReadOnly mDte As DteStandIn
-    Private ReadOnly mOutput As OutputToolWindowStandIn
+    Private ReadOnly mToolWindows As New List(Of ToolWindowStandIn)
 
     Public Sub New(dte As DteStandIn)
         mDte = dte
-        mOutput = New OutputToolWindowStandIn(dte, Me)
+        mToolWindows.Add(New ToolWindowStandIn(dte, Me, "Output", EnvDTE.Constants.vsWindowKindOutput, dte.OutputWindow))
     End Sub
 
+    ''' <summary>Adds the window of a tool window the host shows (once per kind) and returns it.</summary>
+    Friend Function AddToolWindow(caption As String, objectKind As String, content As Object) As ToolWindowStandIn
+        Dim window = mToolWindows.FirstOrDefault(Function(w) String.Equals(w.ObjectKind, objectKind, StringComparison.OrdinalIgnoreCase))
+        If window Is Nothing Then
+            window = New ToolWindowStandIn(mDte, Me, caption, objectKind, content)
+            mToolWindows.Add(window)
+        End If
+        Return window
+    End Function
+
     Private Function All() As List(Of EnvDTE.Window)
-        Dim list As New List(Of EnvDTE.Window) From {mOutput}
+        Dim list As New List(Of EnvDTE.Window)(mToolWindows)
         list.AddRange(DocumentHooks.GetDocumentWindows(mDte))
         Return list
     End Function
@@ -66,27 +76,33 @@ Public Class WindowsStandIn
 #End Region
 End Class
 
-''' <summary>The Output tool window (EnvDTE.Window whose Object is the OutputWindow).</summary>
-Public Class OutputToolWindowStandIn
+''' <summary>A tool window (EnvDTE.Window): the Output window, or the window of a package's tool window.</summary>
+Public Class ToolWindowStandIn
     Implements EnvDTE.Window
 
     Private ReadOnly mDte As DteStandIn
     Private ReadOnly mCollection As WindowsStandIn
+    Private ReadOnly mCaption As String
+    Private ReadOnly mObjectKind As String
+    Private ReadOnly mObject As Object
 
-    Public Sub New(dte As DteStandIn, collection As WindowsStandIn)
+    Public Sub New(dte As DteStandIn, collection As WindowsStandIn, caption As String, objectKind As String, content As Object)
         mDte = dte
         mCollection = collection
+        mCaption = caption
+        mObjectKind = objectKind
+        mObject = content
     End Sub
 
     Public ReadOnly Property [Object] As Object Implements EnvDTE.Window.Object
         Get
-            Return mDte.OutputWindow
+            Return mObject
         End Get
     End Property
 
     Public ReadOnly Property ObjectKind As String Implements EnvDTE.Window.ObjectKind
         Get
-            Return EnvDTE.Constants.vsWindowKindOutput
+            Return mObjectKind
         End Get
     End Property
 
@@ -98,14 +114,14 @@ Public Class OutputToolWindowStandIn
 
     Public Property Caption As String Implements EnvDTE.Window.Caption
         Get
-            Return "Output"
+            Return mCaption
         End Get
         Set(value As String)
             Throw New NotImplementedException()
         End Set
     End Property
 
-    ''' <summary>The host's output pane is always shown.</summary>
+    ''' <summary>The host shows its tool windows all the time.</summary>
     Public Property Visible As Boolean Implements EnvDTE.Window.Visible
         Get
             Return True

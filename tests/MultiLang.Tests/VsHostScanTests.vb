@@ -1,0 +1,96 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports TreeGridViewVirtual
+
+''' <summary>
+''' The start as VsHost runs it, over a copy of the sample solution: the host's main window opens the solution,
+''' sites the package and runs its command; in the tool window the sample's project is chosen and fully rescanned.
+''' </summary>
+Public Class VsHostScanTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "VsHostScanTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+
+    Public Sub New()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
+        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
+            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(Target))
+            File.Copy(f, Target)
+        Next
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+    End Sub
+
+    ''' <summary>Every text of the grid's rows, the rows under collapsed nodes included.</summary>
+    Private Shared Function OriginalTexts(ByVal Nodes As TreeGridNodeCollection) As List(Of String)
+        Dim Texts As New List(Of String)
+        For Each Node As TreeGridNode In Nodes
+            Dim Row = TryCast(Node, clsLanguageGridRow)
+            If Row IsNot Nothing AndAlso Row.OriginalText <> "" Then Texts.Add(Row.OriginalText)
+            Texts.AddRange(OriginalTexts(Node.Nodes))
+        Next
+        Return Texts
+    End Function
+
+    <Fact>
+    Public Sub AFullRescanOfTheSampleListsItsControlTextsAndSourceStrings()
+        ' A project seen for the first time asks for its original language, and the trial says its new
+        ' store has no status hash yet: the answerer accepts each question as the user's Enter would.
+        Using Answerer As New DialogAnswerer(), Main As New VsHost.MainForm(mSession)
+            ' Showing the main window loads the package; its Tools > Multi-Language runs the package's command.
+            Main.Show()
+            Assert.NotNull(mSession.Package)
+            Main.mnuToolsMultiLanguage.PerformClick()
+            Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+            Dim Project As clsProject = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+            Assert.Equal("Sample", Project.ProjectName)
+
+            Ctl.cboProjects.SelectedItem = Project
+            Assert.Contains(Project, ActiveProjects)
+            Ctl.tsmiFullRescanAllProjects.PerformClick()
+
+            ' The form's texts come from its designer code, the strings from the form's and the module's code.
+            Dim ControlTexts = OriginalTexts(Ctl.tgvControls.Nodes)
+            For Each Expected In {"Greeting", "Your name:", "Say hello", "Close"}
+                Assert.Contains(Expected, ControlTexts)
+            Next
+            Assert.DoesNotContain("btnGreet", ControlTexts)
+            Dim SourceTexts = OriginalTexts(Ctl.tgvSource.Nodes)
+            For Each Expected In {"Greeting", "Hello, whoever you are!", "Hello, ", "!"}
+                Assert.Contains(Expected, SourceTexts)
+            Next
+            Main.Close()
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+
+    ''' <summary>While it lives, accepts every dialog the package shows (its default button), as a user pressing Enter.</summary>
+    Private NotInheritable Class DialogAnswerer
+        Implements IDisposable
+
+        Private WithEvents mTimer As New Timer With {.Interval = 200}
+
+        Public Sub New()
+            mTimer.Start()
+        End Sub
+
+        Private Sub mTimer_Tick(sender As Object, e As EventArgs) Handles mTimer.Tick
+            For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                If Dialog.AcceptButton IsNot Nothing Then
+                    Dialog.AcceptButton.PerformClick()
+                Else
+                    Dialog.DialogResult = DialogResult.OK
+                End If
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            mTimer.Dispose()
+        End Sub
+    End Class
+End Class

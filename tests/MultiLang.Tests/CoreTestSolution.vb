@@ -39,6 +39,7 @@ Friend NotInheritable Class CoreTestSolution
     Public Sub OpenStore(ParamArray ietfTags As String())
         Session.LoadPackage()
         Assert.Equal(System.Windows.Forms.DialogResult.OK, MLProject.OpenDataStore())
+        MLProject.ProjectInfo.SetStringAttribute("OriginalLanguageIetfTag", "en-US")
         For Each tag In {"en-US"}.Concat(ietfTags)
             MLProject.Languages.AddToPdb(New MultiLang.MyCultureInfo(New Globalization.CultureInfo(tag)), MLProject.TranslationStore)
         Next

@@ -319,7 +319,7 @@ Namespace GlobalDatabaseTableAdapters
             Me._commandCollection(4).Parameters.Add(New Global.System.Data.OleDb.OleDbParameter("LanguageID", Global.System.Data.OleDb.OleDbType.[Integer], 0, Global.System.Data.ParameterDirection.Input, CType(0, Byte), CType(0, Byte), "", Global.System.Data.DataRowVersion.Current, False, Nothing))
             Me._commandCollection(5) = New Global.System.Data.OleDb.OleDbCommand()
             Me._commandCollection(5).Connection = Me.Connection
-            Me._commandCollection(5).CommandText = "SELECT T.TextID, T.StringID, T.LanguageID, T.LanguageText, T.AcceleratorPosition, T.PreferredTranslation FROM GeneralTexts T INNER JOIN Languages L ON T.LanguageID = L.LanguageID WHERE L.NeutralID = ? AND T.LanguageText = ?"
+            Me._commandCollection(5).CommandText = "SELECT T.TextID, T.StringID, T.LanguageID, T.LanguageText, T.AcceleratorPosition, T.PreferredTranslation FROM GeneralTexts T INNER JOIN Languages L ON T.LanguageID = L.LanguageID WHERE L.NeutralID = ? AND T.LanguageText LIKE ?"
             Me._commandCollection(5).CommandType = Global.System.Data.CommandType.Text
             Me._commandCollection(5).Parameters.Add(New Global.System.Data.OleDb.OleDbParameter("NeutralID", Global.System.Data.OleDb.OleDbType.[Integer], 0, Global.System.Data.ParameterDirection.Input, CType(0, Byte), CType(0, Byte), "", Global.System.Data.DataRowVersion.Current, False, Nothing))
             Me._commandCollection(5).Parameters.Add(New Global.System.Data.OleDb.OleDbParameter("LanguageText", Global.System.Data.OleDb.OleDbType.WChar, 0, Global.System.Data.ParameterDirection.Input, CType(0, Byte), CType(0, Byte), "", Global.System.Data.DataRowVersion.Current, False, Nothing))

@@ -132,6 +132,41 @@ Public Class DataStoreTests
         Assert.True(Info2.GetBooleanAttribute("Dirty"))
     End Sub
 
+    ''' <summary>
+    ''' A project opened for the first time gets its store as the program makes it: clsProject's
+    ''' OpenDataStore finds none, creates {Project}_ml.xml (the default storage) in the project's
+    ''' folder, adds it to the project and opens it, without asking or warning the user.
+    ''' </summary>
+    <Fact>
+    Public Sub OpeningAProject_CreatesItsXmlStoreInTheProject()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
+        My.Computer.FileSystem.CopyDirectory(Sample, mDir)
+        Dim Dialogs As New List(Of String)
+        Dim Closer As New System.Windows.Forms.Timer With {.Interval = 500}
+        AddHandler Closer.Tick, Sub()
+                                    For Each F As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
+                                        If F.Modal Then
+                                            Dialogs.Add(F.Text)
+                                            F.Close()
+                                        End If
+                                    Next
+                                End Sub
+        Using Session As New VsHost.HostSession(Path.Combine(mDir, "Sample.sln"))
+            Assert.Null(Session.LoadPackage())
+            Session.PackageCommands()(0).Invoke()
+            Dim Ctl As ctlToolWindow = CType(Session.ShownToolWindows(0).Window, ctlToolWindow)
+            Dim Project As clsProject = Ctl.cboProjects.Items.OfType(Of clsProject)().First()
+            Closer.Start()
+            Dim Result As System.Windows.Forms.DialogResult = Project.OpenDataStore()
+            Closer.Stop()
+            Assert.Empty(Dialogs)
+            Assert.Equal(System.Windows.Forms.DialogResult.OK, Result)
+            Assert.IsType(Of MdbTranslationStore)(Project.TranslationStore)
+            Assert.True(File.Exists(Path.Combine(mDir, "Sample", "Sample_ml.xml")))
+            Assert.Contains("Sample_ml.xml", File.ReadAllText(Path.Combine(mDir, "Sample", "Sample.vbproj")))
+        End Using
+    End Sub
+
     ''' <summary>Saves a text in two languages and returns the string ID.</summary>
     Private Shared Function SaveTwoLanguages(Db As IGlobalDatabase, Original As String, Translation As String, ByRef En As IGdbLanguagesRow, ByRef De As IGdbLanguagesRow) As Integer
         En = Db.AddCultureInfoToGlobalDb(New CultureInfo("en-US"))

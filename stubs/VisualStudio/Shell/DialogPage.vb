@@ -64,7 +64,7 @@ Namespace Microsoft.VisualStudio.Shell
                 If props.TryGetValue(CStr(setting.Attribute("Name")), prop) Then
                     Try
                         prop.SetValue(Me, prop.Converter.ConvertFromInvariantString(setting.Value))
-                    Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is NotSupportedException OrElse TypeOf ex.InnerException Is FormatException
+                    Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is NotSupportedException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex.InnerException Is FormatException
                     End Try
                 End If
             Next

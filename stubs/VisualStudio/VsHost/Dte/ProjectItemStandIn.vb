@@ -226,6 +226,7 @@ Public Class ProjectItemStandIn
         End If
         DocumentHooks.CloseDocument(mFullPath)
         If FileItem IsNot Nothing Then Project.File.RemoveItem(FileItem)
+        If mIsSolutionItem Then Project.Solution.WriteSolutionItem(Project, mFullPath, False)
         If IsFolder AndAlso Project.File IsNot Nothing Then Project.File.RemoveFolder(mFullPath)
         If Owner IsNot Nothing Then Owner.Detach(Me)
         Project.Solution.HostDte.EventSource.RaiseItemRemoved(Me)
@@ -376,6 +377,7 @@ Public Class ProjectItemsStandIn
     ''' in the project returns its item. Added to a file's items, it becomes dependent on that file; else it goes to the folder of its path.
     ''' </summary>
     Public Function AddFromFile(FileName As String) As EnvDTE.ProjectItem Implements EnvDTE.ProjectItems.AddFromFile
+        If mProject.IsSolutionFolder Then Return AddSolutionItem(FileName)
         If mProject.File Is Nothing Then Throw New InvalidOperationException("Files cannot be added to " & mProject.Name)
         Dim full = mProject.File.ToFull(FileName)
         Dim existing = mProject.FindItem(full)
@@ -391,6 +393,18 @@ Public Class ProjectItemsStandIn
         Else
             mProject.PlaceByPath(item)
         End If
+        mProject.Solution.HostDte.EventSource.RaiseItemAdded(item)
+        Return item
+    End Function
+
+    ''' <summary>A solution folder's file: written into the folder's SolutionItems section of the .sln.</summary>
+    Private Function AddSolutionItem(FileName As String) As EnvDTE.ProjectItem
+        Dim full = mProject.Solution.ToFull(FileName)
+        Dim existing = List.FirstOrDefault(Function(i) i.SubProjectValue Is Nothing AndAlso String.Equals(i.FullPath, full, StringComparison.OrdinalIgnoreCase))
+        If existing IsNot Nothing Then Return existing
+        Dim item As New ProjectItemStandIn(mProject, full, isSolutionItem:=True)
+        Attach(item)
+        mProject.Solution.WriteSolutionItem(mProject, full, True)
         mProject.Solution.HostDte.EventSource.RaiseItemAdded(item)
         Return item
     End Function

@@ -25,12 +25,15 @@ Public Class ProjectStandIn
 
     ''' <summary>The solution folder this project is nested in, or Nothing.</summary>
     Friend ParentFolder As ProjectStandIn
+    ''' <summary>The project's GUID in the .sln.</summary>
+    Friend ReadOnly ProjectGuid As String
     ''' <summary>The item of the solution folder that stands for this project.</summary>
     Friend FolderItem As ProjectItemStandIn
 
-    Public Sub New(solution As SolutionStandIn, name As String, typeGuid As String, relativePath As String)
+    Public Sub New(solution As SolutionStandIn, name As String, typeGuid As String, relativePath As String, Optional projectGuid As String = Nothing)
         Me.Solution = solution
         mName = name
+        Me.ProjectGuid = If(projectGuid, Guid.NewGuid().ToString("B").ToUpperInvariant())
         mItems = New ProjectItemsStandIn(Me, Me)
         mProperties = New PropertiesStandIn(solution.HostDte, Me)
         If String.Equals(typeGuid, SolutionStandIn.SolutionFolderTypeGuid, StringComparison.OrdinalIgnoreCase) Then

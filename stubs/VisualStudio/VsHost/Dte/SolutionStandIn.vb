@@ -7,7 +7,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 
 Public Class SolutionStandIn
-    Implements EnvDTE.Solution
+    Implements EnvDTE.Solution, EnvDTE80.Solution2
 
     Friend Const SolutionFolderTypeGuid As String = "{2150E333-8FDC-42A3-9474-1A3956D46DE8}"
 
@@ -41,7 +41,7 @@ Public Class SolutionStandIn
     Private Shared ReadOnly PairLine As New Regex("^\s*(?<a>[^=]+?)\s*=\s*(?<b>.+?)\s*$")
 
     ''' <summary>Reads the .sln: its Project lines, solution folders' files, and which project nests in which folder.</summary>
-    Public Sub Open(FileName As String) Implements EnvDTE._Solution.Open
+    Public Sub Open(FileName As String) Implements EnvDTE._Solution.Open, EnvDTE80.Solution2.Open
         mFileName = Path.GetFullPath(FileName)
         AllProjects.Clear()
         Dim byGuid As New Dictionary(Of String, ProjectStandIn)(StringComparer.OrdinalIgnoreCase)
@@ -51,7 +51,7 @@ Public Class SolutionStandIn
         For Each line In File.ReadAllLines(mFileName)
             Dim m = ProjectLine.Match(line)
             If m.Success Then
-                current = New ProjectStandIn(Me, m.Groups("name").Value, m.Groups("type").Value, m.Groups("path").Value)
+                current = New ProjectStandIn(Me, m.Groups("name").Value, m.Groups("type").Value, m.Groups("path").Value, m.Groups("guid").Value)
                 AllProjects.Add(current)
                 byGuid(m.Groups("guid").Value) = current
             ElseIf line.Trim() = "EndProject" Then
@@ -83,25 +83,25 @@ Public Class SolutionStandIn
         Return Path.GetFullPath(p)
     End Function
 
-    Public ReadOnly Property IsOpen As Boolean Implements EnvDTE._Solution.IsOpen
+    Public ReadOnly Property IsOpen As Boolean Implements EnvDTE._Solution.IsOpen, EnvDTE80.Solution2.IsOpen
         Get
             Return mFileName.Length > 0
         End Get
     End Property
 
-    Public ReadOnly Property FileName As String Implements EnvDTE._Solution.FileName
+    Public ReadOnly Property FileName As String Implements EnvDTE._Solution.FileName, EnvDTE80.Solution2.FileName
         Get
             Return mFileName
         End Get
     End Property
 
-    Public ReadOnly Property FullName As String Implements EnvDTE._Solution.FullName
+    Public ReadOnly Property FullName As String Implements EnvDTE._Solution.FullName, EnvDTE80.Solution2.FullName
         Get
             Return mFileName
         End Get
     End Property
 
-    Public ReadOnly Property Projects As EnvDTE.Projects Implements EnvDTE._Solution.Projects
+    Public ReadOnly Property Projects As EnvDTE.Projects Implements EnvDTE._Solution.Projects, EnvDTE80.Solution2.Projects
         Get
             Return mProjects
         End Get
@@ -114,40 +114,40 @@ Public Class SolutionStandIn
         End Get
     End Property
 
-    Public ReadOnly Property Count As Integer Implements EnvDTE._Solution.Count
+    Public ReadOnly Property Count As Integer Implements EnvDTE._Solution.Count, EnvDTE80.Solution2.Count
         Get
             Return mProjects.Count
         End Get
     End Property
 
-    Public Function Item(index As Object) As EnvDTE.Project Implements EnvDTE._Solution.Item
+    Public Function Item(index As Object) As EnvDTE.Project Implements EnvDTE._Solution.Item, EnvDTE80.Solution2.Item
         Return mProjects.Item(index)
     End Function
 
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator, EnvDTE._Solution.GetEnumerator
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator, EnvDTE._Solution.GetEnumerator, EnvDTE80.Solution2.GetEnumerator
         Return mProjects.GetEnumerator()
     End Function
 
-    Public ReadOnly Property SolutionBuild As EnvDTE.SolutionBuild Implements EnvDTE._Solution.SolutionBuild
+    Public ReadOnly Property SolutionBuild As EnvDTE.SolutionBuild Implements EnvDTE._Solution.SolutionBuild, EnvDTE80.Solution2.SolutionBuild
         Get
             Return mBuild
         End Get
     End Property
 
-    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE._Solution.DTE
+    Public ReadOnly Property DTE As EnvDTE.DTE Implements EnvDTE._Solution.DTE, EnvDTE80.Solution2.DTE
         Get
             Return mDte
         End Get
     End Property
 
-    Public ReadOnly Property Parent As EnvDTE.DTE Implements EnvDTE._Solution.Parent
+    Public ReadOnly Property Parent As EnvDTE.DTE Implements EnvDTE._Solution.Parent, EnvDTE80.Solution2.Parent
         Get
             Return mDte
         End Get
     End Property
 
     ''' <summary>The project item of a file anywhere in the solution, or Nothing.</summary>
-    Public Function FindProjectItem(FileName As String) As EnvDTE.ProjectItem Implements EnvDTE._Solution.FindProjectItem
+    Public Function FindProjectItem(FileName As String) As EnvDTE.ProjectItem Implements EnvDTE._Solution.FindProjectItem, EnvDTE80.Solution2.FindProjectItem
         Dim full = ToFull(FileName)
         For Each p In AllProjects
             Dim found = p.FindItem(full)
@@ -157,7 +157,7 @@ Public Class SolutionStandIn
     End Function
 
     ''' <summary>Adds an existing project file to the solution (a Project line in the .sln) and returns it.</summary>
-    Public Function AddFromFile(FileName As String, Optional Exclusive As Boolean = False) As EnvDTE.Project Implements EnvDTE._Solution.AddFromFile
+    Public Function AddFromFile(FileName As String, Optional Exclusive As Boolean = False) As EnvDTE.Project Implements EnvDTE._Solution.AddFromFile, EnvDTE80.Solution2.AddFromFile
         Dim full = ToFull(FileName)
         Dim existing = AllProjects.FirstOrDefault(Function(p) String.Equals(p.FullName, full, StringComparison.OrdinalIgnoreCase))
         If existing IsNot Nothing Then Return existing
@@ -168,14 +168,14 @@ Public Class SolutionStandIn
         Dim lines = File.ReadAllLines(mFileName).ToList()
         Dim at = lines.FindIndex(Function(l) l.Trim() = "Global")
         If at < 0 Then at = lines.Count
-        lines.Insert(at, "Project(""" & typeGuid & """) = """ & project.Name & """, """ & rel & """, """ & Guid.NewGuid().ToString("B").ToUpperInvariant() & """")
+        lines.Insert(at, "Project(""" & typeGuid & """) = """ & project.Name & """, """ & rel & """, """ & project.ProjectGuid & """")
         lines.Insert(at + 1, "EndProject")
-        File.WriteAllLines(mFileName, lines, New UTF8Encoding(True))
+        WriteSolutionFile(lines)
         Return project
     End Function
 
     ''' <summary>Takes a project out of the solution (its Project line and nesting); its files stay.</summary>
-    Public Sub Remove(proj As EnvDTE.Project) Implements EnvDTE._Solution.Remove
+    Public Sub Remove(proj As EnvDTE.Project) Implements EnvDTE._Solution.Remove, EnvDTE80.Solution2.Remove
         Dim project = TryCast(proj, ProjectStandIn)
         If project Is Nothing OrElse Not AllProjects.Contains(project) Then Return
         If project.ParentFolder IsNot Nothing Then project.ParentFolder.RemoveSubProject(project)
@@ -190,8 +190,14 @@ Public Class SolutionStandIn
             Dim endAt = lines.FindIndex(at, Function(l) l.Trim() = "EndProject")
             lines.RemoveRange(at, endAt - at + 1)
             lines.RemoveAll(Function(l) l.IndexOf(guid, StringComparison.OrdinalIgnoreCase) >= 0)
-            File.WriteAllLines(mFileName, lines, New UTF8Encoding(True))
+            WriteSolutionFile(lines)
         End If
+    End Sub
+
+    ''' <summary>Writes the .sln's lines back in its own line-break style.</summary>
+    Private Sub WriteSolutionFile(lines As List(Of String))
+        Dim newLine = If(File.ReadAllText(mFileName).Contains(vbCrLf), vbCrLf, vbLf)
+        File.WriteAllText(mFileName, String.Join(newLine, lines) & newLine, New UTF8Encoding(True))
     End Sub
 
     Friend Function RelativeToSolution(fullPath As String) As String
@@ -200,13 +206,69 @@ Public Class SolutionStandIn
         Return rel.Replace(Path.DirectorySeparatorChar, "\"c)
     End Function
 
+    ''' <summary>Adds a solution folder (a Project line of the solution folder type in the .sln) and returns it.</summary>
+    Public Function AddSolutionFolder(Name As String) As EnvDTE.Project Implements EnvDTE80.Solution2.AddSolutionFolder
+        If TopProjects.Any(Function(p) p.IsSolutionFolder AndAlso String.Equals(p.Name, Name, StringComparison.OrdinalIgnoreCase)) Then
+            Throw New ArgumentException("The solution already has a folder named " & Name)
+        End If
+        Dim folder As New ProjectStandIn(Me, Name, SolutionFolderTypeGuid, Name)
+        AllProjects.Add(folder)
+        Dim lines = File.ReadAllLines(mFileName).ToList()
+        Dim at = lines.FindIndex(Function(l) l.Trim() = "Global")
+        If at < 0 Then at = lines.Count
+        lines.Insert(at, "Project(""" & SolutionFolderTypeGuid & """) = """ & Name & """, """ & Name & """, """ & folder.ProjectGuid & """")
+        lines.Insert(at + 1, "EndProject")
+        WriteSolutionFile(lines)
+        Return folder
+    End Function
+
+    ''' <summary>Writes a file of a solution folder into the folder's SolutionItems section of the .sln (or takes it out).</summary>
+    Friend Sub WriteSolutionItem(folder As ProjectStandIn, fullPath As String, add As Boolean)
+        Dim rel = RelativeToSolution(fullPath)
+        Dim lines = File.ReadAllLines(mFileName).ToList()
+        Dim at = lines.FindIndex(Function(l) ProjectLine.Match(l).Success AndAlso String.Equals(ProjectLine.Match(l).Groups("guid").Value, folder.ProjectGuid, StringComparison.OrdinalIgnoreCase))
+        If at < 0 Then Return
+        Dim endAt = lines.FindIndex(at, Function(l) l.Trim() = "EndProject")
+        Dim sectionAt = lines.FindIndex(at, endAt - at, Function(l) l.Trim().StartsWith("ProjectSection(SolutionItems)"))
+        If add Then
+            If sectionAt < 0 Then
+                lines.Insert(endAt, vbTab & "EndProjectSection")
+                lines.Insert(endAt, vbTab & "ProjectSection(SolutionItems) = preProject")
+                sectionAt = endAt
+            End If
+            lines.Insert(sectionAt + 1, vbTab & vbTab & rel & " = " & rel)
+        Else
+            For i = endAt - 1 To at + 1 Step -1
+                Dim pair = PairLine.Match(lines(i))
+                If pair.Success AndAlso String.Equals(pair.Groups("a").Value, rel, StringComparison.OrdinalIgnoreCase) Then lines.RemoveAt(i)
+            Next
+        End If
+        WriteSolutionFile(lines)
+    End Sub
+
+    Private Function TemplatePathOfSolution2(projectType As String) As String Implements EnvDTE80.Solution2.get_TemplatePath
+        Throw New NotImplementedException()
+    End Function
+
+    Private Function ExtenderOfSolution2(extenderName As String) As Object Implements EnvDTE80.Solution2.get_Extender
+        Throw New NotImplementedException()
+    End Function
+
+    Public Function GetProjectTemplate(TemplateName As String, Language As String) As String Implements EnvDTE80.Solution2.GetProjectTemplate
+        Throw New NotImplementedException()
+    End Function
+
+    Public Function GetProjectItemTemplate(TemplateName As String, Language As String) As String Implements EnvDTE80.Solution2.GetProjectItemTemplate
+        Throw New NotImplementedException()
+    End Function
+
 #Region "Members the package does not call"
-    Public ReadOnly Property [Properties]() As EnvDTE.Properties Implements EnvDTE._Solution.Properties
+    Public ReadOnly Property [Properties]() As EnvDTE.Properties Implements EnvDTE._Solution.Properties, EnvDTE80.Solution2.Properties
         Get
             Throw New NotImplementedException()
         End Get
     End Property
-    Public Property [IsDirty]() As Boolean Implements EnvDTE._Solution.IsDirty
+    Public Property [IsDirty]() As Boolean Implements EnvDTE._Solution.IsDirty, EnvDTE80.Solution2.IsDirty
         Get
             Throw New NotImplementedException()
         End Get
@@ -219,7 +281,7 @@ Public Class SolutionStandIn
             Throw New NotImplementedException()
         End Get
     End Property
-    Public Property [Saved]() As Boolean Implements EnvDTE._Solution.Saved
+    Public Property [Saved]() As Boolean Implements EnvDTE._Solution.Saved, EnvDTE80.Solution2.Saved
         Get
             Throw New NotImplementedException()
         End Get
@@ -227,12 +289,12 @@ Public Class SolutionStandIn
             Throw New NotImplementedException()
         End Set
     End Property
-    Public ReadOnly Property [Globals]() As EnvDTE.Globals Implements EnvDTE._Solution.Globals
+    Public ReadOnly Property [Globals]() As EnvDTE.Globals Implements EnvDTE._Solution.Globals, EnvDTE80.Solution2.Globals
         Get
             Throw New NotImplementedException()
         End Get
     End Property
-    Public ReadOnly Property [AddIns]() As EnvDTE.AddIns Implements EnvDTE._Solution.AddIns
+    Public ReadOnly Property [AddIns]() As EnvDTE.AddIns Implements EnvDTE._Solution.AddIns, EnvDTE80.Solution2.AddIns
         Get
             Throw New NotImplementedException()
         End Get
@@ -242,29 +304,29 @@ Public Class SolutionStandIn
             Throw New NotImplementedException()
         End Get
     End Property
-    Public ReadOnly Property [ExtenderNames]() As Object Implements EnvDTE._Solution.ExtenderNames
+    Public ReadOnly Property [ExtenderNames]() As Object Implements EnvDTE._Solution.ExtenderNames, EnvDTE80.Solution2.ExtenderNames
         Get
             Throw New NotImplementedException()
         End Get
     End Property
-    Public ReadOnly Property [ExtenderCATID]() As String Implements EnvDTE._Solution.ExtenderCATID
+    Public ReadOnly Property [ExtenderCATID]() As String Implements EnvDTE._Solution.ExtenderCATID, EnvDTE80.Solution2.ExtenderCATID
         Get
             Throw New NotImplementedException()
         End Get
     End Property
-    Public Sub [SaveAs]([FileName] As String) Implements EnvDTE._Solution.SaveAs
+    Public Sub [SaveAs]([FileName] As String) Implements EnvDTE._Solution.SaveAs, EnvDTE80.Solution2.SaveAs
         Throw New NotImplementedException()
     End Sub
-    Public Function [AddFromTemplate]([FileName] As String, [Destination] As String, [ProjectName] As String, Optional [Exclusive] As Boolean = False) As EnvDTE.Project Implements EnvDTE._Solution.AddFromTemplate
+    Public Function [AddFromTemplate]([FileName] As String, [Destination] As String, [ProjectName] As String, Optional [Exclusive] As Boolean = False) As EnvDTE.Project Implements EnvDTE._Solution.AddFromTemplate, EnvDTE80.Solution2.AddFromTemplate
         Throw New NotImplementedException()
     End Function
-    Public Sub [Close](Optional [SaveFirst] As Boolean = False) Implements EnvDTE._Solution.Close
+    Public Sub [Close](Optional [SaveFirst] As Boolean = False) Implements EnvDTE._Solution.Close, EnvDTE80.Solution2.Close
         Throw New NotImplementedException()
     End Sub
-    Public Sub [Create]([Destination] As String, [Name] As String) Implements EnvDTE._Solution.Create
+    Public Sub [Create]([Destination] As String, [Name] As String) Implements EnvDTE._Solution.Create, EnvDTE80.Solution2.Create
         Throw New NotImplementedException()
     End Sub
-    Public Function [ProjectItemsTemplatePath]([ProjectKind] As String) As String Implements EnvDTE._Solution.ProjectItemsTemplatePath
+    Public Function [ProjectItemsTemplatePath]([ProjectKind] As String) As String Implements EnvDTE._Solution.ProjectItemsTemplatePath, EnvDTE80.Solution2.ProjectItemsTemplatePath
         Throw New NotImplementedException()
     End Function
 #End Region

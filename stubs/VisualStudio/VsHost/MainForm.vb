@@ -51,8 +51,9 @@ Public Class MainForm
         End Try
     End Sub
 
+    ''' <summary>Visual Studio's Tools > Options command (VSStd97 ToolsOptions): its command events run around the dialog.</summary>
     Private Sub mnuToolsOptions_Click(sender As Object, e As EventArgs) Handles mnuToolsOptions.Click
-        ShowOptions(Nothing)
+        mSession.Dte.EventSource.RunCommand("{5EFC7975-14BC-11CF-9B2B-00AA00573819}", 264, Sub() ShowOptions(Nothing))
     End Sub
 
     Private Sub mSession_OptionPageRequested(pageType As Type) Handles mSession.OptionPageRequested

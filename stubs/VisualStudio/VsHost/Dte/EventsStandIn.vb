@@ -1,7 +1,7 @@
 ' Part of the Visual Studio stand-in (VsHost): the automation events (EnvDTE.Events, EnvDTE80.Events2)
 ' the package subscribes to. The stand-in raises the solution's Opened/BeforeClosing/AfterClosing and the
-' project items' ItemAdded/ItemRemoved; it never builds, debugs or runs Visual Studio's own commands, so
-' the other events are never raised.
+' project items' ItemAdded/ItemRemoved, and the command events of the one Visual Studio command its main
+' window offers (Tools > Options); it never builds or debugs, so the other events are never raised.
 Public Class EventsStandIn
     Implements EnvDTE80.Events2, EnvDTE.Events
 
@@ -12,9 +12,27 @@ Public Class EventsStandIn
     Private ReadOnly mBuildEvents As New BuildEventsStandIn()
     Private ReadOnly mDebuggerEvents As New DebuggerEventsStandIn()
     Private ReadOnly mCodeModelEvents As New CodeModelEventsStandIn()
+    Private ReadOnly mCommandEvents As New List(Of WeakReference)
 
     Public Sub New(dte As DteStandIn)
         mDte = dte
+    End Sub
+
+    ''' <summary>
+    ''' Runs one of Visual Studio's own commands as the host offers it (Tools > Options): the command's BeforeExecute
+    ''' handlers first (one may cancel it), then the command, then AfterExecute.
+    ''' </summary>
+    Public Sub RunCommand(commandGuid As String, commandId As Integer, command As Action)
+        Dim listeners = mCommandEvents.Select(Function(w) TryCast(w.Target, CommandEventsStandIn)).Where(Function(c) c IsNot Nothing AndAlso c.Matches(commandGuid, commandId)).ToList()
+        Dim cancel As Boolean = False
+        For Each listener In listeners
+            listener.RaiseBefore(commandGuid, commandId, cancel)
+        Next
+        If cancel Then Return
+        command()
+        For Each listener In listeners
+            listener.RaiseAfter(commandGuid, commandId)
+        Next
     End Sub
 
     Friend Sub RaiseSolutionOpened()
@@ -71,7 +89,9 @@ Public Class EventsStandIn
 
     Public ReadOnly Property CommandEvents(Optional Guid As String = "{00000000-0000-0000-0000-000000000000}", Optional ID As Integer = 0) As EnvDTE.CommandEvents Implements EnvDTE80.Events2.CommandEvents, EnvDTE.Events.CommandEvents
         Get
-            Return New CommandEventsStandIn()
+            Dim events As New CommandEventsStandIn(Guid, ID)
+            mCommandEvents.Add(New WeakReference(events))
+            Return events
         End Get
     End Property
 
@@ -246,9 +266,30 @@ Public Class CodeModelEventsStandIn
     Public Event [ElementDeleted] As EnvDTE80._dispCodeModelEvents_ElementDeletedEventHandler Implements EnvDTE80._dispCodeModelEvents_Event.ElementDeleted
 End Class
 
+''' <summary>The events of one command (GUID and ID; an empty GUID: every command), raised when the host runs it.</summary>
 Public Class CommandEventsStandIn
     Implements EnvDTE.CommandEvents
-    ' Never raised by the stand-in.
-    Public Event [BeforeExecute] As EnvDTE._dispCommandEvents_BeforeExecuteEventHandler Implements EnvDTE._dispCommandEvents_Event.BeforeExecute
-    Public Event [AfterExecute] As EnvDTE._dispCommandEvents_AfterExecuteEventHandler Implements EnvDTE._dispCommandEvents_Event.AfterExecute
+
+    Friend ReadOnly Guid As String
+    Friend ReadOnly ID As Integer
+
+    Public Sub New(guid As String, id As Integer)
+        Me.Guid = guid
+        Me.ID = id
+    End Sub
+
+    Public Event BeforeExecute As EnvDTE._dispCommandEvents_BeforeExecuteEventHandler Implements EnvDTE._dispCommandEvents_Event.BeforeExecute
+    Public Event AfterExecute As EnvDTE._dispCommandEvents_AfterExecuteEventHandler Implements EnvDTE._dispCommandEvents_Event.AfterExecute
+
+    Friend Function Matches(commandGuid As String, commandId As Integer) As Boolean
+        Return New Guid(Guid) = System.Guid.Empty OrElse (New Guid(Guid) = New Guid(commandGuid) AndAlso ID = commandId)
+    End Function
+
+    Friend Sub RaiseBefore(commandGuid As String, commandId As Integer, ByRef cancelDefault As Boolean)
+        RaiseEvent BeforeExecute(commandGuid, commandId, Nothing, Nothing, cancelDefault)
+    End Sub
+
+    Friend Sub RaiseAfter(commandGuid As String, commandId As Integer)
+        RaiseEvent AfterExecute(commandGuid, commandId, Nothing, Nothing)
+    End Sub
 End Class

@@ -12,8 +12,8 @@ namespace MultiLang
     try
     {
       if ( mResources == nullptr )
-        mResources = gcnew ResourceManager ( String::Concat ( RootNamespace, ".MultiLang" ), ml::typeid->Assembly ) ;
-      String^ Translated = mResources->GetString ( String::Concat ( "_", StringID.ToString ( CultureInfo::InvariantCulture ) ) ) ;
+        mResources = gcnew ResourceManager ( String::Concat ( RootNamespace, ".MultiLang" ), ml::typeid->Assembly ) ; //MLHIDE
+      String^ Translated = mResources->GetString ( String::Concat ( "_", StringID.ToString ( CultureInfo::InvariantCulture ) ) ) ; //MLHIDE
       if ( !String::IsNullOrEmpty ( Translated ) )
         return Translated ;
     }

@@ -20,8 +20,8 @@ namespace MultiLang
       try
       {
         if (mResources == null)
-          mResources = new ResourceManager(RootNamespace + ".MultiLang", typeof(ml).Assembly);
-        string Translated = mResources.GetString("_" + StringID.ToString(CultureInfo.InvariantCulture), Thread.CurrentThread.CurrentUICulture);
+          mResources = new ResourceManager(RootNamespace + ".MultiLang", typeof(ml).Assembly); //MLHIDE
+        string Translated = mResources.GetString("_" + StringID.ToString(CultureInfo.InvariantCulture), Thread.CurrentThread.CurrentUICulture); //MLHIDE
         if (!String.IsNullOrEmpty(Translated))
           return Translated;
       }

@@ -15,9 +15,9 @@ Public Module MLString
     Public Function ml_string(ByVal StringID As Integer, ByVal Text As String) As String
         Try
             If mResources Is Nothing Then
-                mResources = New ResourceManager(RootNamespace & ".MultiLang", GetType(MLString).Assembly)
+                mResources = New ResourceManager(RootNamespace & ".MultiLang", GetType(MLString).Assembly) 'MLHIDE
             End If
-            Dim Translated As String = mResources.GetString("_" & StringID.ToString(CultureInfo.InvariantCulture), Thread.CurrentThread.CurrentUICulture)
+            Dim Translated As String = mResources.GetString("_" & StringID.ToString(CultureInfo.InvariantCulture), Thread.CurrentThread.CurrentUICulture) 'MLHIDE
             If Not String.IsNullOrEmpty(Translated) Then Return Translated
         Catch ex As MissingManifestResourceException
             ' MultiLang.resx is not in the project yet.

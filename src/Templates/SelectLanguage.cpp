@@ -41,7 +41,7 @@ namespace MultiLang
 
   String^ SelectLanguage::SettingsFile ( )
   {
-    return Path::Combine ( Path::Combine ( Environment::GetFolderPath ( Environment::SpecialFolder::ApplicationData ), Application::ProductName ), "SelectLanguage.txt" ) ;
+    return Path::Combine ( Path::Combine ( Environment::GetFolderPath ( Environment::SpecialFolder::ApplicationData ), Application::ProductName ), "SelectLanguage.txt" ) ; //MLHIDE
   }
 
   // Applies the language chosen last time, then shows the dialog with that language selected. OK

@@ -23,7 +23,7 @@ Public Class SelectLanguage
     ''' <summary>The file that keeps the chosen culture name between runs.</summary>
     Private Shared ReadOnly Property SettingsFile() As String
         Get
-            Return Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.ProductName), "SelectLanguage.txt")
+            Return Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.ProductName), "SelectLanguage.txt") 'MLHIDE
         End Get
     End Property
 

@@ -11,15 +11,15 @@ CSelectLanguage::CSelectLanguage ( CWnd* pParent ) : CDialog ( IDD_SELECTLANGUAG
 // time, then shows the dialog; OK remembers the selected language and loads its satellite DLL.
 void CSelectLanguage::LoadSettingsAndShow ( )
 {
-  m_Chosen = AfxGetApp ( )->GetProfileString ( _T("MultiLang"), _T("Culture"), _T("") ) ;
+  m_Chosen = AfxGetApp ( )->GetProfileString ( _T("MultiLang"), _T("Culture"), _T("") ) ; //MLHIDE
   if ( DoModal ( ) == IDOK )
-    AfxGetApp ( )->WriteProfileString ( _T("MultiLang"), _T("Culture"), m_Chosen ) ;
+    AfxGetApp ( )->WriteProfileString ( _T("MultiLang"), _T("Culture"), m_Chosen ) ; //MLHIDE
   if ( !m_Chosen.IsEmpty ( ) )
   {
     TCHAR Module[MAX_PATH] ;
     ::GetModuleFileName ( NULL, Module, MAX_PATH ) ;
     CString Satellite ( Module ) ;
-    Satellite = Satellite.Left ( Satellite.ReverseFind ( _T('.') ) ) + _T(".") + m_Chosen + _T(".dll") ;
+    Satellite = Satellite.Left ( Satellite.ReverseFind ( _T('.') ) ) + _T(".") + m_Chosen + _T(".dll") ; //MLHIDE
     HINSTANCE hSatellite = ::LoadLibraryEx ( Satellite, NULL, LOAD_LIBRARY_AS_DATAFILE ) ;
     if ( hSatellite != NULL )
       AfxSetResourceHandle ( hSatellite ) ;

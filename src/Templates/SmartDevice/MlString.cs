@@ -22,8 +22,8 @@ namespace MultiLang
       try
       {
         if (mResources == null)
-          mResources = new ResourceManager(RootNamespace + ".MultiLang", typeof(ml).Assembly);
-        string Translated = mResources.GetString("_" + StringID.ToString(CultureInfo.InvariantCulture), UiCulture);
+          mResources = new ResourceManager(RootNamespace + ".MultiLang", typeof(ml).Assembly); //MLHIDE
+        string Translated = mResources.GetString("_" + StringID.ToString(CultureInfo.InvariantCulture), UiCulture); //MLHIDE
         if (Translated != null && Translated.Length > 0)
           return Translated;
       }

@@ -37,7 +37,7 @@ namespace MultiLang
 
     private static string SettingsFile
     {
-      get { return Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase), "SelectLanguage.txt"); }
+      get { return Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase), "SelectLanguage.txt"); } //MLHIDE
     }
 
     /// <summary>

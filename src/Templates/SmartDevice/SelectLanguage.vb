@@ -35,7 +35,7 @@ Public Class SelectLanguage
 
     Private Shared ReadOnly Property SettingsFile() As String
         Get
-            Return Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase), "SelectLanguage.txt")
+            Return Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase), "SelectLanguage.txt") 'MLHIDE
         End Get
     End Property
 

@@ -35,7 +35,7 @@ namespace MultiLanguageMarkup
     private static string Text(string ResourceName)
     {
       if (mResources == null)
-        mResources = new ResourceManager(RootNamespace + ".Properties.MultiLang", typeof(LangExtension).Assembly);
+        mResources = new ResourceManager(RootNamespace + ".Properties.MultiLang", typeof(LangExtension).Assembly); //MLHIDE
       try
       {
         return mResources.GetString(ResourceName) ?? ResourceName;

@@ -35,7 +35,7 @@ Namespace Global.MultiLanguageMarkup
 
         Private Shared Function Text(ByVal ResourceName As String) As String
             If mResources Is Nothing Then
-                mResources = New ResourceManager(RootNamespace & ".MultiLang", GetType(LangExtension).Assembly)
+                mResources = New ResourceManager(RootNamespace & ".MultiLang", GetType(LangExtension).Assembly) 'MLHIDE
             End If
             Try
                 Return If(mResources.GetString(ResourceName), ResourceName)

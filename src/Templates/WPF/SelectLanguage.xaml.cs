@@ -29,7 +29,7 @@ namespace MultiLang
     /// <summary>The file that keeps the chosen culture name between runs.</summary>
     private static string SettingsFile
     {
-      get { return Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), typeof(SelectLanguage).Assembly.GetName().Name), "SelectLanguage.txt"); }
+      get { return Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), typeof(SelectLanguage).Assembly.GetName().Name), "SelectLanguage.txt"); } //MLHIDE
     }
 
     /// <summary>

@@ -25,7 +25,7 @@ Namespace MultiLang
         ''' <summary>The file that keeps the chosen culture name between runs.</summary>
         Private Shared ReadOnly Property SettingsFile() As String
             Get
-                Return Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), GetType(SelectLanguage).Assembly.GetName().Name), "SelectLanguage.txt")
+                Return Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), GetType(SelectLanguage).Assembly.GetName().Name), "SelectLanguage.txt") 'MLHIDE
             End Get
         End Property
 

@@ -24,7 +24,7 @@ namespace MultiLang
 
     public static string ml_string(int StringID, string Text)
     {
-      string Translated = GetString("_" + StringID.ToString(CultureInfo.InvariantCulture));
+      string Translated = GetString("_" + StringID.ToString(CultureInfo.InvariantCulture)); //MLHIDE
       return String.IsNullOrEmpty(Translated) ? Text : Translated;
     }
 

@@ -18,7 +18,7 @@ Public Module ml
     End Function
 
     Public Function ml_string(ByVal StringID As Integer, ByVal Text As String) As String
-        Dim Translated As String = GetString("_" & StringID.ToString(CultureInfo.InvariantCulture))
+        Dim Translated As String = GetString("_" & StringID.ToString(CultureInfo.InvariantCulture)) 'MLHIDE
         If String.IsNullOrEmpty(Translated) Then Return Text
         Return Translated
     End Function

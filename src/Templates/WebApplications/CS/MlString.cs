@@ -20,8 +20,8 @@ namespace MultiLang
       try
       {
         if (mResources == null)
-          mResources = new ResourceManager(RootNamespace + ".MultiLang", typeof(ml).Assembly);
-        string Translated = mResources.GetString("_" + StringID.ToString(CultureInfo.InvariantCulture));
+          mResources = new ResourceManager(RootNamespace + ".MultiLang", typeof(ml).Assembly); //MLHIDE
+        string Translated = mResources.GetString("_" + StringID.ToString(CultureInfo.InvariantCulture)); //MLHIDE
         if (!String.IsNullOrEmpty(Translated))
           return Translated;
       }
@@ -34,17 +34,17 @@ namespace MultiLang
 
     public static string ml_j1_string(int StringID, string Text)
     {
-      return JavaScriptText(ml_string(StringID, Text), "'");
+      return JavaScriptText(ml_string(StringID, Text), "'"); //MLHIDE
     }
 
     public static string ml_j2_string(int StringID, string Text)
     {
-      return JavaScriptText(ml_string(StringID, Text), "\"");
+      return JavaScriptText(ml_string(StringID, Text), "\""); //MLHIDE
     }
 
     private static string JavaScriptText(string Text, string Quote)
     {
-      return Text.Replace("\\", "\\\\").Replace(Quote, "\\" + Quote).Replace("\r", "\\r").Replace("\n", "\\n");
+      return Text.Replace("\\", "\\\\").Replace(Quote, "\\" + Quote).Replace("\r", "\\r").Replace("\n", "\\n"); //MLHIDE
     }
 
   }

@@ -15,9 +15,9 @@ Public Module MLString
     Public Function ml_string(ByVal StringID As Integer, ByVal Text As String) As String
         Try
             If mResources Is Nothing Then
-                mResources = New ResourceManager(RootNamespace & ".MultiLang", GetType(MLString).Assembly)
+                mResources = New ResourceManager(RootNamespace & ".MultiLang", GetType(MLString).Assembly) 'MLHIDE
             End If
-            Dim Translated As String = mResources.GetString("_" & StringID.ToString(CultureInfo.InvariantCulture))
+            Dim Translated As String = mResources.GetString("_" & StringID.ToString(CultureInfo.InvariantCulture)) 'MLHIDE
             If Not String.IsNullOrEmpty(Translated) Then Return Translated
         Catch ex As MissingManifestResourceException
             ' MultiLang.resx is not in the project yet.
@@ -26,15 +26,15 @@ Public Module MLString
     End Function
 
     Public Function ml_j1_string(ByVal StringID As Integer, ByVal Text As String) As String
-        Return JavaScriptText(ml_string(StringID, Text), "'")
+        Return JavaScriptText(ml_string(StringID, Text), "'") 'MLHIDE
     End Function
 
     Public Function ml_j2_string(ByVal StringID As Integer, ByVal Text As String) As String
-        Return JavaScriptText(ml_string(StringID, Text), """")
+        Return JavaScriptText(ml_string(StringID, Text), """") 'MLHIDE
     End Function
 
     Private Function JavaScriptText(ByVal Text As String, ByVal Quote As String) As String
-        Return Text.Replace("\", "\\").Replace(Quote, "\" & Quote).Replace(vbCr, "\r").Replace(vbLf, "\n")
+        Return Text.Replace("\", "\\").Replace(Quote, "\" & Quote).Replace(vbCr, "\r").Replace(vbLf, "\n") 'MLHIDE
     End Function
 
 End Module

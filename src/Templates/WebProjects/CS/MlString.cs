@@ -15,23 +15,23 @@ namespace MultiLang
   {
     public static string ml_string(int StringID, string Text)
     {
-      string Translated = HttpContext.GetGlobalResourceObject("MultiLang", "_" + StringID.ToString(CultureInfo.InvariantCulture)) as string;
+      string Translated = HttpContext.GetGlobalResourceObject("MultiLang", "_" + StringID.ToString(CultureInfo.InvariantCulture)) as string; //MLHIDE
       return String.IsNullOrEmpty(Translated) ? Text : Translated;
     }
 
     public static string ml_j1_string(int StringID, string Text)
     {
-      return JavaScriptText(ml_string(StringID, Text), "'");
+      return JavaScriptText(ml_string(StringID, Text), "'"); //MLHIDE
     }
 
     public static string ml_j2_string(int StringID, string Text)
     {
-      return JavaScriptText(ml_string(StringID, Text), "\"");
+      return JavaScriptText(ml_string(StringID, Text), "\""); //MLHIDE
     }
 
     private static string JavaScriptText(string Text, string Quote)
     {
-      return Text.Replace("\\", "\\\\").Replace(Quote, "\\" + Quote).Replace("\r", "\\r").Replace("\n", "\\n");
+      return Text.Replace("\\", "\\\\").Replace(Quote, "\\" + Quote).Replace("\r", "\\r").Replace("\n", "\\n"); //MLHIDE
     }
 
   }

@@ -11,7 +11,7 @@ using MultiLang;
 /// </summary>
 public partial class SelectLanguage : System.Web.UI.UserControl
 {
-  private const string CookieName = "MultiLangCulture";
+  private const string CookieName = "MultiLangCulture"; //MLHIDE
 
   protected void Page_Init(object sender, EventArgs e)
   {

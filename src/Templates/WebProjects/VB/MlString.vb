@@ -11,21 +11,21 @@ Imports System.Web
 Public Module MLString
 
     Public Function ml_string(ByVal StringID As Integer, ByVal Text As String) As String
-        Dim Translated As String = TryCast(HttpContext.GetGlobalResourceObject("MultiLang", "_" & StringID.ToString(CultureInfo.InvariantCulture)), String)
+        Dim Translated As String = TryCast(HttpContext.GetGlobalResourceObject("MultiLang", "_" & StringID.ToString(CultureInfo.InvariantCulture)), String) 'MLHIDE
         If String.IsNullOrEmpty(Translated) Then Return Text
         Return Translated
     End Function
 
     Public Function ml_j1_string(ByVal StringID As Integer, ByVal Text As String) As String
-        Return JavaScriptText(ml_string(StringID, Text), "'")
+        Return JavaScriptText(ml_string(StringID, Text), "'") 'MLHIDE
     End Function
 
     Public Function ml_j2_string(ByVal StringID As Integer, ByVal Text As String) As String
-        Return JavaScriptText(ml_string(StringID, Text), """")
+        Return JavaScriptText(ml_string(StringID, Text), """") 'MLHIDE
     End Function
 
     Private Function JavaScriptText(ByVal Text As String, ByVal Quote As String) As String
-        Return Text.Replace("\", "\\").Replace(Quote, "\" & Quote).Replace(vbCr, "\r").Replace(vbLf, "\n")
+        Return Text.Replace("\", "\\").Replace(Quote, "\" & Quote).Replace(vbCr, "\r").Replace(vbLf, "\n") 'MLHIDE
     End Function
 
 End Module

@@ -10,7 +10,7 @@ Imports System.Web.UI.WebControls
 Partial Class SelectLanguage
     Inherits System.Web.UI.UserControl
 
-    Private Const CookieName As String = "MultiLangCulture"
+    Private Const CookieName As String = "MultiLangCulture" 'MLHIDE
 
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Init
         Dim Cookie As HttpCookie = Request.Cookies(CookieName)

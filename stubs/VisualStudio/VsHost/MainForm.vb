@@ -16,7 +16,7 @@ Public Class MainForm
     End Sub
 
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        WriteOutput("Solution " & mSession.Dte.Solution.FullName & ": " & mSession.Dte.SolutionStandIn.AllProjects.Count & " project(s)." & vbCrLf)
+        HostMessage("Solution " & mSession.Dte.Solution.FullName & ": " & mSession.Dte.SolutionStandIn.AllProjects.Count & " project(s)." & vbCrLf)
         Dim problem As String
         Try
             problem = mSession.LoadPackage()
@@ -24,13 +24,19 @@ Public Class MainForm
             problem = "The package failed to start: " & ex.ToString()
         End Try
         If problem IsNot Nothing Then
-            WriteOutput(problem & vbCrLf)
+            HostMessage(problem & vbCrLf)
             Console.Error.WriteLine("VsHost: " & problem)
         Else
-            WriteOutput("Package " & HostSession.PackageTypeName & " loaded; " & mSession.PackageCommands().Count & " command(s)." & vbCrLf)
+            HostMessage("Package " & HostSession.PackageTypeName & " loaded; " & mSession.PackageCommands().Count & " command(s)." & vbCrLf)
         End If
         mnuToolsMultiLanguage.Enabled = mSession.PackageCommands().Count > 0
         mnuToolsOptions.Enabled = mSession.OptionPages().Count > 0
+    End Sub
+
+    ''' <summary>The host's own messages: to the output pane and standard output, as the package's output panes.</summary>
+    Private Sub HostMessage(text As String)
+        Console.Write(text)
+        WriteOutput(text)
     End Sub
 
     Private Sub WriteOutput(text As String)
@@ -46,7 +52,7 @@ Public Class MainForm
         Try
             mSession.PackageCommands()(0).Invoke()
         Catch ex As Exception
-            WriteOutput("The command failed: " & ex.ToString() & vbCrLf)
+            HostMessage("The command failed: " & ex.ToString() & vbCrLf)
             Console.Error.WriteLine("VsHost: " & ex.ToString())
         End Try
     End Sub
@@ -70,7 +76,7 @@ Public Class MainForm
     Private Sub mSession_ToolWindowShown(pane As ToolWindowPane) Handles mSession.ToolWindowShown
         Dim control = TryCast(pane.Window, Control)
         If control Is Nothing Then
-            WriteOutput("The tool window " & pane.Caption & " has no window." & vbCrLf)
+            HostMessage("The tool window " & pane.Caption & " has no window." & vbCrLf)
             Return
         End If
         lblToolWindow.Text = pane.Caption

@@ -99,14 +99,13 @@ Partial Friend Class clsOpenXmlSimpleFormat
             ' first.
             For Col As Integer = 1 To DataStartsAtLine - 1
                 Dim LineType As enumLineType = enumLineType.ltUnknown
-                Dim IgnoreLine As Boolean = True
+                Dim IgnoreLine As Boolean = False
                 For RowIndex As Integer = 2 To NumColumns
                     tCell = mUtil.GetStringFromCell(RowIndex, Col, ExlBookPart, ExlSheetPart)
-                    ' The scan of a row stops at the "Project" cell, matched trimmed and
-                    ' case-insensitively. Only cells to its left have been tested as languages
-                    ' by then.
+                    ' A "Project" cell, matched trimmed and case-insensitively, rejects the row:
+                    ' projects are imported separately.
                     If String.Compare(tCell.Trim(), "Project", True) = 0 Then
-                        IgnoreLine = False
+                        IgnoreLine = True
                         Exit For
                     End If
                     If HasContent(tCell) Then
@@ -139,8 +138,6 @@ Partial Friend Class clsOpenXmlSimpleFormat
                         End If
                     End If
                 Next
-                ' Rows without a "Project" cell never count, even if they hold valid culture
-                ' codes.
                 If IgnoreLine Then
                     Continue For
                 End If

@@ -46,6 +46,9 @@ Partial Public Class ctlToolWindow
             oOutputPane = Nothing
         End Try
 
+        ' The translation memory (global database) the options name; their OnApply reopens it.
+        OpenGlobalDatabaseConnection()
+
         Try
             Dim Ev As EnvDTE.Events = oDte.Events
             SolutionEv = Ev.SolutionEvents

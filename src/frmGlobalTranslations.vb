@@ -346,7 +346,7 @@ Friend Class frmGlobalTranslations
   Private SearchStringsLoaded As Boolean = False
   Private CurrentSearchString As String
 
-  Private Sub frmGlobaltranslations_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+  Private Sub frmGlobaltranslations_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
     Try
       ' Activated fires every time the form regains focus. The grid is built only on the first
       ' activation after ShowGlobalDatabase resets mActivated.

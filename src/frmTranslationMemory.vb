@@ -317,7 +317,7 @@ Friend Class frmTranslationMemory
 
     End Function
 
-    Private Sub frmTranslationMemory_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmTranslationMemory_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         Try
             ' Loading runs on first activation only, after the form is visible, so the wait cursor
             ' shows during the queries.

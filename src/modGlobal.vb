@@ -1327,6 +1327,8 @@ UtfCheckDone:
         End Sub
 
         Public Shared Function ToOLEPic(I As Image) As stdole.StdPicture
+            ' Mono has no OLE pictures (AxHost throws NotImplementedException there): no picture.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Return Nothing
             Return CType(System.Windows.Forms.AxHost.GetIPictureDispFromPicture(I), stdole.StdPicture)
         End Function
 

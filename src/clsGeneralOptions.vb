@@ -298,10 +298,12 @@ Public Class TranslationMemoryOptions
                 ' An existing copy in the application data folder is never overwritten, so a
                 ' database that has already collected translations keeps its data.
                 If Not System.IO.File.Exists(NewSDFPath) Then
-                    ' The source is the default file under the expanded root. If it is
-                    ' missing, Copy throws, the Catch below ends this block, and the stored
-                    ' path stays as loaded.
-                    System.IO.File.Copy(SDFPath, NewSDFPath)
+                    If System.IO.File.Exists(SDFPath) Then
+                        System.IO.File.Copy(SDFPath, NewSDFPath)
+                    Else
+                        ' Without a template an empty file is made, as for SQLite below.
+                        System.IO.File.WriteAllBytes(NewSDFPath, New Byte() {})
+                    End If
                 End If
                 ' The field is set only after the file exists at the new path, either copied
                 ' here or found there already.

@@ -126,9 +126,9 @@ Friend Class frmGlobalAlternatives
 
     Private Sub cmdClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdClose.Click
         Try
-            ' Hiding a form shown with ShowDialog ends the modal loop, so
+            ' Closing a form shown with ShowDialog ends the modal loop, so
             ' ShowAlternativeTranslations then returns Response.
-            Me.Hide()
+            Me.Close()
         Catch ex As Exception
             Dim ferror As New frmError : ferror.ShowError(ex, "Unhandled error")
         End Try

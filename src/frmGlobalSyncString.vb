@@ -258,8 +258,9 @@ Friend Class frmGlobalSyncString
     End Function
 
     Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
-        ' Hiding ends the ShowDialog call in SyncSingle; the form is not disposed here.
-        Me.Hide()
+        ' Closing ends the ShowDialog call in SyncSingle; a modal form is not disposed by it (Mono
+        ' leaves the owner disabled when a modal form is only hidden).
+        Me.Close()
     End Sub
 
     Private Sub cmdHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHelp.Click

@@ -170,7 +170,7 @@ Friend Class frmGlobalTranslations
       ElseIf e.Button Is tbbHelp Then
         Help.ShowHelp(Me, AddInSettings.HelpFileName, HelpProvider1.GetHelpKeyword(Me))
       ElseIf e.Button Is tbbExitDialog Then
-        Me.Hide()
+        Me.Close()
       End If
 
     Catch ex As Exception

@@ -729,6 +729,7 @@ Partial Friend Class clsProject
             Using Writer As New Resources.ResXResourceWriter(filename)
                 ' Generate writes the resx header, so the file is a valid, empty resource file
                 ' before it is added to the project.
+                Writer.OpenIfEmpty()
                 Writer.Generate()
                 Writer.Close()
             End Using

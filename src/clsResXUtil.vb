@@ -172,6 +172,7 @@ Friend Class clsResXUtil
                         resxWriter.AddResource(resXDataNode)
                     Next
                     Log("About to call ResourceWriter.Generate.")
+                    resxWriter.OpenIfEmpty()
                     resxWriter.Generate()
                     resxWriter.Close()
 
@@ -207,6 +208,7 @@ Friend Class clsResXUtil
 
                     IO.Directory.CreateDirectory(resourceDir)
                     Dim resxWriter As New ResXResourceWriter(namedResourceFile)
+                    resxWriter.OpenIfEmpty()
                     resxWriter.Generate()
                     resxWriter.Close()
 
@@ -238,6 +240,7 @@ Friend Class clsResXUtil
 
                     IO.Directory.CreateDirectory(directory)
                     Dim resxWriter As New ResXResourceWriter(namedResourceFile)
+                    resxWriter.OpenIfEmpty()
                     resxWriter.Generate()
                     resxWriter.Close()
 
@@ -484,6 +487,7 @@ Friend Class clsResXUtil
                         End If
 
                         Log("About to call ResourceWriter.Generate.")
+                        resxWriter.OpenIfEmpty()
                         resxWriter.Generate()
                         resxWriter.Close()
                     End Using
@@ -872,6 +876,7 @@ Friend Class clsResXUtil
 
                             ' Generate must follow both merge passes. The writer takes no more
                             ' resources after Generate.
+                            resXWriter.OpenIfEmpty()
                             resXWriter.Generate()
                             resXWriter.Close()
                             resXWriter = Nothing
@@ -1038,6 +1043,7 @@ Friend Class clsResXUtil
                         End Using
 
                     End If
+                    resXWriter.OpenIfEmpty()
                     resXWriter.Generate()
                     resXWriter.Close()
                     resXWriter = Nothing

@@ -504,6 +504,7 @@ Partial Public Class ctlToolWindow
                 Using objWriter As New Resources.ResXResourceWriter(strResourceFile)
                     ' Generate writes the resx header with no entries, so the file is valid before
                     ' it is added to the project.
+                    objWriter.OpenIfEmpty()
                     objWriter.Generate()
                     objWriter.Close() 'Safe
                 End Using

@@ -129,6 +129,7 @@ Partial Public Class ctlToolWindow
                                         End While
                                     End If
                                     ' Nothing need to be added
+                                    rw.OpenIfEmpty()
                                     rw.Generate()
                                     rw.Close()
                                 End Using

@@ -99,10 +99,10 @@ Friend Enum enumNodeType As Integer
     ntUndefined = 15
     ''' <summary>
     ''' The rows of a source file (Source tab) and of a resource file (Resources tab), whose child
-    ''' rows hold the strings: basic types 25 and 26 with no flag bits, like ntComponent.
+    ''' rows hold the strings: component rows, which the grids find again by ntComponent.
     ''' </summary>
-    ntSourceFile = 25
-    ntMainResourceFile = 26
+    ntSourceFile = ntComponent
+    ntMainResourceFile = ntComponent
     ''' <summary>
     ''' Additional resources share basic type 16 under ntMaskAdditionalResources; Required adds
     ''' 1024 and CanBeRenamed 2048, so ntNamedResourceRequired is 32768 + 2048 + 1024 + 512 +

@@ -291,6 +291,7 @@ Partial Class ctlToolWindow
         '
         'tsbHideHidden
         '
+        Me.tsbHideHidden.CheckOnClick = True
         Me.tsbHideHidden.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
         Me.tsbHideHidden.ImageIndex = 8
         Me.tsbHideHidden.ImageTransparentColor = System.Drawing.Color.Magenta
@@ -299,6 +300,7 @@ Partial Class ctlToolWindow
         '
         'tsbColumnSizeMode
         '
+        Me.tsbColumnSizeMode.CheckOnClick = True
         Me.tsbColumnSizeMode.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
         Me.tsbColumnSizeMode.ImageIndex = 9
         Me.tsbColumnSizeMode.ImageTransparentColor = System.Drawing.Color.Magenta
@@ -307,6 +309,7 @@ Partial Class ctlToolWindow
         '
         'tsbWrapMode
         '
+        Me.tsbWrapMode.CheckOnClick = True
         Me.tsbWrapMode.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
         Me.tsbWrapMode.ImageIndex = 10
         Me.tsbWrapMode.ImageTransparentColor = System.Drawing.Color.Magenta

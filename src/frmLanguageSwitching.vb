@@ -22,7 +22,7 @@ Friend Class frmLanguageSwitching
     End Sub
 
     ''' <summary>
-    ''' The list is filled on the first Activated event, after the empty dialog is painted.
+    ''' The list is filled on the first Activated or Shown event (Mono without a window manager raises only Shown), after the empty dialog is painted.
     ''' </summary>
     Public Function AddSupport(ByVal MLProject As clsProject) As System.Windows.Forms.DialogResult
         mMLProject = MLProject
@@ -210,7 +210,7 @@ Friend Class frmLanguageSwitching
         End Try
     End Sub
 
-    Private Sub frmLanguageSwitching_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmLanguageSwitching_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
         Try
             If Not mActivated Then
                 mActivated = True

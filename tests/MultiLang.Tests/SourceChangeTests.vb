@@ -1,0 +1,88 @@
+Imports System.IO
+Imports Microsoft.CodeAnalysis.VisualBasic
+Imports TreeGridViewVirtual
+
+''' <summary>
+''' The jobs that change the sample's code, run as the tool window runs them: the host stand-in opens a
+''' copy of the sample, the project is chosen (its questions answered as Enter would), and the grids'
+''' context-menu handlers and the runtime-support dialogs rewrite the files on disk.
+''' </summary>
+Public Class SourceChangeTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "SourceChangeTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+    Private ReadOnly mAnswer As New Timer With {.Interval = 200}
+    ''' <summary>What the answerer does with a modal dialog; by default it accepts it as Enter would.</summary>
+    Private mAnswerDialog As Func(Of Form, Boolean) = AddressOf Accept
+
+    Public Sub New()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
+        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
+            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(Target))
+            File.Copy(f, Target)
+        Next
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+        AddHandler mAnswer.Tick, Sub()
+                                     For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible).ToList()
+                                         mAnswerDialog(f)
+                                     Next
+                                 End Sub
+        mAnswer.Start()
+    End Sub
+
+    Private Shared Function Accept(ByVal f As Form) As Boolean
+        If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.DialogResult = DialogResult.OK
+        Return True
+    End Function
+
+    ''' <summary>Opens the tool window and chooses the sample's project.</summary>
+    Private Function OpenProject() As ctlToolWindow
+        Assert.Null(mSession.LoadPackage())
+        mSession.PackageCommands()(0).Invoke()
+        Dim Ctl = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+        Return Ctl
+    End Function
+
+    ''' <summary>Opens a toolbar menu (its opening handler picks the project it acts on) and chooses an item.</summary>
+    Private Shared Sub Choose(ByVal Menu As ToolStripDropDownItem, ByVal Item As ToolStripItem)
+        Menu.ShowDropDown()
+        Item.PerformClick()
+    End Sub
+
+    Private Function SampleFile(ByVal Name As String) As String
+        Return File.ReadAllText(Path.Combine(mFolder, "Sample", Name))
+    End Function
+
+    <Fact>
+    Public Sub RuntimeLanguageSwitchingAddsUpdateControlsAndTheHandlersToTheForm()
+        Dim Ctl = OpenProject()
+        Dim Listed As Integer = -1
+        mAnswerDialog = Function(f)
+                            Dim Dlg = TryCast(f, frmLanguageSwitching)
+                            If Dlg Is Nothing Then Return Accept(f)
+                            Listed = Dlg.dgvComponents.Rows.Count
+                            Dlg.btAll.PerformClick()
+                            Dlg.btAdd.PerformClick()
+                            Dlg.Close()
+                            Return True
+                        End Function
+        Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiSupportForRuntimeLanguageSwitching)
+
+        Assert.Equal(1, Listed)
+        Dim Code = SampleFile("Form1.vb")
+        Console.WriteLine(Code)
+        Assert.Contains("Sub ml_UpdateControls()", Code)
+        Assert.Matches("AddHandler .*LanguageChanged", Code)
+        Assert.Matches("RemoveHandler .*LanguageChanged", Code)
+        Assert.Empty(VisualBasicSyntaxTree.ParseText(Code).GetDiagnostics())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mAnswer.Dispose()
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

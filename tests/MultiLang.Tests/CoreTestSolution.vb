@@ -12,7 +12,7 @@ Friend NotInheritable Class CoreTestSolution
     Public ReadOnly MLProject As MultiLang.clsProject
 
     ''' <summary>Files: relative path → content; .resx and .xaml become EmbeddedResource/Page items.</summary>
-    Public Sub New(files As Dictionary(Of String, String))
+    Public Sub New(files As Dictionary(Of String, String), Optional projectItems As String = "")
         Folder = Path.Combine(Path.GetTempPath(), "mlcore_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(Folder, "App"))
         File.WriteAllText(Path.Combine(Folder, "App.sln"),
@@ -21,7 +21,7 @@ Friend NotInheritable Class CoreTestSolution
             "EndProject" & vbCrLf)
         File.WriteAllText(Path.Combine(Folder, "App", "App.vbproj"),
             "<Project Sdk=""Microsoft.NET.Sdk""><PropertyGroup><TargetFramework>net48</TargetFramework>" &
-            "<RootNamespace>App</RootNamespace></PropertyGroup></Project>")
+            "<RootNamespace>App</RootNamespace></PropertyGroup><ItemGroup>" & projectItems & "</ItemGroup></Project>")
         For Each kv In files
             Dim full As String = Path.Combine(Folder, "App", kv.Key)
             Directory.CreateDirectory(Path.GetDirectoryName(full))

@@ -1,7 +1,8 @@
 Imports MultiLang
 
 ''' <summary>
-''' clsRcFile reads the string tables of an .rc file, one per language, into the project's store.
+''' clsRcFile reads the string tables of an .rc file, one per language, into the project's store,
+''' and its dialogs into the controls tree.
 ''' </summary>
 Public Class RcFileTests
 
@@ -24,10 +25,12 @@ Public Class RcFileTests
             "BEGIN" & vbCrLf &
             "    101     ""Sag """"Hallo""""""" & vbCrLf &
             "END" & vbCrLf
-        Using sln As New CoreTestSolution(New Dictionary(Of String, String) From {{"App.rc", rc}})
+        Using sln As New CoreTestSolution(New Dictionary(Of String, String) From {{"App.rc", rc}}, "<None Include=""App.rc"" />")
             sln.OpenStore()
             modGlobal.spProgressGlobal = New SmoothProgress()
-            Dim rcFile As New clsRcFile(sln.MLProject, IO.Path.Combine(sln.Folder, "App", "App.rc"), Nothing)
+            sln.MLProject.InitialiseFormsAndControls()
+            sln.MLProject.RootNodeControls = New clsLanguageGridRow(enumNodeType.ntProject, sln.MLProject, "App", "App", Nothing, Nothing)
+            Dim rcFile As New clsRcFile(sln.MLProject, IO.Path.Combine(sln.Folder, "App", "App.rc"), New clsFile(sln.MLProject, sln.Item("App.rc")))
             Dim added As Boolean = False
             rcFile.ImportRcFileStrings(added)
 
@@ -41,6 +44,12 @@ Public Class RcFileTests
             ' The dialog's text is no string table entry.
             Assert.Equal(2, store.TranslationsForLang("en-US", ITranslationStore.SortTranslations.stNone).Count)
             Assert.Equal(101, rcFile.MinStringID)
+
+            ' The dialog becomes a component with its control's text.
+            rcFile.ScanSingleRcFileEx()
+            Dim dialog As clsLanguageGridRow = sln.MLProject.RootNodeControls.Nodes.Cast(Of clsLanguageGridRow)().Single(Function(n) n.Name = "IDD_ABOUT")
+            Dim texts = dialog.Nodes.Cast(Of clsLanguageGridRow)().Select(Function(n) n.OriginalText).ToList()
+            Assert.Contains("Version 1", texts)
         End Using
     End Sub
 End Class

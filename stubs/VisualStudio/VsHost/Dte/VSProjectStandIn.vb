@@ -101,7 +101,8 @@ Public Class ReferencesStandIn
     Public Sub New(project As ProjectStandIn)
         mProject = project
         For Each e In project.File.ItemElementsOf("Reference")
-            mList.Add(New ReferenceStandIn(Me, project, CStr(e.Attribute("Include")).Split(","c)(0).Trim(), CStr(e.Attribute("Include")), Nothing))
+            Dim hint = e.Elements().FirstOrDefault(Function(m) m.Name.LocalName = "HintPath")?.Value
+            mList.Add(New ReferenceStandIn(Me, project, CStr(e.Attribute("Include")).Split(","c)(0).Trim(), CStr(e.Attribute("Include")), Nothing, If(hint Is Nothing, Nothing, project.File.ToFull(hint))))
         Next
         For Each e In project.File.ItemElementsOf("PackageReference")
             mList.Add(New ReferenceStandIn(Me, project, CStr(e.Attribute("Include")), CStr(e.Attribute("Include")), Nothing))
@@ -172,14 +173,35 @@ Public Class ReferenceStandIn
     Private ReadOnly mName As String
     Private ReadOnly mIdentity As String
     Private ReadOnly mSource As ProjectStandIn
+    Private ReadOnly mHintPath As String
 
-    Friend Sub New(collection As ReferencesStandIn, project As ProjectStandIn, name As String, identity As String, source As ProjectStandIn)
+    Friend Sub New(collection As ReferencesStandIn, project As ProjectStandIn, name As String, identity As String, source As ProjectStandIn, Optional hintPath As String = Nothing)
         mCollection = collection
         mProject = project
         mName = name
         mIdentity = identity
         mSource = source
+        mHintPath = hintPath
     End Sub
+
+    ''' <summary>
+    ''' The file of a referenced assembly, as Visual Studio resolves it: the HintPath, else the .NET
+    ''' Framework reference assembly of that name (the targeting pack that NuGet restores for net48), else
+    ''' the runtime's own assembly. Empty for a project or package reference.
+    ''' </summary>
+    Public ReadOnly Property [Path]() As String Implements VSLangProj.Reference.Path
+        Get
+            If mSource IsNot Nothing Then Return ""
+            If mHintPath IsNot Nothing AndAlso File.Exists(mHintPath) Then Return mHintPath
+            Dim packages = If(Environment.GetEnvironmentVariable("NUGET_PACKAGES"), IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".nuget", "packages"))
+            Dim pack = IO.Path.Combine(packages, "microsoft.netframework.referenceassemblies.net48", "1.0.3", "build", ".NETFramework", "v4.8")
+            For Each folder In {pack, IO.Path.Combine(pack, "Facades"), Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory()}
+                Dim candidate = IO.Path.Combine(folder, mName & ".dll")
+                If File.Exists(candidate) Then Return candidate
+            Next
+            Return ""
+        End Get
+    End Property
 
     Public ReadOnly Property Name As String Implements VSLangProj.Reference.Name
         Get
@@ -224,11 +246,6 @@ Public Class ReferenceStandIn
     End Property
 
 #Region "Members the package does not call"
-    Public ReadOnly Property [Path]() As String Implements VSLangProj.Reference.Path
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
     Public ReadOnly Property [Description]() As String Implements VSLangProj.Reference.Description
         Get
             Throw New NotImplementedException()

@@ -12,7 +12,7 @@ Friend NotInheritable Class CoreTestSolution
     Public ReadOnly MLProject As MultiLang.clsProject
 
     ''' <summary>Files: relative path → content; .resx and .xaml become EmbeddedResource/Page items.</summary>
-    Public Sub New(files As Dictionary(Of String, String))
+    Public Sub New(files As Dictionary(Of String, String), Optional projectItems As String = "")
         Folder = Path.Combine(Path.GetTempPath(), "mlcore_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(Folder, "App"))
         File.WriteAllText(Path.Combine(Folder, "App.sln"),
@@ -21,7 +21,7 @@ Friend NotInheritable Class CoreTestSolution
             "EndProject" & vbCrLf)
         File.WriteAllText(Path.Combine(Folder, "App", "App.vbproj"),
             "<Project Sdk=""Microsoft.NET.Sdk""><PropertyGroup><TargetFramework>net48</TargetFramework>" &
-            "<RootNamespace>App</RootNamespace></PropertyGroup></Project>")
+            "<RootNamespace>App</RootNamespace></PropertyGroup><ItemGroup>" & projectItems & "</ItemGroup></Project>")
         For Each kv In files
             Dim full As String = Path.Combine(Folder, "App", kv.Key)
             Directory.CreateDirectory(Path.GetDirectoryName(full))
@@ -39,6 +39,7 @@ Friend NotInheritable Class CoreTestSolution
     Public Sub OpenStore(ParamArray ietfTags As String())
         Session.LoadPackage()
         Assert.Equal(System.Windows.Forms.DialogResult.OK, MLProject.OpenDataStore())
+        MLProject.ProjectInfo.SetStringAttribute("OriginalLanguageIetfTag", "en-US")
         For Each tag In {"en-US"}.Concat(ietfTags)
             MLProject.Languages.AddToPdb(New MultiLang.MyCultureInfo(New Globalization.CultureInfo(tag)), MLProject.TranslationStore)
         Next

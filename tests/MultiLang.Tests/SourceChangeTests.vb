@@ -56,6 +56,48 @@ Public Class SourceChangeTests
         Return File.ReadAllText(Path.Combine(mFolder, "Sample", Name))
     End Function
 
+    ''' <summary>Every row under Nodes, the rows of collapsed nodes included.</summary>
+    Private Shared Function AllRows(ByVal Nodes As TreeGridNodeCollection) As List(Of clsLanguageGridRow)
+        Dim Rows As New List(Of clsLanguageGridRow)
+        For Each Node As clsLanguageGridRow In Nodes
+            Rows.Add(Node)
+            Rows.AddRange(AllRows(Node.Nodes))
+        Next
+        Return Rows
+    End Function
+
+    <Fact>
+    Public Sub SelectingAndHidingSourceStringsRewritesTheCode()
+        Dim Ctl = OpenProject()
+        Dim Row = Function(Text As String) AllRows(Ctl.tgvSource.Nodes).Single(Function(r) r.OriginalText = Text AndAlso IsTranslatable(r.NodeType))
+
+        ' Selecting a string for localization turns the literal into ml_string(id, "text").
+        Ctl.SelectOrDeselectSourceNodes(True, New List(Of clsLanguageGridRow) From {Row("Hello, ")}, False)
+        Dim Id As Integer = Row("Hello, ").StringId
+        Assert.Contains("Return ml_string(" & Id & ",""Hello, "") & name & ""!""", SampleFile("Messages.vb"))
+
+        ' The two ways of hiding: the literal in double brackets, the line with the MLHIDE comment. The
+        ' first change moved the "!" literal, so its file is scanned again; its file row stays one row.
+        Ctl.ShowOrHideSourceNodes(True, New List(Of clsLanguageGridRow) From {Row("!")}, False, enumHideInSourceCode.HideWithDoubleBrackets)
+        Ctl.ShowOrHideSourceNodes(True, New List(Of clsLanguageGridRow) From {Row("Hello, whoever you are!")}, False, enumHideInSourceCode.HideLineWithComment)
+        Dim Code = SampleFile("Messages.vb")
+        Assert.Contains("& name & ((""!""))", Code)
+        Assert.Matches("Return ""Hello, whoever you are!"" +'MLHIDE", Code)
+        Assert.Single(Ctl.tgvSource.Nodes(0).Nodes.Cast(Of clsLanguageGridRow)().Where(Function(r) r.Name = "Messages.vb"))
+
+        ' Deselecting writes the literal back; showing removes the marks.
+        Ctl.SelectOrDeselectSourceNodes(False, New List(Of clsLanguageGridRow) From {Row("Hello, ")}, False)
+        Ctl.ShowOrHideSourceNodes(False, New List(Of clsLanguageGridRow) From {Row("!"), Row("Hello, whoever you are!")}, False, enumHideInSourceCode.HideLineWithComment)
+        Assert.Equal(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample/Sample/Messages.vb")), SampleFile("Messages.vb"))
+
+        ' The hide-hidden button toggles whether hidden rows are shown.
+        Dim Before = AddInSettings.ShowHiddenProperties
+        Ctl.tsbHideHidden.PerformClick()
+        Assert.NotEqual(Before, AddInSettings.ShowHiddenProperties)
+        Ctl.tsbHideHidden.PerformClick()
+        Assert.Equal(Before, AddInSettings.ShowHiddenProperties)
+    End Sub
+
     <Fact>
     Public Sub RuntimeLanguageSwitchingAddsUpdateControlsAndTheHandlersToTheForm()
         Dim Ctl = OpenProject()
@@ -73,7 +115,6 @@ Public Class SourceChangeTests
 
         Assert.Equal(1, Listed)
         Dim Code = SampleFile("Form1.vb")
-        Console.WriteLine(Code)
         Assert.Contains("Sub ml_UpdateControls()", Code)
         Assert.Matches("AddHandler .*LanguageChanged", Code)
         Assert.Matches("RemoveHandler .*LanguageChanged", Code)

@@ -121,6 +121,47 @@ Public Class SourceChangeTests
         Assert.Empty(VisualBasicSyntaxTree.ParseText(Code).GetDiagnostics())
     End Sub
 
+    <Fact>
+    Public Sub AlternativeSupportAndTheLanguageSelectionFormAreAddedToTheProject()
+        Dim Ctl = OpenProject()
+        Dim Localizable As String = Nothing
+        mAnswerDialog = Function(f)
+                            Dim Alt = TryCast(f, frmAlternativeRuntimeSupport)
+                            Dim Sel = TryCast(f, frmAddLanguageSelect2)
+                            If Alt IsNot Nothing Then
+                                Alt.btAll.PerformClick()
+                                Alt.btAdd.PerformClick()
+                                Localizable = DirectCast(Alt.dgvComponents.Rows(0).DataBoundItem, clsAltSupportCompListItem).LocalizableFalseText
+                                Alt.Close()
+                            ElseIf Sel IsNot Nothing Then
+                                Sel.btDoIt.PerformClick()
+                                Sel.Close()
+                            Else
+                                Accept(f)
+                            End If
+                            Return True
+                        End Function
+
+        ' A project with alternative support stores its texts through ml_UpdateControls, called from the constructor.
+        ActiveProjects(0).AlternativeSupport = True
+        Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+        Assert.Equal("Not localizable", Localizable)
+        Dim Code = SampleFile("Form1.vb")
+        Assert.Contains("Sub ml_UpdateControls()", Code)
+        Assert.Matches("InitializeComponent\(\)\s+ml_UpdateControls\(\)", Code)
+
+        ' The language selection form is added with a Sub Main that shows it and then the old start-up form.
+        Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiAddLanguageSelectionFormOrControl)
+        Dim Main = SampleFile("modMain.vb")
+        Assert.Matches("New SelectLanguage[\s\S]*Application.Run\(New Form1\(\)\)", Main)
+        Dim Project = SampleFile("Sample.vbproj")
+        Assert.Contains("<Compile Include=""SelectLanguage.vb"" />", Project)
+        Assert.Contains("<StartupObject></StartupObject>", Project)
+        For Each Name In {"modMain.vb", "SelectLanguage.vb", "Form1.vb"}
+            Assert.Empty(VisualBasicSyntaxTree.ParseText(SampleFile(Name)).GetDiagnostics())
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mAnswer.Dispose()
         mSession.Dispose()

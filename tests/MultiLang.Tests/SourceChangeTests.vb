@@ -1,0 +1,170 @@
+Imports System.IO
+Imports Microsoft.CodeAnalysis.VisualBasic
+Imports TreeGridViewVirtual
+
+''' <summary>
+''' The jobs that change the sample's code, run as the tool window runs them: the host stand-in opens a
+''' copy of the sample, the project is chosen (its questions answered as Enter would), and the grids'
+''' context-menu handlers and the runtime-support dialogs rewrite the files on disk.
+''' </summary>
+Public Class SourceChangeTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "SourceChangeTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+    Private ReadOnly mAnswer As New Timer With {.Interval = 200}
+    ''' <summary>What the answerer does with a modal dialog; by default it accepts it as Enter would.</summary>
+    Private mAnswerDialog As Func(Of Form, Boolean) = AddressOf Accept
+
+    Public Sub New()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
+        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
+            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(Target))
+            File.Copy(f, Target)
+        Next
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+        AddHandler mAnswer.Tick, Sub()
+                                     For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible).ToList()
+                                         mAnswerDialog(f)
+                                     Next
+                                 End Sub
+        mAnswer.Start()
+    End Sub
+
+    Private Shared Function Accept(ByVal f As Form) As Boolean
+        If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.DialogResult = DialogResult.OK
+        Return True
+    End Function
+
+    ''' <summary>Opens the tool window and chooses the sample's project.</summary>
+    Private Function OpenProject() As ctlToolWindow
+        Assert.Null(mSession.LoadPackage())
+        mSession.PackageCommands()(0).Invoke()
+        Dim Ctl = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+        Return Ctl
+    End Function
+
+    ''' <summary>Opens a toolbar menu (its opening handler picks the project it acts on) and chooses an item.</summary>
+    Private Shared Sub Choose(ByVal Menu As ToolStripDropDownItem, ByVal Item As ToolStripItem)
+        Menu.ShowDropDown()
+        Item.PerformClick()
+    End Sub
+
+    Private Function SampleFile(ByVal Name As String) As String
+        Return File.ReadAllText(Path.Combine(mFolder, "Sample", Name))
+    End Function
+
+    ''' <summary>Every row under Nodes, the rows of collapsed nodes included.</summary>
+    Private Shared Function AllRows(ByVal Nodes As TreeGridNodeCollection) As List(Of clsLanguageGridRow)
+        Dim Rows As New List(Of clsLanguageGridRow)
+        For Each Node As clsLanguageGridRow In Nodes
+            Rows.Add(Node)
+            Rows.AddRange(AllRows(Node.Nodes))
+        Next
+        Return Rows
+    End Function
+
+    <Fact>
+    Public Sub SelectingAndHidingSourceStringsRewritesTheCode()
+        Dim Ctl = OpenProject()
+        Dim Row = Function(Text As String) AllRows(Ctl.tgvSource.Nodes).Single(Function(r) r.OriginalText = Text AndAlso IsTranslatable(r.NodeType))
+
+        ' Selecting a string for localization turns the literal into ml_string(id, "text").
+        Ctl.SelectOrDeselectSourceNodes(True, New List(Of clsLanguageGridRow) From {Row("Hello, ")}, False)
+        Dim Id As Integer = Row("Hello, ").StringId
+        Assert.Contains("Return ml_string(" & Id & ",""Hello, "") & name & ""!""", SampleFile("Messages.vb"))
+
+        ' The two ways of hiding: the literal in double brackets, the line with the MLHIDE comment. The
+        ' first change moved the "!" literal, so its file is scanned again; its file row stays one row.
+        Ctl.ShowOrHideSourceNodes(True, New List(Of clsLanguageGridRow) From {Row("!")}, False, enumHideInSourceCode.HideWithDoubleBrackets)
+        Ctl.ShowOrHideSourceNodes(True, New List(Of clsLanguageGridRow) From {Row("Hello, whoever you are!")}, False, enumHideInSourceCode.HideLineWithComment)
+        Dim Code = SampleFile("Messages.vb")
+        Assert.Contains("& name & ((""!""))", Code)
+        Assert.Matches("Return ""Hello, whoever you are!"" +'MLHIDE", Code)
+        Assert.Single(Ctl.tgvSource.Nodes(0).Nodes.Cast(Of clsLanguageGridRow)().Where(Function(r) r.Name = "Messages.vb"))
+
+        ' Deselecting writes the literal back; showing removes the marks.
+        Ctl.SelectOrDeselectSourceNodes(False, New List(Of clsLanguageGridRow) From {Row("Hello, ")}, False)
+        Ctl.ShowOrHideSourceNodes(False, New List(Of clsLanguageGridRow) From {Row("!"), Row("Hello, whoever you are!")}, False, enumHideInSourceCode.HideLineWithComment)
+        Assert.Equal(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample/Sample/Messages.vb")), SampleFile("Messages.vb"))
+
+        ' The hide-hidden button toggles whether hidden rows are shown.
+        Dim Before = AddInSettings.ShowHiddenProperties
+        Ctl.tsbHideHidden.PerformClick()
+        Assert.NotEqual(Before, AddInSettings.ShowHiddenProperties)
+        Ctl.tsbHideHidden.PerformClick()
+        Assert.Equal(Before, AddInSettings.ShowHiddenProperties)
+    End Sub
+
+    <Fact>
+    Public Sub RuntimeLanguageSwitchingAddsUpdateControlsAndTheHandlersToTheForm()
+        Dim Ctl = OpenProject()
+        Dim Listed As Integer = -1
+        mAnswerDialog = Function(f)
+                            Dim Dlg = TryCast(f, frmLanguageSwitching)
+                            If Dlg Is Nothing Then Return Accept(f)
+                            Listed = Dlg.dgvComponents.Rows.Count
+                            Dlg.btAll.PerformClick()
+                            Dlg.btAdd.PerformClick()
+                            Dlg.Close()
+                            Return True
+                        End Function
+        Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiSupportForRuntimeLanguageSwitching)
+
+        Assert.Equal(1, Listed)
+        Dim Code = SampleFile("Form1.vb")
+        Assert.Contains("Sub ml_UpdateControls()", Code)
+        Assert.Matches("AddHandler .*LanguageChanged", Code)
+        Assert.Matches("RemoveHandler .*LanguageChanged", Code)
+        Assert.Empty(VisualBasicSyntaxTree.ParseText(Code).GetDiagnostics())
+    End Sub
+
+    <Fact>
+    Public Sub AlternativeSupportAndTheLanguageSelectionFormAreAddedToTheProject()
+        Dim Ctl = OpenProject()
+        Dim Localizable As String = Nothing
+        mAnswerDialog = Function(f)
+                            Dim Alt = TryCast(f, frmAlternativeRuntimeSupport)
+                            Dim Sel = TryCast(f, frmAddLanguageSelect2)
+                            If Alt IsNot Nothing Then
+                                Alt.btAll.PerformClick()
+                                Alt.btAdd.PerformClick()
+                                Localizable = DirectCast(Alt.dgvComponents.Rows(0).DataBoundItem, clsAltSupportCompListItem).LocalizableFalseText
+                                Alt.Close()
+                            ElseIf Sel IsNot Nothing Then
+                                Sel.btDoIt.PerformClick()
+                                Sel.Close()
+                            Else
+                                Accept(f)
+                            End If
+                            Return True
+                        End Function
+
+        ' A project with alternative support stores its texts through ml_UpdateControls, called from the constructor.
+        ActiveProjects(0).AlternativeSupport = True
+        Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+        Assert.Equal("Not localizable", Localizable)
+        Dim Code = SampleFile("Form1.vb")
+        Assert.Contains("Sub ml_UpdateControls()", Code)
+        Assert.Matches("InitializeComponent\(\)\s+ml_UpdateControls\(\)", Code)
+
+        ' The language selection form is added with a Sub Main that shows it and then the old start-up form.
+        Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiAddLanguageSelectionFormOrControl)
+        Dim Main = SampleFile("modMain.vb")
+        Assert.Matches("New SelectLanguage[\s\S]*Application.Run\(New Form1\(\)\)", Main)
+        Dim Project = SampleFile("Sample.vbproj")
+        Assert.Contains("<Compile Include=""SelectLanguage.vb"" />", Project)
+        Assert.Contains("<StartupObject></StartupObject>", Project)
+        For Each Name In {"modMain.vb", "SelectLanguage.vb", "Form1.vb"}
+            Assert.Empty(VisualBasicSyntaxTree.ParseText(SampleFile(Name)).GetDiagnostics())
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mAnswer.Dispose()
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

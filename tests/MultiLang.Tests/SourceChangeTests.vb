@@ -162,6 +162,51 @@ Public Class SourceChangeTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub FilterRemoveUnusedIdsAndRemoveSupportWorkOnTheFiles()
+        Dim Ctl = OpenProject()
+        Dim Pattern As String = "^Hello", Action As String = "rbSelect", Unused As Integer = -1
+        mAnswerDialog = Function(f)
+                            Dim Filter = TryCast(f, frmHideByRegEx), Confirm = TryCast(f, frmConfirmAction), Ids = TryCast(f, frmUnusedStringIDs)
+                            If Filter IsNot Nothing Then
+                                Filter.cboPattern.Text = Pattern
+                                DirectCast(Filter.Controls.Find(Action, True)(0), RadioButton).Checked = True
+                                Filter.btOK.PerformClick()
+                            ElseIf Confirm IsNot Nothing Then
+                                Confirm.btYesToAll.PerformClick()
+                            ElseIf TypeOf f Is frmRemoveSupportAllProjects Then
+                                DirectCast(f, frmRemoveSupportAllProjects).btOK.PerformClick()
+                            ElseIf Ids IsNot Nothing Then
+                                Unused = Ids.dgvStrings.RowCount
+                                Ids.btAll.PerformClick()
+                                Ids.btDelete.PerformClick()
+                                Ids.Close()
+                            Else
+                                Accept(f)
+                            End If
+                            Return True
+                        End Function
+
+        ' The regular-expression filter selects every string it matches (each confirmed), then deselects one.
+        Ctl.tsmiFilterUsingRegularExpressions.PerformClick()
+        Assert.Matches("ml_string\(\d+,""Hello, whoever you are!""\)[\s\S]*ml_string\(\d+,""Hello, ""\)", SampleFile("Messages.vb"))
+        Pattern = "^Hello, $"
+        Action = "rbDeselect"
+        Ctl.tsmiFilterUsingRegularExpressions.PerformClick()
+        Assert.Contains("Return ""Hello, "" & name & ""!""", SampleFile("Messages.vb"))
+
+        ' The deselected string's ID is no longer used anywhere and is removed.
+        Choose(Ctl.tsbToolsMenu, Ctl.tsmiRemoveUnusedStringIDsCurrentProject)
+        Assert.Equal(1, Unused)
+        Assert.DoesNotContain(">Hello, <", File.ReadAllText(Path.Combine(mFolder, "Sample", "Sample_ml.xml")))
+
+        ' Removing Multi-Language support takes the ml_string calls and the module out of the project.
+        Choose(Ctl.tsbToolsMenu, Ctl.tsmiRemoveSupportCurrentProject)
+        Assert.DoesNotContain("ml_string", SampleFile("Messages.vb"))
+        Assert.False(File.Exists(Path.Combine(mFolder, "Sample", "MlString.vb")))
+        Assert.DoesNotContain("MlString.vb", SampleFile("Sample.vbproj"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mAnswer.Dispose()
         mSession.Dispose()

@@ -72,7 +72,7 @@ Namespace WizardBase
         Public Sub New()
             WizardSteps = New WizardStepCollection(Me)
             mButtonBar.Controls.AddRange(New Control() {mHelp, mPageInfo, mBack, mNext, mCancel})
-            AddHandler mButtonBar.Resize, Sub() LayoutButtons()
+            AddHandler mButtonBar.Layout, Sub() LayoutButtons()
             AddHandler mButtonBar.Paint, Sub(s, e) e.Graphics.DrawLine(SystemPens.ControlDark, 0, 0, mButtonBar.Width, 0)
             AddHandler mHelp.Click, Sub(s, e) RaiseEvent HelpButtonClick(Me, EventArgs.Empty)
             AddHandler mCancel.Click, Sub(s, e) RaiseEvent CancelButtonClick(Me, EventArgs.Empty)

@@ -207,6 +207,46 @@ Public Class SourceChangeTests
         Assert.DoesNotContain("MlString.vb", SampleFile("Sample.vbproj"))
     End Sub
 
+    <Fact>
+    Public Sub MergingDuplicateTranslationsMovesTheSourceToTheKeptStringId()
+        ' A second literal that differs from the button's "Close" only in case.
+        Dim Messages = Path.Combine(mFolder, "Sample", "Messages.vb")
+        File.WriteAllText(Messages, File.ReadAllText(Messages).Replace("End Module", "    Function Quit() As String" & vbCrLf & "        Return ""close""" & vbCrLf & "    End Function" & vbCrLf & "End Module"))
+        Dim Ctl = OpenProject()
+        Dim Quit = AllRows(Ctl.tgvSource.Nodes).Single(Function(r) r.OriginalText = "close")
+        Ctl.SelectOrDeselectSourceNodes(True, New List(Of clsLanguageGridRow) From {Quit}, False)
+        Assert.Matches("Return ml_string\(\d+,""close""\)", SampleFile("Messages.vb"))
+
+        ' In the merge dialog the button's ID is chosen as the target and the new one is merged into it.
+        mAnswerDialog = Function(f)
+                            Dim Dlg = TryCast(f, frmMergeDuplicateStringIDs2)
+                            If Dlg Is Nothing Then Return Accept(f)
+                            For Each Item As clsMergeItem In Assert.Single(Dlg.tgvMerge.Nodes).Nodes
+                                Item.NodeType = If(Item.OriginalText = "Close", clsMergeItem.MergeItemType.mitTarget, clsMergeItem.MergeItemType.mitToBeRemoved)
+                            Next
+                            Dlg.btMerge.PerformClick()
+                            Return True
+                        End Function
+        Choose(Ctl.tsbToolsMenu, Ctl.tsmiMergeDuplicateStringIDs)
+        Dim CloseId = AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "Close").StringId
+        Assert.Contains("Return ml_string(" & CloseId & ",""Close"")", SampleFile("Messages.vb"))
+    End Sub
+
+    <Fact>
+    Public Sub FeedbackWithTheLogFileIsWrittenAsAMailMessage()
+        Dim Ctl = OpenProject()
+        Dim Mail = Path.Combine(mFolder, "mail")
+        Environment.SetEnvironmentVariable("MULTILANG_MAIL_DIR", Mail)
+        Try
+            Choose(Ctl.tsbHelpMenu, Ctl.tsmiSendFeedbackWithLogFile)
+        Finally
+            Environment.SetEnvironmentVariable("MULTILANG_MAIL_DIR", Nothing)
+        End Try
+        Dim Message = File.ReadAllText(Assert.Single(Directory.GetFiles(Mail, "*.eml")))
+        Assert.Contains("To: support@addin-vendor.example", Message)
+        Assert.Contains("filename=MultiLang.log", Message)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mAnswer.Dispose()
         mSession.Dispose()

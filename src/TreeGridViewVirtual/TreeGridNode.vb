@@ -162,6 +162,9 @@ Namespace Global.TreeGridViewVirtual
       End Get
       Set(ByVal value As Boolean)
         If IsSited AndAlso mVirtualIndex < _grid.RowCount Then
+          ' A node selected while nothing else is (the callers clear the selection first) becomes the
+          ' grid's current node, scrolled into view; the searches go on from the current node.
+          If value AndAlso _grid.SelectedCells.Count = 0 Then _grid.CurrentCell = _grid.Rows(mVirtualIndex).Cells(Math.Max(0, _grid.CurrentCellAddress.X))
           _grid.Rows(mVirtualIndex).Selected = value
         End If
       End Set

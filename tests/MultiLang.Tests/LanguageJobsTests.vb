@@ -4,9 +4,10 @@ Imports System.Windows.Forms
 Imports TreeGridViewVirtual
 
 ''' <summary>
-''' The language jobs of the tool window on a copy of the sample, through VsHost's main window: a
+''' Jobs of the tool window on a copy of the sample, through VsHost's main window: a
 ''' language is added (frmAddLanguage), a translation typed into its cell, and the resources stored
-''' (frmExportToResX) into the form's and MultiLang's .resx files per language.
+''' (frmExportToResX) into the form's and MultiLang's .resx files per language; a search (frmSearch)
+''' is followed with its next and previous buttons.
 ''' </summary>
 Public Class LanguageJobsTests
     Implements IDisposable
@@ -52,29 +53,44 @@ Public Class LanguageJobsTests
         Menu.HideDropDown()
     End Sub
 
+    ''' <summary>
+    ''' Shows VsHost's main window, opens the tool window and chooses the sample's project. Until the
+    ''' main window closes, each modal dialog is handed to Answer first; one it leaves (False) is
+    ''' accepted as Enter would.
+    ''' </summary>
+    Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean)) As ctlToolWindow
+        Dim Answerer As New Timer With {.Interval = 200}
+        AddHandler Answerer.Tick, Sub()
+                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                          If Answer(Dialog) Then
+                                          ElseIf Dialog.AcceptButton IsNot Nothing Then
+                                              Dialog.AcceptButton.PerformClick()
+                                          Else
+                                              Dialog.DialogResult = DialogResult.OK
+                                          End If
+                                      Next
+                                  End Sub
+        AddHandler Main.FormClosed, Sub() Answerer.Dispose()
+        Answerer.Start()
+        Main.Show()
+        Main.mnuToolsMultiLanguage.PerformClick()
+        Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+        Return Ctl
+    End Function
+
     <Fact>
     Public Sub AnAddedLanguageGetsItsTypedTranslationIntoTheResxFilesOfTheProject()
-        ' The user picks German in frmAddLanguage; every other question is accepted as Enter would.
-        Using Answerer As New Timer With {.Interval = 200}, Main As New VsHost.MainForm(mSession)
-            AddHandler Answerer.Tick, Sub()
-                                          For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
-                                              Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                              If AddLanguage IsNot Nothing Then
-                                                  AddLanguage.LocaleList.SelectedIetfTag = "de"
-                                                  AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                              ElseIf Dialog.AcceptButton IsNot Nothing Then
-                                                  Dialog.AcceptButton.PerformClick()
-                                              Else
-                                                  Dialog.DialogResult = DialogResult.OK
-                                              End If
-                                          Next
-                                      End Sub
-            Answerer.Start()
-            Main.Show()
-            Main.mnuToolsMultiLanguage.PerformClick()
-            Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
-            Dim Project As clsProject = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
-            Ctl.cboProjects.SelectedItem = Project
+        Using Main As New VsHost.MainForm(mSession)
+            ' The user picks German in frmAddLanguage.
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                            If AddLanguage Is Nothing Then Return False
+                                            AddLanguage.LocaleList.SelectedIetfTag = "de"
+                                            AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                            Return True
+                                        End Function)
+            Dim Project As clsProject = ActiveProjects(0)
 
             Ctl.tsbAddLanguage.PerformClick()
             Assert.True(Project.Languages.ExistsByIetfTag("de"))
@@ -100,6 +116,30 @@ Public Class LanguageJobsTests
             Dim ProjectFile As String = File.ReadAllText(Path.Combine(mFolder, "Sample", "Sample.vbproj"))
             Assert.Contains("<EmbeddedResource Include=""MultiLang.de.resx"" />", ProjectFile)
             Assert.Contains("<EmbeddedResource Include=""Form1.de.resx"">", ProjectFile)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SearchNextAndPreviousGoRoundTheMatchingTexts()
+        Using Main As New VsHost.MainForm(mSession)
+            ' The controls are searched for "l": Close and Say hello match, Greeting and Your name: do not.
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            Dim Search = TryCast(Dialog, frmSearch)
+                                            If Search Is Nothing Then Return False
+                                            Search.cboSearchText.Text = "l"
+                                            Search.rbControls.Checked = True
+                                            Search.BeginInvoke(New Action(AddressOf Search.btOK.PerformClick))
+                                            Return True
+                                        End Function)
+            Dim Found As New List(Of String)
+            Ctl.tsbSearch.PerformClick()
+            Found.Add(CType(Ctl.tgvControls.CurrentNode, clsLanguageGridRow).OriginalText)
+            For Each Button In {Ctl.tsbSearchNext, Ctl.tsbSearchNext, Ctl.tsbSearchPrev}
+                Button.PerformClick()
+                Found.Add(CType(Ctl.tgvControls.CurrentNode, clsLanguageGridRow).OriginalText)
+            Next
+            Assert.Equal({"Close", "Say hello", "Close", "Say hello"}, Found)
             Main.Close()
         End Using
     End Sub

@@ -171,6 +171,8 @@ Public Class SourceChangeTests
                             If Filter IsNot Nothing Then
                                 Filter.cboPattern.Text = Pattern
                                 DirectCast(Filter.Controls.Find(Action, True)(0), RadioButton).Checked = True
+                                Filter.rbStringOnly.Checked = True
+                                Filter.cbCaseSensitive.Checked = False
                                 Filter.btOK.PerformClick()
                             ElseIf Confirm IsNot Nothing Then
                                 Confirm.btYesToAll.PerformClick()

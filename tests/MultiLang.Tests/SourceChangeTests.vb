@@ -249,6 +249,40 @@ Public Class SourceChangeTests
         Assert.Contains("filename=MultiLang.log", Message)
     End Sub
 
+    <Fact>
+    Public Sub ImportingAnExistingLocalizationTurnsResourceLookupsIntoMlString()
+        ' The sample localized the usual way: a Strings.resx with its German file, read through the resource manager.
+        Dim Folder = Path.Combine(mFolder, "Sample")
+        For Each Culture In {"", ".de"}
+            Using w As New Resources.ResXResourceWriter(Path.Combine(Folder, "Strings" & Culture & ".resx"))
+                w.AddResource("Bye", If(Culture = "", "Goodbye", "Auf Wiedersehen"))
+            End Using
+        Next
+        Dim Messages = Path.Combine(Folder, "Messages.vb")
+        File.WriteAllText(Messages, File.ReadAllText(Messages).Replace("End Module", "    Function Bye() As String" & vbCrLf & "        Return Resources.GetString(""Bye"")" & vbCrLf & "    End Function" & vbCrLf & "End Module"))
+        Dim Ctl = OpenProject()
+        For Each Name In {"Strings.resx", "Strings.de.resx"}
+            ActiveProjects(0).Project.ProjectItems.AddFromFile(Path.Combine(Folder, Name))
+        Next
+
+        Dim Found As Integer = -1
+        mAnswerDialog = Function(f)
+                            Dim Dlg = TryCast(f, frmImportLocalization)
+                            If Dlg Is Nothing Then Return Accept(f)
+                            Dlg.cboRegEx.Text = "Resources\.GetString\(""(?<param>\w+)""\)"
+                            Dlg.cboResourceFile.SelectedItem = Dlg.cboResourceFile.Items.Cast(Of EnvDTE.ProjectItem)().Single(Function(p) p.Name = "Strings.resx")
+                            Dlg.btSearch.PerformClick()
+                            Found = Dlg.dgResults.RowCount
+                            Dlg.btImport.PerformClick()
+                            Return True
+                        End Function
+        Choose(Ctl.tsbToolsMenu, Ctl.tsmiImportExistingLocalization)
+        Assert.Equal(1, Found)
+        Dim Id = AllRows(Ctl.tgvSource.Nodes).Single(Function(r) r.OriginalText = "Goodbye").StringId
+        Assert.Contains("Return ml_string(" & Id & ",""Goodbye"")", SampleFile("Messages.vb"))
+        Assert.Equal("Auf Wiedersehen", ActiveProjects(0).TranslationStore.TranslationForIDAndLang(Id, "de").Text)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mAnswer.Dispose()
         mSession.Dispose()

@@ -6,8 +6,8 @@ Imports TreeGridViewVirtual
 ''' <summary>
 ''' Jobs of the tool window on a copy of the sample, through VsHost's main window: a
 ''' language is added (frmAddLanguage), a translation typed into its cell, and the resources stored
-''' (frmExportToResX) into the form's and MultiLang's .resx files per language; a search (frmSearch)
-''' is followed with its next and previous buttons.
+''' (frmExportToResX) into the form's and MultiLang's .resx files per language; resources are imported
+''' (frmImportFromResX); a search (frmSearch) is followed with its next and previous buttons.
 ''' </summary>
 Public Class LanguageJobsTests
     Implements IDisposable
@@ -140,6 +140,29 @@ Public Class LanguageJobsTests
                 Found.Add(CType(Ctl.tgvControls.CurrentNode, clsLanguageGridRow).OriginalText)
             Next
             Assert.Equal({"Close", "Say hello", "Close", "Say hello"}, Found)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportingResourcesTakesANewLanguageAndItsTextsFromTheFormsResxFiles()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenProject(Main, Function(Dialog) False)
+            Dim Project As clsProject = ActiveProjects(0)
+            ' A French resource file of the form, made elsewhere, is added to the project under the form.
+            Dim French As String = Path.Combine(mFolder, "Sample", "Form1.fr.resx")
+            Using Writer As New ResXResourceWriter(French)
+                Writer.AddResource("$this.Text", "Salutation")
+                Writer.AddResource("btnClose.Text", "Fermer")
+            End Using
+            Project.Project.ProjectItems.Item("Form1.vb").ProjectItems.AddFromFile(French)
+
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
+            Assert.True(Project.Languages.ExistsByIetfTag("fr"))
+            Dim Imported As ITranslation = Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Close").StringId, "fr")
+            Assert.Equal("Fermer", Imported.Text)
+            Assert.Equal(ITranslation.enumTranslationStatus.tsImportedLocalization, Imported.Status)
+            Assert.Equal("Salutation", Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Greeting").StringId, "fr").Text)
             Main.Close()
         End Using
     End Sub

@@ -283,6 +283,29 @@ Public Class SourceChangeTests
         Assert.Equal("Auf Wiedersehen", ActiveProjects(0).TranslationStore.TranslationForIDAndLang(Id, "de").Text)
     End Sub
 
+    <Fact>
+    Public Sub TheCleanupWizardRemovesAComponentThatLeftTheProject()
+        Dim Ctl = OpenProject()
+        Dim Project = ActiveProjects(0)
+        Assert.Contains("Form1.vb", Project.ProjectInfo.Components)
+        Project.Project.ProjectItems.Item("Form1.vb").Remove()
+
+        Dim Missing As Integer = -1
+        mAnswerDialog = Function(f)
+                            Dim Wizard = TryCast(f, frmCleanup)
+                            If Wizard Is Nothing Then Return Accept(f)
+                            Dim WizardButton = Function(Text As String) Wizard.Wiz.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)()).OfType(Of Button)().First(Function(b) b.Text = Text)
+                            WizardButton("Next >").PerformClick()
+                            Missing = Wizard.dgvMissingComponents.RowCount
+                            Wizard.btRemoveComponent.PerformClick()
+                            WizardButton("Cancel").PerformClick()
+                            Return True
+                        End Function
+        Choose(Ctl.tsbToolsMenu, Ctl.tsmiCleanUpProjectDatabase)
+        Assert.Equal(1, Missing)
+        Assert.DoesNotContain("Form1.vb", Project.ProjectInfo.Components)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mAnswer.Dispose()
         mSession.Dispose()

@@ -306,6 +306,16 @@ Public Class SourceChangeTests
         Assert.DoesNotContain("Form1.vb", Project.ProjectInfo.Components)
     End Sub
 
+    <Fact>
+    Public Sub UpdateSupportedCulturesRewritesTheListInMlString()
+        Dim Ctl = OpenProject()
+        Dim MlString = Path.Combine(mFolder, "Sample", "MlString.vb")
+        Dim Generated = File.ReadAllText(MlString)
+        File.WriteAllText(MlString, Generated.Replace("SupportedCultures() As String = { ""en", "SupportedCultures() As String = { ""xx"", ""en"))
+        Choose(Ctl.tsbToolsMenu, Ctl.tsmiUpdateSupportedCultures)
+        Assert.Equal(Generated, File.ReadAllText(MlString))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mAnswer.Dispose()
         mSession.Dispose()

@@ -136,6 +136,8 @@ Friend Class frmLanguageSwitching
                 End If
             Next
             mMLProject.RuntimeSwitching = True
+            AddMlRuntimeReference()
+            UpdateConditionInSelectLanguageForm(mMLProject)
             mMLProject.Dirty = False
         Catch ex As System.Exception
             Dim ErrForm As New frmError
@@ -143,6 +145,28 @@ Friend Class frmLanguageSwitching
         Finally
             Me.Cursor = Cursors.Default
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The handlers added above use MlRuntime: the project gets a reference to the solution's MLRuntime
+    ''' project, which is first added from the template of the options (copied beside the solution) when
+    ''' the solution has none.
+    ''' </summary>
+    Private Sub AddMlRuntimeReference()
+        Dim VsProj As VSLangProj.VSProject = TryCast(mMLProject.Project.Object, VSLangProj.VSProject)
+        If VsProj Is Nothing OrElse VsProj.References.Find("MLRuntime") IsNot Nothing Then Exit Sub
+        Dim Sln As EnvDTE.Solution = mMLProject.Project.DTE.Solution
+        Dim Runtime As EnvDTE.Project = Sln.Projects.Cast(Of EnvDTE.Project)().FirstOrDefault(Function(p) p.Name = "MLRuntime")
+        If Runtime Is Nothing Then
+            Dim Template As String = If(mMLProject.ProgrammingLanguage = enumProgrammingLanguage.clCSharp, AddInSettings.CSMLRuntimeTemplate, AddInSettings.VBMLRuntimeTemplate)
+            Dim Target As String = IO.Path.Combine(IO.Path.GetDirectoryName(Sln.FullName), "MLRuntime")
+            IO.Directory.CreateDirectory(Target)
+            For Each TemplateFile As String In IO.Directory.GetFiles(IO.Path.GetDirectoryName(Template))
+                IO.File.Copy(TemplateFile, IO.Path.Combine(Target, IO.Path.GetFileName(TemplateFile)), True)
+            Next
+            Runtime = Sln.AddFromFile(IO.Path.Combine(Target, IO.Path.GetFileName(Template)))
+        End If
+        VsProj.References.AddProject(Runtime)
     End Sub
 
     Private Sub btRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btRemove.Click

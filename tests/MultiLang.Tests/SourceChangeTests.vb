@@ -119,6 +119,10 @@ Public Class SourceChangeTests
         Assert.Matches("AddHandler .*LanguageChanged", Code)
         Assert.Matches("RemoveHandler .*LanguageChanged", Code)
         Assert.Empty(VisualBasicSyntaxTree.ParseText(Code).GetDiagnostics())
+        ' The MlRuntime those handlers use comes in as the solution's MLRuntime project, referenced by the sample.
+        Assert.Contains("<ProjectReference Include=""..\MLRuntime\MLRuntime.vbproj"" />", SampleFile("Sample.vbproj"))
+        Assert.Contains("""MLRuntime"", ""MLRuntime\MLRuntime.vbproj""", File.ReadAllText(Path.Combine(mFolder, "Sample.sln")))
+        Assert.True(File.Exists(Path.Combine(mFolder, "MLRuntime", "MLRuntime.vb")))
     End Sub
 
     <Fact>

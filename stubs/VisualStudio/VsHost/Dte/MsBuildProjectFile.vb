@@ -238,6 +238,12 @@ Public Class MsBuildProjectFile
         Return item
     End Function
 
+    ''' <summary>Adds an item that names no file of the project, e.g. a ProjectReference.</summary>
+    Public Sub AddReferenceItem(itemType As String, include As String)
+        NewItemElement(itemType, "Include", include)
+        Save()
+    End Sub
+
     Public Sub AddFolder(relativeFolder As String)
         Dim rel = relativeFolder.TrimEnd("\"c, "/"c).Replace("/"c, "\"c)
         If Folders.Any(Function(f) SamePath(f, rel)) Then Return

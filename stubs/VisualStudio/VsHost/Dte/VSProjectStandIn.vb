@@ -134,6 +134,17 @@ Public Class ReferencesStandIn
         Return mList.GetEnumerator()
     End Function
 
+    ''' <summary>A reference to another project of the solution, written into the project file.</summary>
+    Public Function AddProject(pProject As EnvDTE.Project) As VSLangProj.Reference Implements VSLangProj.References.AddProject
+        Dim Source = DirectCast(pProject, ProjectStandIn)
+        Dim Existing = Find(Source.Name)
+        If Existing IsNot Nothing Then Return Existing
+        mProject.File.AddReferenceItem("ProjectReference", Uri.UnescapeDataString(New Uri(mProject.FullName).MakeRelativeUri(New Uri(Source.FullName)).ToString()).Replace("/"c, "\"c))
+        Dim Added As New ReferenceStandIn(Me, mProject, Source.Name, Source.FullName, Source)
+        mList.Add(Added)
+        Return Added
+    End Function
+
     Public ReadOnly Property ContainingProject As EnvDTE.Project Implements VSLangProj.References.ContainingProject
         Get
             Return mProject
@@ -156,9 +167,6 @@ Public Class ReferencesStandIn
         Throw New NotImplementedException()
     End Function
     Public Function [AddActiveX]([bstrTypeLibGuid] As String, Optional [lMajorVer] As Integer = 0, Optional [lMinorVer] As Integer = 0, Optional [lLocaleId] As Integer = 0, Optional [bstrWrapperTool] As String = "") As VSLangProj.Reference Implements VSLangProj.References.AddActiveX
-        Throw New NotImplementedException()
-    End Function
-    Public Function [AddProject]([pProject] As EnvDTE.Project) As VSLangProj.Reference Implements VSLangProj.References.AddProject
         Throw New NotImplementedException()
     End Function
 #End Region

@@ -154,6 +154,37 @@ Public Class TreeGridTests
     End Sub
 
     <Fact>
+    Public Sub ClickOnTheBoxTogglesAndOnTheImageIsReported()
+        Using f As New Form()
+            Dim Grid As New TreeGridView() With {.Dock = DockStyle.Fill, .ImageList = New ImageList()}
+            Grid.ImageList.Images.Add(New Drawing.Bitmap(16, 16))
+            Grid.Columns.Add(New clsDgvTransMemTreeColumn() With {.Width = 200})
+            f.Controls.Add(Grid)
+            Dim A = Item("A", 1), A1 = Item("A1", 0)
+            A.ImageIndex = 0
+            Grid.Nodes.Add(A)
+            A.Nodes.Add(A1)
+            Dim Clicked As New List(Of TreeGridNode)
+            AddHandler Grid.TreeGridCellImageClick, Sub(s, e) Clicked.Add(e.Node)
+            f.Show()
+            Application.DoEvents()
+
+            ' Level 1: the box takes the first 16 pixels of the cell, the image the next 16.
+            Dim r = Grid.GetCellDisplayRectangle(0, 0, False)
+            Dim Press = Sub(x As Integer) GetType(DataGridView).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(
+                Grid, {New MouseEventArgs(MouseButtons.Left, 1, r.X + x, r.Y + r.Height \ 2, 0)})
+            Press(8)
+            Assert.True(A.IsExpanded)
+            Assert.Equal(2, Grid.RowCount)
+            Press(24)
+            Assert.Equal({A}, Clicked)
+            Assert.True(A.IsExpanded)
+            Press(8)
+            Assert.Equal(1, Grid.RowCount)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SortingKeepsChildrenWithTheirParent()
         Using Grid = NewGrid()
             Dim Small = Item("small", 1), Large = Item("large", 9), Medium = Item("medium", 5)

@@ -1,0 +1,174 @@
+Imports System.IO
+Imports System.Resources
+Imports System.Windows.Forms
+Imports TreeGridViewVirtual
+
+''' <summary>
+''' Jobs of the tool window on a copy of the sample, through VsHost's main window: a
+''' language is added (frmAddLanguage), a translation typed into its cell, and the resources stored
+''' (frmExportToResX) into the form's and MultiLang's .resx files per language; resources are imported
+''' (frmImportFromResX); a search (frmSearch) is followed with its next and previous buttons.
+''' </summary>
+Public Class LanguageJobsTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "LanguageJobsTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+
+    Public Sub New()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
+        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
+            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(Target))
+            File.Copy(f, Target)
+        Next
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+    End Sub
+
+    ''' <summary>The resources of a .resx file by name.</summary>
+    Private Shared Function ReadResx(ByVal FileName As String) As Dictionary(Of String, String)
+        Dim Entries As New Dictionary(Of String, String)
+        Using Reader As New ResXResourceReader(FileName)
+            For Each Entry As DictionaryEntry In Reader
+                Entries.Add(CStr(Entry.Key), CStr(Entry.Value))
+            Next
+        End Using
+        Return Entries
+    End Function
+
+    Private Shared Function FindRow(ByVal Nodes As TreeGridNodeCollection, ByVal OriginalText As String) As clsLanguageGridRow
+        For Each Node As TreeGridNode In Nodes
+            Dim Row = TryCast(Node, clsLanguageGridRow)
+            If Row IsNot Nothing AndAlso Row.OriginalText = OriginalText AndAlso Row.StringId > 0 Then Return Row
+            Row = FindRow(Node.Nodes, OriginalText)
+            If Row IsNot Nothing Then Return Row
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Opens a toolbar menu (its DropDownOpening sets the project it acts on) and clicks one of its items.</summary>
+    Private Shared Sub Choose(ByVal Menu As ToolStripDropDownItem, ByVal Item As ToolStripItem)
+        Menu.ShowDropDown()
+        Item.PerformClick()
+        Menu.HideDropDown()
+    End Sub
+
+    ''' <summary>
+    ''' Shows VsHost's main window, opens the tool window and chooses the sample's project. Until the
+    ''' main window closes, each modal dialog is handed to Answer first; one it leaves (False) is
+    ''' accepted as Enter would.
+    ''' </summary>
+    Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean)) As ctlToolWindow
+        Dim Answerer As New Timer With {.Interval = 200}
+        AddHandler Answerer.Tick, Sub()
+                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                          If Answer(Dialog) Then
+                                          ElseIf Dialog.AcceptButton IsNot Nothing Then
+                                              Dialog.AcceptButton.PerformClick()
+                                          Else
+                                              Dialog.DialogResult = DialogResult.OK
+                                          End If
+                                      Next
+                                  End Sub
+        AddHandler Main.FormClosed, Sub() Answerer.Dispose()
+        Answerer.Start()
+        Main.Show()
+        Main.mnuToolsMultiLanguage.PerformClick()
+        Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+        Return Ctl
+    End Function
+
+    <Fact>
+    Public Sub AnAddedLanguageGetsItsTypedTranslationIntoTheResxFilesOfTheProject()
+        Using Main As New VsHost.MainForm(mSession)
+            ' The user picks German in frmAddLanguage.
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                            If AddLanguage Is Nothing Then Return False
+                                            AddLanguage.LocaleList.SelectedIetfTag = "de"
+                                            AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                            Return True
+                                        End Function)
+            Dim Project As clsProject = ActiveProjects(0)
+
+            Ctl.tsbAddLanguage.PerformClick()
+            Assert.True(Project.Languages.ExistsByIetfTag("de"))
+            Dim German As clsDgvLanguageTextColumn = Assert.Single(Ctl.tgvControls.Columns.OfType(Of clsDgvLanguageTextColumn)().Where(Function(c) c.LanguageIetfTag = "de"))
+
+            ' Nothing is translated yet: the German MultiLang file is written all the same, empty.
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            Dim MultiLangDe As String = Path.Combine(mFolder, "Sample", "MultiLang.de.resx")
+            Assert.Empty(ReadResx(MultiLangDe))
+
+            ' The form's caption is translated in its German cell.
+            Dim Caption As clsLanguageGridRow = FindRow(Ctl.tgvControls.Nodes, "Greeting")
+            Caption.ExpandParent()
+            Ctl.tgvControls.CurrentCell = Ctl.tgvControls.Rows(Caption.VirtualIndex).Cells(German.Index)
+            Assert.True(Ctl.tgvControls.BeginEdit(True))
+            Ctl.tgvControls.EditingControl.Text = "Begrüßung"
+            Assert.True(Ctl.tgvControls.EndEdit())
+            Assert.Equal("Begrüßung", Project.TranslationStore.TranslationForIDAndLang(Caption.StringId, "de").Text)
+
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            Assert.Equal("Begrüßung", ReadResx(Path.Combine(mFolder, "Sample", "Form1.de.resx"))("$this.Text"))
+            Assert.Equal("Begrüßung", ReadResx(MultiLangDe)("_" & Caption.StringId))
+            Dim ProjectFile As String = File.ReadAllText(Path.Combine(mFolder, "Sample", "Sample.vbproj"))
+            Assert.Contains("<EmbeddedResource Include=""MultiLang.de.resx"" />", ProjectFile)
+            Assert.Contains("<EmbeddedResource Include=""Form1.de.resx"">", ProjectFile)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SearchNextAndPreviousGoRoundTheMatchingTexts()
+        Using Main As New VsHost.MainForm(mSession)
+            ' The controls are searched for "l": Close and Say hello match, Greeting and Your name: do not.
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            Dim Search = TryCast(Dialog, frmSearch)
+                                            If Search Is Nothing Then Return False
+                                            Search.cboSearchText.Text = "l"
+                                            Search.rbControls.Checked = True
+                                            Search.BeginInvoke(New Action(AddressOf Search.btOK.PerformClick))
+                                            Return True
+                                        End Function)
+            Dim Found As New List(Of String)
+            Ctl.tsbSearch.PerformClick()
+            Found.Add(CType(Ctl.tgvControls.CurrentNode, clsLanguageGridRow).OriginalText)
+            For Each Button In {Ctl.tsbSearchNext, Ctl.tsbSearchNext, Ctl.tsbSearchPrev}
+                Button.PerformClick()
+                Found.Add(CType(Ctl.tgvControls.CurrentNode, clsLanguageGridRow).OriginalText)
+            Next
+            Assert.Equal({"Close", "Say hello", "Close", "Say hello"}, Found)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportingResourcesTakesANewLanguageAndItsTextsFromTheFormsResxFiles()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenProject(Main, Function(Dialog) False)
+            Dim Project As clsProject = ActiveProjects(0)
+            ' A French resource file of the form, made elsewhere, is added to the project under the form.
+            Dim French As String = Path.Combine(mFolder, "Sample", "Form1.fr.resx")
+            Using Writer As New ResXResourceWriter(French)
+                Writer.AddResource("$this.Text", "Salutation")
+                Writer.AddResource("btnClose.Text", "Fermer")
+            End Using
+            Project.Project.ProjectItems.Item("Form1.vb").ProjectItems.AddFromFile(French)
+
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
+            Assert.True(Project.Languages.ExistsByIetfTag("fr"))
+            Dim Imported As ITranslation = Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Close").StringId, "fr")
+            Assert.Equal("Fermer", Imported.Text)
+            Assert.Equal(ITranslation.enumTranslationStatus.tsImportedLocalization, Imported.Status)
+            Assert.Equal("Salutation", Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Greeting").StringId, "fr").Text)
+            Main.Close()
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

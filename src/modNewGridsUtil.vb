@@ -528,7 +528,7 @@ Module modNewGridsUtil
 
     Friend Sub GetNonHiddenNonEnabledNodes(ByVal Nodes As TreeGridNodeCollection, ByVal FoundNodes As List(Of clsLanguageGridRow))
         For Each Node As clsLanguageGridRow In Nodes
-            If Not Node.IsHidden AndAlso Not Node.IsHiddenBlock AndAlso IsTranslatableDisabled(Node.NodeType) Then
+            If Not Node.IsHidden AndAlso Not Node.IsHiddenString AndAlso Not Node.IsHiddenBlock AndAlso IsTranslatableDisabled(Node.NodeType) Then
                 FoundNodes.Add(Node)
             End If
             If Node.Nodes.Count > 0 Then
@@ -539,7 +539,7 @@ Module modNewGridsUtil
 
     Friend Sub GetNonHiddenNonEnabledWithTextNodes(ByVal Nodes As TreeGridNodeCollection, ByVal FoundNodes As List(Of clsLanguageGridRow), ByVal WithText As String)
         For Each Node As clsLanguageGridRow In Nodes
-            If Not Node.IsHidden AndAlso Not Node.IsHiddenBlock AndAlso IsTranslatableDisabled(Node.NodeType) AndAlso Node.OriginalText = WithText Then
+            If Not Node.IsHidden AndAlso Not Node.IsHiddenString AndAlso Not Node.IsHiddenBlock AndAlso IsTranslatableDisabled(Node.NodeType) AndAlso Node.OriginalText = WithText Then
                 FoundNodes.Add(Node)
             End If
             If Node.Nodes.Count > 0 Then
@@ -561,7 +561,7 @@ Module modNewGridsUtil
 
     Friend Sub GetHiddenWithTextNodes(ByVal Nodes As TreeGridNodeCollection, ByVal FoundNodes As List(Of clsLanguageGridRow), ByVal WithText As String)
         For Each Node As clsLanguageGridRow In Nodes
-            If Node.IsHidden AndAlso IsTranslatable(Node.NodeType) AndAlso Node.OriginalText = WithText Then
+            If (Node.IsHidden OrElse Node.IsHiddenString) AndAlso IsTranslatable(Node.NodeType) AndAlso Node.OriginalText = WithText Then
                 FoundNodes.Add(Node)
             End If
             If Node.Nodes.Count > 0 Then

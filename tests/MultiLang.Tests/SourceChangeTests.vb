@@ -85,9 +85,15 @@ Public Class SourceChangeTests
         Assert.Matches("Return ""Hello, whoever you are!"" +'MLHIDE", Code)
         Assert.Single(Ctl.tgvSource.Nodes(0).Nodes.Cast(Of clsLanguageGridRow)().Where(Function(r) r.Name = "Messages.vb"))
 
-        ' Deselecting writes the literal back; showing removes the marks.
+        ' A string hidden by brackets counts as hidden: "hide all non-selected" leaves its line alone, and "show
+        ' everywhere" finds it. Deselecting writes the literal back; showing removes the marks.
+        Dim NonHidden As New List(Of clsLanguageGridRow), Hidden As New List(Of clsLanguageGridRow)
+        GetNonHiddenNonEnabledNodes(Ctl.tgvSource.Nodes, NonHidden)
+        Assert.Equal({"Greeting"}, NonHidden.Select(Function(r) r.OriginalText).ToArray())
+        GetHiddenWithTextNodes(Ctl.tgvSource.Nodes, Hidden, "!")
+        GetHiddenWithTextNodes(Ctl.tgvSource.Nodes, Hidden, "Hello, whoever you are!")
         Ctl.SelectOrDeselectSourceNodes(False, New List(Of clsLanguageGridRow) From {Row("Hello, ")}, False)
-        Ctl.ShowOrHideSourceNodes(False, New List(Of clsLanguageGridRow) From {Row("!"), Row("Hello, whoever you are!")}, False, enumHideInSourceCode.HideLineWithComment)
+        Ctl.ShowOrHideSourceNodes(False, Hidden, False, enumHideInSourceCode.HideLineWithComment)
         Assert.Equal(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample/Sample/Messages.vb")), SampleFile("Messages.vb"))
 
         ' The hide-hidden button toggles whether hidden rows are shown.

@@ -165,6 +165,13 @@ Partial Public Class ctlToolWindow
             'Check whether designer window is present
             If Info.HasDesigner Then
 
+                ' A designer opened here shows the neutral texts: a language's texts go into that
+                ' language (the root's Language), not over the neutral ones.
+                If Mode = enumUpdateSource.Language AndAlso Not Info.WasOpen Then
+                    Dim LangProp As System.ComponentModel.PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(Info.IDH.RootComponent)("Language")
+                    If LangProp IsNot Nothing Then LangProp.SetValue(Info.IDH.RootComponent, New System.Globalization.CultureInfo(IetfTag))
+                End If
+
                 For Each Nd In Nodes
 
                     'Process only controls or components in the current source file

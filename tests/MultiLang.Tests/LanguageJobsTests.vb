@@ -113,6 +113,8 @@ Public Class LanguageJobsTests
             Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
             Assert.Equal("Begrüßung", ReadResx(Path.Combine(mFolder, "Sample", "Form1.de.resx"))("$this.Text"))
             Assert.Equal("Begrüßung", ReadResx(MultiLangDe)("_" & Caption.StringId))
+            ' The neutral form keeps its original text.
+            Assert.DoesNotContain("Begrüßung", File.ReadAllText(Path.Combine(mFolder, "Sample", "Form1.Designer.vb")))
             Dim ProjectFile As String = File.ReadAllText(Path.Combine(mFolder, "Sample", "Sample.vbproj"))
             Assert.Contains("<EmbeddedResource Include=""MultiLang.de.resx"" />", ProjectFile)
             Assert.Contains("<EmbeddedResource Include=""Form1.de.resx"">", ProjectFile)

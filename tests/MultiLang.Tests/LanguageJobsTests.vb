@@ -169,6 +169,40 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OpeningTheFormsDesignerFromTheHostListsTheProjectsLanguagesAndSwitchesTheDesigner()
+        Using Main As New VsHost.MainForm(mSession)
+            ' German is added; then the user opens Form1's designer through File > Open Item.
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                            If AddLanguage IsNot Nothing Then
+                                                AddLanguage.LocaleList.SelectedIetfTag = "de"
+                                                AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                                Return True
+                                            End If
+                                            Dim OpenItem = TryCast(Dialog, VsHost.OpenItemForm)
+                                            If OpenItem Is Nothing Then Return False
+                                            OpenItem.lstItems.SelectedItem = "Sample\Form1.vb"
+                                            OpenItem.BeginInvoke(New Action(AddressOf OpenItem.btnDesigner.PerformClick))
+                                            Return True
+                                        End Function)
+            Ctl.tsbAddLanguage.PerformClick()
+            Assert.False(Ctl.cboLangauges.Enabled)
+            Main.mnuFileOpenItem.PerformClick()
+
+            Assert.True(Ctl.cboLangauges.Enabled)
+            Dim Listed = Ctl.cboLangauges.Items.Cast(Of MyCultureInfo)().Select(Function(m) m.CultureInfo.Name).ToList()
+            Assert.Contains("de", Listed)
+            Assert.Contains("", Listed)
+            Assert.Equal("", CType(Ctl.cboLangauges.SelectedItem, MyCultureInfo).CultureInfo.Name)
+            ' Choosing German shows the designer in German.
+            Ctl.cboLangauges.SelectedItem = Ctl.cboLangauges.Items.Cast(Of MyCultureInfo)().First(Function(m) m.CultureInfo.Name = "de")
+            Dim Root As Object = CType(oDte.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost).RootComponent
+            Assert.Equal("de", CType(System.ComponentModel.TypeDescriptor.GetProperties(Root)("Language").GetValue(Root), Globalization.CultureInfo).Name)
+            Main.Close()
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mSession.Dispose()
         Directory.Delete(mFolder, True)

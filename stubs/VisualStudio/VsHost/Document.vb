@@ -39,7 +39,19 @@ Public Class DocumentsStandIn
             Doc.WindowList.Add(Wnd)
         End If
         If Not Open.Contains(Doc) Then Open.Add(Doc)
+        Wnd.MakeActive()
+        Return Wnd
+    End Function
+
+    ''' <summary>
+    ''' A project item the user opens from the main window (File > Open Item): ProjectItem.Open in the view,
+    ''' Window.Activate, and WindowActivated as the focus moves from the main window to the document.
+    ''' </summary>
+    Public Function OpenForUser(pit As EnvDTE.ProjectItem, viewKind As String) As EnvDTE.Window
+        Dim Previous As DocumentWindowStandIn = ActiveWindow
+        Dim Wnd As DocumentWindowStandIn = CType(pit.Open(viewKind), DocumentWindowStandIn)
         Wnd.Activate()
+        Wnd.RaiseActivated(If(Previous Is Wnd, Nothing, Previous))
         Return Wnd
     End Function
 
@@ -422,9 +434,22 @@ Public Class DocumentWindowStandIn
             Return If(Doc.ProjectItem Is Nothing, Nothing, Doc.ProjectItem.ContainingProject)
         End Get
     End Property
+    ''' <summary>Makes the window the active one; WindowActivated is raised when another window was active.</summary>
     Public Sub Activate() Implements EnvDTE.Window.Activate
+        Dim Previous As DocumentWindowStandIn = DocumentsStandIn.Instance.ActiveWindow
+        MakeActive()
+        If Previous IsNot Me Then RaiseActivated(Previous)
+    End Sub
+    ''' <summary>Makes the window the active one without WindowActivated (ProjectItem.Open, File.OpenFile).</summary>
+    Friend Sub MakeActive()
         DocumentsStandIn.Instance.ActiveWindow = Me
         DocumentsStandIn.Instance.ActiveDocument = Doc
+    End Sub
+    ''' <summary>WindowEvents.WindowActivated with this window as the one that got the focus.</summary>
+    Friend Sub RaiseActivated(lostFocus As EnvDTE.Window)
+        Dim Dte As EnvDTE.DTE = If(Doc.ProjectItem IsNot Nothing, Doc.ProjectItem.DTE, TextBuffer.HostDte)
+        Dim Events As WindowEventsStandIn = If(Dte Is Nothing, Nothing, TryCast(Dte.Events.WindowEvents, WindowEventsStandIn))
+        If Events IsNot Nothing Then Events.RaiseActivated(Me, lostFocus)
     End Sub
     ''' <summary>Closes the view; the document closes with its last view.</summary>
     Public Sub Close(Optional ByVal [SaveChanges] As EnvDTE.vsSaveChanges = EnvDTE.vsSaveChanges.vsSaveChangesNo) Implements EnvDTE.Window.Close

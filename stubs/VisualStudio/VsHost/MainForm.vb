@@ -1,4 +1,5 @@
-' Part of the Visual Studio stand-in (VsHost): the main window: a Tools menu (the package's command and
+' Part of the Visual Studio stand-in (VsHost): the main window: File > Open Item (a project item's designer
+' or code window, whose activation the output pane reports), a Tools menu (the package's command and
 ' its options pages), the area where a tool window's pane is shown, and the output pane.
 Imports System.Windows.Forms
 Imports Microsoft.VisualStudio.Shell
@@ -7,11 +8,13 @@ Public Class MainForm
 
     Private WithEvents mSession As HostSession
     Private WithEvents mOutput As OutputWindowStandIn
+    Private WithEvents mWindowEvents As WindowEventsStandIn
 
     Public Sub New(session As HostSession)
         InitializeComponent()
         mSession = session
         mOutput = session.Dte.OutputWindow
+        mWindowEvents = CType(session.Dte.Events.WindowEvents, WindowEventsStandIn)
         Text = "VsHost - " & IO.Path.GetFileName(session.Dte.Solution.FullName)
     End Sub
 
@@ -92,6 +95,22 @@ Public Class MainForm
     ''' <summary>The solution closes while the tool window still exists, as in Visual Studio.</summary>
     Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         mSession.CloseSolution()
+    End Sub
+
+    ''' <summary>File > Open Item: the chosen item of the solution opens in its designer or code window, as a double click in the Solution Explorer.</summary>
+    Private Sub mnuFileOpenItem_Click(sender As Object, e As EventArgs) Handles mnuFileOpenItem.Click
+        Using frm As New OpenItemForm(mSession.Dte.SolutionStandIn.AllProjects)
+            If frm.ShowDialog(Me) <> DialogResult.OK Then Return
+            Try
+                DocumentsStandIn.Instance.OpenForUser(frm.SelectedItem, frm.ViewKind)
+            Catch ex As Exception
+                HostMessage("Opening " & frm.SelectedItem.Name & " failed: " & ex.Message & vbCrLf)
+            End Try
+        End Using
+    End Sub
+
+    Private Sub mWindowEvents_WindowActivated(gotFocus As EnvDTE.Window, lostFocus As EnvDTE.Window) Handles mWindowEvents.WindowActivated
+        HostMessage("Active document: " & gotFocus.Caption & vbCrLf)
     End Sub
 
     Private Sub mnuFileExit_Click(sender As Object, e As EventArgs) Handles mnuFileExit.Click

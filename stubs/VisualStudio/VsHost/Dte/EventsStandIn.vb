@@ -1,6 +1,7 @@
 ' Part of the Visual Studio stand-in (VsHost): the automation events (EnvDTE.Events, EnvDTE80.Events2)
 ' the package subscribes to. The stand-in raises the solution's Opened/BeforeClosing/AfterClosing and the
-' project items' ItemAdded/ItemRemoved, and the command events of the one Visual Studio command its main
+' project items' ItemAdded/ItemRemoved, the windows' WindowActivated (Window.Activate of another document window,
+' and a document the user opens from the main window), and the command events of the one Visual Studio command its main
 ' window offers (Tools > Options); it never builds or debugs, so the other events are never raised.
 Public Class EventsStandIn
     Implements EnvDTE80.Events2, EnvDTE.Events
@@ -231,10 +232,15 @@ End Class
 
 Public Class WindowEventsStandIn
     Implements EnvDTE.WindowEvents
+    Public Event [WindowActivated] As EnvDTE._dispWindowEvents_WindowActivatedEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowActivated
+
+    Friend Sub RaiseActivated(gotFocus As EnvDTE.Window, lostFocus As EnvDTE.Window)
+        RaiseEvent WindowActivated(gotFocus, lostFocus)
+    End Sub
+
     ' Never raised by the stand-in.
     Public Event [WindowClosing] As EnvDTE._dispWindowEvents_WindowClosingEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowClosing
     Public Event [WindowMoved] As EnvDTE._dispWindowEvents_WindowMovedEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowMoved
-    Public Event [WindowActivated] As EnvDTE._dispWindowEvents_WindowActivatedEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowActivated
     Public Event [WindowCreated] As EnvDTE._dispWindowEvents_WindowCreatedEventHandler Implements EnvDTE._dispWindowEvents_Event.WindowCreated
 End Class
 

@@ -141,8 +141,8 @@ Public Class GeneralOptions
         mExcelExportStatusImported = True
         mExcelExportStatusOutOfDate = True
         mImportSetStatusOfAllTexts = False
-        mUseMicrosoftTranslator = True
-        mUseGoogleTranslator = True
+        mUseMicrosoftTranslator = False
+        mUseGoogleTranslator = False
         mGoogleApiKey = String.Empty
         mUiLanguageMode = clsAddInSettings.enumStartupMode.UseDefaultCulture
         mUiCulture = System.Globalization.CultureInfo.InvariantCulture

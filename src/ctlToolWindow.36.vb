@@ -64,6 +64,10 @@ Partial Public Class ctlToolWindow
             Log("DTE events not available: " & ex.Message)
         End Try
 
+        ' The general options decide the online translators and the help file, now and when applied.
+        AddHandler GeneralSettings.Apply, AddressOf SettingsChanged
+        SettingsChanged()
+
         If oDte.Solution IsNot Nothing AndAlso oDte.Solution.IsOpen Then
             SolutionEv_Opened()
         Else

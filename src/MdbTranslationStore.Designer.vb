@@ -622,9 +622,6 @@ Partial Public Class MdbTranslationStore
                             Else
                                 'Construct dataset and then write to XML file
                                 'This leaves an easy to read empty database
-                                ' with the status hash of its (empty) translations, as a new
-                                ' store copied from the template has.
-                                SaveHashAttribute()
                                 InternalWriteXml()
                             End If
                             Log("Adding file to project: " & mMdbFileName)

@@ -311,6 +311,14 @@ Partial Friend Class clsRcFile
 
 
                         Case Else
+                            ' An entry of a project language's STRINGTABLE: ID (number or symbol of
+                            ' the header) and its quoted text.
+                            Dim StringID As Integer
+                            If IgnoreContent AndAlso BlocksDepth > 0 AndAlso matches.Count >= 2 AndAlso
+                               (Integer.TryParse(Token, StringID) OrElse mResourceHSymbols.TryGetValue(Token, StringID) OrElse
+                                Token.ToLower.StartsWith("0x") AndAlso Integer.TryParse(Token.Substring(2), Globalization.NumberStyles.HexNumber, Nothing, StringID)) Then
+                                StoreQuotedTextForStringId(StringID, LanguageName, LanguageParent, LanguageIetfTag, LanguageCI, matches(1).Value, StringsImported, UnlicensedLimit)
+                            End If
                             ' For a resource definition the first token is the resource name and
                             ' the second its type. Only top-level dialogs and menus in a project
                             ' language start a block of translatable text.

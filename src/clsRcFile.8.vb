@@ -305,7 +305,9 @@ Partial Friend Class clsRcFile
 
                                             End If
 
-                                            If HashifLevel = ResDllTagLevel AndAlso CurrentCulture IsNot Nothing Then
+                                            ' The LANGUAGE statement may also sit in a nested #ifdef _WIN32, as in older
+                                            ' files and in the blocks ExportRcStringsCommon appends.
+                                            If ResDllTagLevel > 0 AndAlso HashifLevel >= ResDllTagLevel AndAlso CurrentCulture IsNot Nothing Then
                                                 ResDllTag = ""
                                                 ResDllTagLevel = -1
                                                 If ApstudioInvoked = False Then

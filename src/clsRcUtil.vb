@@ -402,12 +402,12 @@ Class clsRcUtil
 
             ' Header names are lower-cased before the Set lookup, so a header shared by several
             ' .rc files is added only once.
-            Dim HFile As String = rc.HFile.ToLower()
-            If HFile.Length > 0 AndAlso Not AddedFiles.Contains(HFile) Then
+            Dim HFile As String = rc.HFile
+            If HFile.Length > 0 AndAlso Not AddedFiles.Contains(HFile.ToLower()) Then
                 If File.Exists(HFile) Then
                     VcProjThisLangPrj.ProjectItems.AddFromFile(HFile)
                 End If
-                AddedFiles.Add(HFile)
+                AddedFiles.Add(HFile.ToLower())
             End If
         Next
 

@@ -1,7 +1,7 @@
 ' Part of the Visual Studio stand-in (VsHost): reads and writes an MSBuild project file (classic or
 ' SDK-style) the way Visual Studio's project system does for the items and properties the package uses.
 ' Classic projects list every item; SDK-style projects include files by the default globs, changed
-' through Include/Update/Remove elements.
+' through Include/Update/Remove elements. C++ project files also give their configurations' values.
 Imports System.IO
 Imports System.Text
 Imports System.Xml
@@ -43,7 +43,7 @@ End Class
 Public Class MsBuildProjectFile
 
     ''' <summary>Item types that are files shown in the project.</summary>
-    Private Shared ReadOnly FileItemTypes As String() = {"Compile", "EmbeddedResource", "None", "Content", "Page", "ApplicationDefinition", "Resource", "PRIResource"}
+    Private Shared ReadOnly FileItemTypes As String() = {"Compile", "EmbeddedResource", "None", "Content", "Page", "ApplicationDefinition", "Resource", "PRIResource", "ClCompile", "ClInclude", "ResourceCompile"}
 
     Public ReadOnly FullName As String
     Public ReadOnly Directory As String
@@ -85,10 +85,11 @@ Public Class MsBuildProjectFile
         Return Path.GetFullPath(p)
     End Function
 
+    ''' <summary>A full path made relative to the project folder ("..\" for files beside or above it), written with backslashes.</summary>
     Public Function ToRelative(fullPath As String) As String
         Dim root = Directory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
-        Dim rel = If(fullPath.StartsWith(root, StringComparison.OrdinalIgnoreCase), fullPath.Substring(root.Length), fullPath)
-        Return rel.Replace(Path.DirectorySeparatorChar, "\"c)
+        Dim rel = If(fullPath.StartsWith(root, StringComparison.OrdinalIgnoreCase), fullPath.Substring(root.Length), Uri.UnescapeDataString(New Uri(root).MakeRelativeUri(New Uri(fullPath)).ToString()))
+        Return rel.Replace("/"c, "\"c).Replace(Path.DirectorySeparatorChar, "\"c)
     End Function
 
     Private Shared Function SamePath(a As String, b As String) As Boolean
@@ -201,6 +202,61 @@ Public Class MsBuildProjectFile
                                                ExpandPattern(CStr(e.Attribute("Update"))).Any(Function(p) SamePath(p, item.FullPath))).Reverse().ToList()
         If item.Element IsNot Nothing Then holders.Add(item.Element)
         Return holders
+    End Function
+#End Region
+
+#Region "C++ configurations"
+    ''' <summary>The configurations a C++ project file lists (its ProjectConfiguration items), e.g. "Debug|Win32".</summary>
+    Public Function ProjectConfigurations() As List(Of String)
+        Return ItemElementsOf("ProjectConfiguration").Select(Function(e) CStr(e.Attribute("Include"))).ToList()
+    End Function
+
+    ''' <summary>
+    ''' A configuration's value: a property (tool Nothing) or an item definition's metadata (tool: its item
+    ''' type, e.g. ClCompile), from the groups whose condition names the configuration, else from those
+    ''' without condition; Nothing when none sets it.
+    ''' </summary>
+    Public Function GetConfigValue(config As String, tool As String, name As String) As String
+        Return ConfigHolders(config, tool).Elements(mNs + name).FirstOrDefault()?.Value
+    End Function
+
+    ''' <summary>Sets a configuration's value in the group whose condition names it, added when missing.</summary>
+    Public Sub SetConfigValue(config As String, tool As String, name As String, value As String)
+        Dim groupName = mNs + If(tool Is Nothing, "PropertyGroup", "ItemDefinitionGroup")
+        Dim group = mDoc.Root.Elements(groupName).FirstOrDefault(Function(g) String.Equals(CStr(g.Attribute("Condition"))?.Replace(" ", ""), ConfigCondition(config), StringComparison.OrdinalIgnoreCase))
+        If group Is Nothing Then
+            group = New XElement(groupName, New XAttribute("Condition", ConfigCondition(config)))
+            Dim last = mDoc.Root.Elements(groupName).LastOrDefault()
+            If last Is Nothing Then AddIndented(mDoc.Root, group) Else last.AddAfterSelf(New XText(Indent(last)), group)
+        End If
+        Dim holder = If(tool Is Nothing, group, group.Element(mNs + tool))
+        If holder Is Nothing Then
+            holder = New XElement(mNs + tool)
+            AddIndented(group, holder)
+        End If
+        Dim e = holder.Element(mNs + name)
+        If e Is Nothing Then
+            e = New XElement(mNs + name)
+            AddIndented(holder, e)
+        End If
+        e.Value = If(value, "")
+        Save()
+    End Sub
+
+    Private Shared Function ConfigCondition(config As String) As String
+        Return "'$(Configuration)|$(Platform)'=='" & config & "'"
+    End Function
+
+    Private Shared Function GroupOf(holder As XElement, tool As String) As XElement
+        Return If(tool Is Nothing, holder, holder.Parent)
+    End Function
+
+    ''' <summary>The PropertyGroups (tool Nothing) or the tool's elements of the ItemDefinitionGroups for the configuration, those naming it first.</summary>
+    Private Function ConfigHolders(config As String, tool As String) As List(Of XElement)
+        Dim groups = mDoc.Root.Elements(mNs + If(tool Is Nothing, "PropertyGroup", "ItemDefinitionGroup")).Where(
+            Function(g) g.Attribute("Condition") Is Nothing OrElse String.Equals(CStr(g.Attribute("Condition")).Replace(" ", ""), ConfigCondition(config), StringComparison.OrdinalIgnoreCase))
+        Dim holders = If(tool Is Nothing, groups, groups.Elements(mNs + tool))
+        Return holders.OrderBy(Function(h) GroupOf(h, tool).Attribute("Condition") Is Nothing).ToList()
     End Function
 #End Region
 

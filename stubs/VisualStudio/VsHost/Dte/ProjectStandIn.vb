@@ -16,12 +16,12 @@ Public Class ProjectStandIn
     Friend ReadOnly Solution As SolutionStandIn
     ''' <summary>The project file; Nothing for a solution folder or a project that could not be read.</summary>
     Friend ReadOnly File As MsBuildProjectFile
-    Private ReadOnly mName As String
+    Private mName As String
     Private ReadOnly mFullName As String
     Private ReadOnly mKind As String
     Private ReadOnly mItems As ProjectItemsStandIn
     Private ReadOnly mProperties As PropertiesStandIn
-    Private mVSProject As VSProjectStandIn
+    Private mObject As Object
 
     ''' <summary>The solution folder this project is nested in, or Nothing.</summary>
     Friend ParentFolder As ProjectStandIn
@@ -185,6 +185,9 @@ Public Class ProjectStandIn
             Case ".cs" : Return If(mKind = KindCSharp, "Compile", "None")
             Case ".resx" : Return "EmbeddedResource"
             Case ".xaml" : Return "Page"
+            Case ".cpp", ".c", ".cxx" : Return If(mKind = KindCpp, "ClCompile", "None")
+            Case ".h", ".hpp" : Return If(mKind = KindCpp, "ClInclude", "None")
+            Case ".rc" : Return If(mKind = KindCpp, "ResourceCompile", "None")
             Case Else : Return "None"
         End Select
     End Function
@@ -211,7 +214,8 @@ Public Class ProjectStandIn
             Return mName
         End Get
         Set(value As String)
-            Throw New NotImplementedException()
+            Solution.RenameProject(Me, value)
+            mName = value
         End Set
     End Property
 
@@ -252,12 +256,13 @@ Public Class ProjectStandIn
         End Get
     End Property
 
-    ''' <summary>VB and C# projects give their VSLangProj.VSProject.</summary>
+    ''' <summary>VB and C# projects give their VSLangProj.VSProject, C++ projects their VCProject.</summary>
     Public ReadOnly Property [Object] As Object Implements EnvDTE.Project.Object
         Get
-            If File Is Nothing OrElse Not (mKind = KindVB OrElse mKind = KindCSharp) Then Return Nothing
-            If mVSProject Is Nothing Then mVSProject = New VSProjectStandIn(Me)
-            Return mVSProject
+            If File Is Nothing Then Return Nothing
+            If mObject Is Nothing AndAlso (mKind = KindVB OrElse mKind = KindCSharp) Then mObject = New VSProjectStandIn(Me)
+            If mObject Is Nothing AndAlso mKind = KindCpp Then mObject = New VCProjectStandIn(Me)
+            Return mObject
         End Get
     End Property
 

@@ -194,6 +194,16 @@ Public Class SolutionStandIn
         End If
     End Sub
 
+    ''' <summary>Writes a project's new name into its Project line of the .sln.</summary>
+    Friend Sub RenameProject(project As ProjectStandIn, name As String)
+        Dim lines = File.ReadAllLines(mFileName).ToList()
+        Dim at = lines.FindIndex(Function(l) String.Equals(ProjectLine.Match(l).Groups("guid").Value, project.ProjectGuid, StringComparison.OrdinalIgnoreCase))
+        If at < 0 Then Return
+        Dim nameGroup = ProjectLine.Match(lines(at)).Groups("name")
+        lines(at) = lines(at).Remove(nameGroup.Index, nameGroup.Length).Insert(nameGroup.Index, name)
+        WriteSolutionFile(lines)
+    End Sub
+
     ''' <summary>Writes the .sln's lines back in its own line-break style.</summary>
     Private Sub WriteSolutionFile(lines As List(Of String))
         Dim newLine = If(File.ReadAllText(mFileName).Contains(vbCrLf), vbCrLf, vbLf)

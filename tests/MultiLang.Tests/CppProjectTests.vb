@@ -1,0 +1,140 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports TreeGridViewVirtual
+
+''' <summary>
+''' The .rc jobs on the sample's C++ project (SampleCpp.sln: Native.vcxproj with Native.rc, its dialog
+''' IDD_ABOUT and a string table, and resource.h) through VsHost's main window.
+''' </summary>
+Public Class CppProjectTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "CppProjectTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+    Private ReadOnly mRcFile As String = Path.Combine(mFolder, "Native", "Native.rc")
+    ''' <summary>The error dialogs the package showed.</summary>
+    Private ReadOnly mErrors As New List(Of String)
+
+    Public Sub New()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
+        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
+            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(Target))
+            File.Copy(f, Target)
+        Next
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "SampleCpp.sln"))
+    End Sub
+
+    Private Shared Iterator Function AllRows(ByVal Nodes As TreeGridNodeCollection) As IEnumerable(Of clsLanguageGridRow)
+        For Each Row As clsLanguageGridRow In Nodes
+            Yield Row
+            For Each Child In AllRows(Row.Nodes)
+                Yield Child
+            Next
+        Next
+    End Function
+
+    Private Shared Sub Choose(ByVal Menu As ToolStripDropDownItem, ByVal Item As ToolStripItem)
+        Menu.ShowDropDown()
+        Item.PerformClick()
+        Menu.HideDropDown()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the main window, opens the tool window and chooses the C++ project, the original language
+    ''' taken from the .rc (frmSelectLanguageFromRcFile). Each modal dialog goes to Answer first; one it
+    ''' leaves is accepted, an error dialog noted.
+    ''' </summary>
+    Private Function OpenNative(ByVal Main As VsHost.MainForm, ByVal AddedLanguage As String) As ctlToolWindow
+        Dim Answerer As New Timer With {.Interval = 200}
+        AddHandler Answerer.Tick, Sub()
+                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                          Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                          If AddLanguage IsNot Nothing Then
+                                              AddLanguage.LocaleList.SelectedIetfTag = AddedLanguage
+                                              AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                              Continue For
+                                          End If
+                                          If TypeOf Dialog Is frmError Then mErrors.Add(CType(Dialog, frmError).txtDetails.Text)
+                                          If Dialog.AcceptButton IsNot Nothing Then Dialog.AcceptButton.PerformClick() Else Dialog.DialogResult = DialogResult.OK
+                                      Next
+                                  End Sub
+        AddHandler Main.FormClosed, Sub() Answerer.Dispose()
+        Answerer.Start()
+        Main.Show()
+        Main.mnuToolsMultiLanguage.PerformClick()
+        Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Ctl.cboProjects.SelectedItem = Ctl.cboProjects.Items.OfType(Of clsProject)().Single(Function(p) p.ProjectName = "Native")
+        Return Ctl
+    End Function
+
+    <Fact>
+    Public Sub ChoosingTheCppProjectReadsItsDialogAndStringTableIntoTheGrid()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenNative(Main, Nothing)
+            Dim About As clsLanguageGridRow = AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.Name = "IDD_ABOUT")
+            Assert.Equal({"About Native", "Native, Version 1.0", "OK"}, AllRows(About.Nodes).Select(Function(r) r.OriginalText).ToArray())
+            ' The string table's symbols come from resource.h, found through the project's configuration.
+            Assert.Equal({"IDS_APP_TITLE:Native", "IDS_HELLO:Hello, world"}, AllRows(Ctl.tgvResources.Nodes).Where(Function(r) r.StringId > 0).Select(Function(r) r.Name & ":" & r.OriginalText).ToArray())
+            Assert.Empty(mErrors)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StoringResourcesWritesTheGermanBlockAndKeepsTheOriginalStringTable()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenNative(Main, "de-DE")
+            Dim Project As clsProject = ActiveProjects(0)
+            Ctl.tsbAddLanguage.PerformClick()
+            Dim German As MyCultureInfo = Project.Languages.GetByIetfTag("de-DE")
+            Project.StoreText(AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "About Native").StringId, German, "Info zu Native", ITranslation.enumTranslationStatus.tsEdited)
+            Project.StoreText(AllRows(Ctl.tgvResources.Nodes).Single(Function(r) r.Name = "IDS_HELLO").StringId, German, "Hallo, Welt", ITranslation.enumTranslationStatus.tsEdited)
+
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            ' Regenerating keeps one German block.
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
+            Dim Rc As String = File.ReadAllText(mRcFile)
+            Assert.Matches("IDS_APP_TITLE\s+""Native""", Rc)
+            Assert.Matches("IDS_HELLO\s+""Hello, world""", Rc)
+            Assert.Single(Text.RegularExpressions.Regex.Matches(Rc, "LANGUAGE LANG_GERMAN"))
+            Assert.Matches("(?s)LANGUAGE LANG_GERMAN.*IDS_HELLO\s+""Hallo, Welt"".*CAPTION ""Info zu Native""", Rc)
+            ' The satellite DLL project of German is in the solution under its name.
+            Assert.Contains("= ""Native_de-DE"", ""Native\Native_de-DE\Native_de-DE.vcxproj""", File.ReadAllText(Path.Combine(mFolder, "SampleCpp.sln")))
+            Assert.Empty(mErrors)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportingResourcesTakesAnotherLanguagesDialogCaptionAndString()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenNative(Main, "fr-FR")
+            Dim Project As clsProject = ActiveProjects(0)
+            Ctl.tsbAddLanguage.PerformClick()
+            ' A translator's French block is appended to the .rc.
+            Dim Encoding As Text.Encoding
+            Using Reader As New StreamReader(mRcFile, True)
+                Reader.ReadToEnd()
+                Encoding = Reader.CurrentEncoding
+            End Using
+            File.AppendAllText(mRcFile, "LANGUAGE LANG_FRENCH, SUBLANG_FRENCH" & vbCrLf &
+                "IDD_ABOUT DIALOGEX 0, 0, 170, 62" & vbCrLf & "CAPTION ""À propos de Native""" & vbCrLf & "BEGIN" & vbCrLf & "END" & vbCrLf &
+                "STRINGTABLE" & vbCrLf & "BEGIN" & vbCrLf & "    IDS_HELLO ""Bonjour""" & vbCrLf & "END" & vbCrLf, Encoding)
+
+            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
+            Dim Caption = Project.TranslationStore.TranslationForIDAndLang(AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "About Native").StringId, "fr-FR")
+            Assert.Equal("À propos de Native", Caption.Text)
+            Assert.Equal(ITranslation.enumTranslationStatus.tsImportedLocalization, Caption.Status)
+            Assert.Equal("Bonjour", Project.TranslationStore.TranslationForIDAndLang(AllRows(Ctl.tgvResources.Nodes).Single(Function(r) r.Name = "IDS_HELLO").StringId, "fr-FR").Text)
+            Assert.Empty(mErrors)
+            Main.Close()
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

@@ -68,6 +68,8 @@ Partial Public Class ctlToolWindow
         AddHandler GeneralSettings.Apply, AddressOf SettingsChanged
         SettingsChanged()
 
+        ' No project is active yet: the toolbar starts as ProjectClose leaves it.
+        ProjectClose(Nothing)
         If oDte.Solution IsNot Nothing AndAlso oDte.Solution.IsOpen Then
             SolutionEv_Opened()
         Else

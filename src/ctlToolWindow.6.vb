@@ -181,7 +181,7 @@ Partial Public Class ctlToolWindow
 
 		If BaseNode Is Nothing Then
 			' A new component node is inserted in alphabetical order among the existing ones.
-			BaseNode = New clsLanguageGridRow(enumNodeType.ntComponent, foc.MLProject, CompName, CompName, foc.MainFile, Nothing)
+			BaseNode = New clsControlsNode(enumNodeType.ntComponent, foc.MLProject, CompName, CompName, foc.MainFile)
 			InsertNodeAlphabetically(ControlsRoot.Nodes, BaseNode)
 		End If
 

@@ -15,6 +15,8 @@ Public Class SourceChangeTests
     Private ReadOnly mAnswer As New Timer With {.Interval = 200}
     ''' <summary>What the answerer does with a modal dialog; by default it accepts it as Enter would.</summary>
     Private mAnswerDialog As Func(Of Form, Boolean) = AddressOf Accept
+    ''' <summary>How many error windows the package showed.</summary>
+    Private mErrors As Integer
 
     Public Sub New()
         Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
@@ -26,6 +28,7 @@ Public Class SourceChangeTests
         mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
         AddHandler mAnswer.Tick, Sub()
                                      For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible).ToList()
+                                         If TypeOf f Is frmError Then mErrors += 1
                                          mAnswerDialog(f)
                                      Next
                                  End Sub
@@ -324,6 +327,37 @@ Public Class SourceChangeTests
         File.WriteAllText(MlString, Generated.Replace("SupportedCultures() As String = { ""en", "SupportedCultures() As String = { ""xx"", ""en"))
         Choose(Ctl.tsbToolsMenu, Ctl.tsmiUpdateSupportedCultures)
         Assert.Equal(Generated, File.ReadAllText(MlString))
+    End Sub
+
+    <Fact>
+    Public Sub WithNoProjectEachToolbarMenuIsDisabledOrOpens()
+        Assert.Null(mSession.LoadPackage())
+        mSession.PackageCommands()(0).Invoke()
+        Dim Ctl = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        For Each Menu In Ctl.tsMain.Items.OfType(Of ToolStripDropDownItem)().Where(Function(m) m.Enabled)
+            Menu.ShowDropDown()
+            Menu.HideDropDown()
+        Next
+        Assert.Equal(0, mErrors)
+    End Sub
+
+    <Fact>
+    Public Sub AComponentIgnoredBeforeARescanIsHandledAgain()
+        Dim Ctl = OpenProject()
+        ' Control+Shift+Space on the form's row ignores it, and on its row after the rescan handles it again.
+        Dim Toggle = Sub()
+                         Dim Form1 = AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.Name = "Form1.vb")
+                         Ctl.tgvControls.CurrentCell = Ctl.tgvControls.Rows(Form1.VirtualIndex).Cells(1)
+                         GetType(DataGridView).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(
+                             Ctl.tgvControls, {New KeyEventArgs(Keys.Space Or Keys.Control Or Keys.Shift)})
+                     End Sub
+        Toggle()
+        Assert.True(ActiveProjects(0).ProjectInfo.IsIgnoredModule("Form1.vb"))
+        Choose(Ctl.tsbRefreshMenu, Ctl.tsmiRescanControlsCurrentProject)
+        Assert.DoesNotContain("Say hello", AllRows(Ctl.tgvControls.Nodes).Select(Function(r) r.OriginalText))
+        Toggle()
+        Assert.Contains("Say hello", AllRows(Ctl.tgvControls.Nodes).Select(Function(r) r.OriginalText))
+        Assert.Equal(0, mErrors)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

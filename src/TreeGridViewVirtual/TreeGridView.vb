@@ -151,6 +151,12 @@ Namespace Global.TreeGridViewVirtual
       If ColumnCount > 0 AndAlso RowCount <> mRows.Count Then
         mInUnsiting = True
         Try
+          ' A current cell in a row that goes is let go first (its edit is dropped: the row's node has
+          ' no row any more), so the grid does not move it through the rows it removes one by one.
+          If CurrentCellAddress.Y >= mRows.Count Then
+            CancelEdit()
+            CurrentCell = Nothing
+          End If
           RowCount = mRows.Count
         Finally
           mInUnsiting = False

@@ -1164,6 +1164,7 @@ Partial Class ctlToolWindow
         '
         'colHide
         '
+        Me.colHide.HeaderText = ""
         Me.colHide.Name = "colHide"
         Me.colHide.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.colHide.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
@@ -1184,6 +1185,7 @@ Partial Class ctlToolWindow
         '
         'colFlagsControls
         '
+        Me.colFlagsControls.HeaderText = ""
         Me.colFlagsControls.Name = "colFlagsControls"
         Me.colFlagsControls.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.colFlagsControls.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
@@ -1220,6 +1222,7 @@ Partial Class ctlToolWindow
         '
         'colHideSource
         '
+        Me.colHideSource.HeaderText = ""
         Me.colHideSource.Name = "colHideSource"
         Me.colHideSource.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.colHideSource.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
@@ -1240,6 +1243,7 @@ Partial Class ctlToolWindow
         '
         'colFlagsSource
         '
+        Me.colFlagsSource.HeaderText = ""
         Me.colFlagsSource.Name = "colFlagsSource"
         Me.colFlagsSource.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.colFlagsSource.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
@@ -1276,6 +1280,7 @@ Partial Class ctlToolWindow
         '
         'colHideResource
         '
+        Me.colHideResource.HeaderText = ""
         Me.colHideResource.Name = "colHideResource"
         Me.colHideResource.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.colHideResource.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
@@ -1296,6 +1301,7 @@ Partial Class ctlToolWindow
         '
         'colFlagsResource
         '
+        Me.colFlagsResource.HeaderText = ""
         Me.colFlagsResource.Name = "colFlagsResource"
         Me.colFlagsResource.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.colFlagsResource.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable

@@ -260,7 +260,7 @@ Partial Public Class GdbSqlite
         "CREATE INDEX IF NOT EXISTS GeneralTextsLanguageText ON GeneralTexts(LanguageID, LanguageText)",
         "CREATE TABLE IF NOT EXISTS Words (WordID INTEGER PRIMARY KEY AUTOINCREMENT, NeutralLanguageID INTEGER NOT NULL, WordText VARCHAR(255) NOT NULL, Ignored BIT NOT NULL DEFAULT 0)",
         "CREATE INDEX IF NOT EXISTS WordIndex ON Words(NeutralLanguageID, WordText)",
-        "CREATE TABLE IF NOT EXISTS WordMap (WordID INTEGER NOT NULL REFERENCES Words(WordID), TextID INTEGER NOT NULL REFERENCES GeneralTexts(TextID))",
+        "CREATE TABLE IF NOT EXISTS WordMap (WordID INTEGER NOT NULL REFERENCES Words(WordID), TextID INTEGER NOT NULL REFERENCES GeneralTexts(TextID) ON DELETE CASCADE)",
         "CREATE INDEX IF NOT EXISTS WordIDIndex ON WordMap(WordID)",
         "CREATE INDEX IF NOT EXISTS WordMapTextID ON WordMap(TextID)"}
 

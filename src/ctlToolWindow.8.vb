@@ -136,6 +136,7 @@ Partial Public Class ctlToolWindow
             For Each IetfTag As String In LanguagesHash(index)
                 If Not ActiveLanguages.ExistsByIetfTag(IetfTag) Then
                     Dim mci As New MyCultureInfo(New CultureInfo(IetfTag))
+                    mci.AddSpecificAndNeutralToGDB()
                     ActiveLanguages.Add(mci)
                 End If
             Next

@@ -203,6 +203,94 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Opens the project, adds German (frmAddLanguage) and runs Before; then the project is chosen again, so
+    ''' its languages are set up as at a fresh start. Dialogs other than frmAddLanguage go to Answer.
+    ''' </summary>
+    Private Function OpenProjectInGerman(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean), ByVal Before As Action(Of ctlToolWindow)) As ctlToolWindow
+        Dim Ctl = OpenProject(Main, Function(Dialog)
+                                        Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                        If AddLanguage Is Nothing Then Return Answer(Dialog)
+                                        AddLanguage.LocaleList.SelectedIetfTag = "de-DE"
+                                        AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                        Return True
+                                    End Function)
+        Ctl.tsbAddLanguage.PerformClick()
+        Before(Ctl)
+        Ctl.cboProjects.SelectedIndex = 0
+        Ctl.cboProjects.SelectedItem = Ctl.cboProjects.Items.OfType(Of clsProject)().Single()
+        Return Ctl
+    End Function
+
+    ''' <summary>Right-clicks the German cell of a controls row, which opens the grid's context menu for it.</summary>
+    Private Shared Sub RightClickGerman(ByVal Ctl As ctlToolWindow, ByVal OriginalText As String)
+        Dim Grid = Ctl.tgvControls
+        Dim Row As clsLanguageGridRow = FindRow(Grid.Nodes, OriginalText)
+        Row.ExpandParent()
+        Grid.CurrentCell = Grid.Rows(Row.VirtualIndex).Cells(Grid.Columns.OfType(Of clsDgvLanguageTextColumn)().Single(Function(c) c.LanguageIetfTag = "de-DE").Index)
+        Dim r = Grid.GetCellDisplayRectangle(Grid.CurrentCell.ColumnIndex, Grid.CurrentCell.RowIndex, False)
+        GetType(DataGridView).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid, {New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + 5, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub ARemovedTranslationLeavesTheGlobalDatabaseAndStaysRemovedAfterARescan()
+        Dim Dialogs As New List(Of String)
+        Using Main As New VsHost.MainForm(mSession)
+            ' "Say hello" is translated in a German cell, which stores it in the global database too.
+            Dim Ctl = OpenProjectInGerman(Main, Function(Dialog)
+                                                    Dialogs.Add(Dialog.GetType().Name)
+                                                    Return False
+                                                End Function,
+                                          Sub(c)
+                                              RightClickGerman(c, "Say hello")
+                                              c.cmGrids.Close()
+                                              Assert.True(c.tgvControls.BeginEdit(True))
+                                              c.tgvControls.EditingControl.Text = "Hallo sagen"
+                                              Assert.True(c.tgvControls.EndEdit())
+                                          End Sub)
+            Dim German = gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("de-DE"))
+            Assert.Equal(1, gdb.GeneralTexts_FillByLanguageIDAndText(German.LanguageID, "Hallo sagen"))
+
+            RightClickGerman(Ctl, "Say hello")
+            Ctl.cmiRemoveTranslation.PerformClick()
+            Ctl.cmGrids.Close()
+            Choose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
+            Assert.DoesNotContain("frmError", Dialogs)
+            Assert.Null(ActiveProjects(0).TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Say hello").StringId, "de-DE"))
+            Assert.Equal(0, gdb.GeneralTexts_FillByLanguageIDAndText(German.LanguageID, "Hallo sagen"))
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheTranslationMemoryOffersTheGermanTextOfASimilarSentenceFromTheGlobalDatabase()
+        Dim Offered As New List(Of String)
+        Using Main As New VsHost.MainForm(mSession)
+            ' The global database holds "Say goodbye" in German; the user opens the translation memory on
+            ' the German cell of "Say hello", reads what it offers and cancels.
+            Dim Ctl = OpenProjectInGerman(Main, Function(Dialog)
+                                                    Dim Memory = TryCast(Dialog, frmTranslationMemory)
+                                                    If Memory Is Nothing Then Return False
+                                                    For Each Group As clsTransMemoryGridItem In Memory.tgvTranslations.Nodes
+                                                        Offered.AddRange(Group.Nodes.Cast(Of clsTransMemoryGridItem)().Select(Function(n) n.Translation))
+                                                    Next
+                                                    Memory.DialogResult = DialogResult.Cancel
+                                                    Return True
+                                                End Function,
+                                          Sub(c)
+                                              Dim StringID As Integer = -1, TextID As Integer = -1
+                                              gdb.SaveString(StringID, TextID, gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("en-US")), "Say goodbye")
+                                              TextID = -1
+                                              gdb.SaveString(StringID, TextID, gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("de-DE")), "Tschüss sagen")
+                                          End Sub)
+            RightClickGerman(Ctl, "Say hello")
+            Ctl.cmiTranslationMemory.PerformClick()
+            Ctl.cmGrids.Close()
+            Assert.Equal({"Tschüss sagen"}, Offered)
+            Main.Close()
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mSession.Dispose()
         Directory.Delete(mFolder, True)

@@ -613,10 +613,9 @@ Partial Friend Class clsProject
         Dim WizardResult As DialogResult = DialogResult.OK
         LanguageAdded = False
 
-        ' Get project characteristics
-        If Not MultipleProjectDialogShown Then
-            InitAttributesFromProjectInfo()
-        End If
+        ' Get project characteristics (before the multiple-project dialog, InitInactive read them
+        ' only for a project that had a store then, not for one whose store was just created)
+        InitAttributesFromProjectInfo()
 
         ' Languages are reloaded from the translation store each time, dropping any in-memory
         ' list.

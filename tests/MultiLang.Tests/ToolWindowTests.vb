@@ -69,6 +69,27 @@ Public Class ToolWindowTests
         Assert.Equal(2, Ctl.cboProjects.Items.Count)
     End Sub
 
+    <Fact>
+    Public Sub ANewProjectChosenThroughSelectProjectsGetsMultiLangResx()
+        Dim Ctl As ctlToolWindow = OpenToolWindow()
+        ' The dialog gets all projects ticked; the other dialogs are answered as Enter would.
+        Using Answer As New Timer With {.Interval = 200}
+            AddHandler Answer.Tick, Sub()
+                                        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible).ToList()
+                                            If TypeOf f Is frmSelectProjects Then CType(f, frmSelectProjects).btAll.PerformClick()
+                                            f.AcceptButton.PerformClick()
+                                        Next
+                                    End Sub
+            Answer.Start()
+            Ctl.cboProjects.SelectedIndex = 1 ' <Select projects>
+            Dim Project As clsProject = Assert.Single(ActiveProjects)
+            Assert.True(Project.GenerateMultilangResx)
+            Assert.True(Project.ResxForOriginalLang)
+            Ctl.tsmiStoreResourcesCurrentProject.PerformClick()
+        End Using
+        Assert.True(File.Exists(Path.Combine(mFolder, "Sample", "MultiLang.resx")))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mSession.Dispose()
         Directory.Delete(mFolder, True)

@@ -798,6 +798,9 @@ Partial Friend Class clsProject
     Public Function GetOrCreateResMapForNamedResources() As Dictionary(Of String, clsResourceString)
         Dim ResMap As Dictionary(Of String, clsResourceString) = Nothing
         ' Precondition: CreateNamespaceResourceMap must have run, otherwise mNSResMap is Nothing.
+        ' The key is the namespace that creating the named-resource file sets, so a missing file is
+        ' created first.
+        If mFacs.FindByInternalName(mFileForNamedResources) Is Nothing Then mResXUtil.CreateNamedResourceFile()
         Dim Key As String = KeyForNamespaceForNamedResources
 
         If mNSResMap.ContainsKey(Key) Then

@@ -290,10 +290,12 @@ Friend Class clsResXUtil
         If Not mMLProject.WebSite Then
             'These are the settings for the neutral language resx file MultiLang.resx
             'This is included in global or local resources
-            If Pit.Name.ToLowerInvariant = "multilang.resx" Then
-                ' The name test comes before the project-type tests, so MultiLang.resx always gets
-                ' the public generator with the ml_resources namespace. The comparison ignores
-                ' case, and only the exact name matches, not "MultiLang.de.resx".
+            If Pit.Name.ToLowerInvariant = "multilang.resx" AndAlso mMLProject.FormsAndControls.Files.FindByProjectItem(Pit) Is Nothing Then
+                ' The name test comes before the project-type tests, so MultiLang.resx gets the
+                ' public generator with the ml_resources namespace. The comparison ignores case, and
+                ' only the exact name matches, not "MultiLang.de.resx". The named-resource file of
+                ' the same name (the one among the project's files) keeps the generator it was created
+                ' with, whose namespace its named resources are written with.
                 Pit.Properties.Item("CustomTool").Value = "PublicResXFileCodeGenerator"
                 Pit.Properties.Item("CustomToolNamespace").Value = ml_resources_namespace()
 

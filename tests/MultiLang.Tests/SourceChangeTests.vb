@@ -360,6 +360,30 @@ Public Class SourceChangeTests
         Assert.Equal(0, mErrors)
     End Sub
 
+    <Fact>
+    Public Sub SwitchingToNamedResourcesAndBackRewritesTheStrings()
+        Dim Ctl = OpenProject()
+        Dim Hello = AllRows(Ctl.tgvSource.Nodes).Single(Function(r) r.OriginalText = "Hello, " AndAlso IsTranslatable(r.NodeType))
+        Ctl.SelectOrDeselectSourceNodes(True, New List(Of clsLanguageGridRow) From {Hello}, False)
+        Dim Id As Integer = Hello.StringId
+        ' The project properties are changed and the question whether to convert the strings is answered Yes.
+        Dim Mode As Func(Of frmProjectProperties, RadioButton) = Function(d) d.rbNamedResources
+        mAnswerDialog = Function(f)
+                            Dim Props = TryCast(f, frmProjectProperties)
+                            If Props Is Nothing Then Return Accept(f)
+                            Mode(Props).Checked = True
+                            Props.btOK.PerformClick()
+                            Return True
+                        End Function
+        Ctl.tsbProjectProperties.PerformClick()
+        Assert.Contains("Return My.Resources.Hello & name", SampleFile("Messages.vb"))
+        Assert.Contains("<data name=""Hello""", File.ReadAllText(Path.Combine(mFolder, "Sample", "My Project", "MultiLang.resx")))
+
+        Mode = Function(d) d.rbMlString
+        Ctl.tsbProjectProperties.PerformClick()
+        Assert.Contains("Return ml_string(" & Id & ",""Hello, "") & name", SampleFile("Messages.vb"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         mAnswer.Dispose()
         mSession.Dispose()

@@ -67,6 +67,8 @@ Public Class GeneralOptions
     Private mUseMicrosoftTranslator As Boolean
     Private mUseGoogleTranslator As Boolean
     Private mGoogleApiKey As String
+    Private mMicrosoftTranslatorAddress As String
+    Private mGoogleTranslationAddress As String
     Private mUiLanguageMode As clsAddInSettings.enumStartupMode
     Private mUiCulture As System.Globalization.CultureInfo
 
@@ -144,6 +146,8 @@ Public Class GeneralOptions
         mUseMicrosoftTranslator = False
         mUseGoogleTranslator = False
         mGoogleApiKey = String.Empty
+        mMicrosoftTranslatorAddress = "https://api.cognitive.microsofttranslator.com"
+        mGoogleTranslationAddress = "https://translation.googleapis.com/language/translate/"
         mUiLanguageMode = clsAddInSettings.enumStartupMode.UseDefaultCulture
         mUiCulture = System.Globalization.CultureInfo.InvariantCulture
     End Sub
@@ -833,6 +837,30 @@ Public Class GeneralOptions
         End Get
         Set(ByVal Value As Boolean)
             mUseGoogleTranslator = Value
+        End Set
+    End Property
+
+    <ml_Category(9717, "Online translation")> _
+    <ml_DisplayName(9779, "Microsoft Translator address")> _
+    <ml_Description(9780, "The address of the Microsoft Translator service (Text API v3).")> _
+    Public Property MicrosoftTranslatorAddress() As String
+        Get
+            Return mMicrosoftTranslatorAddress
+        End Get
+        Set(ByVal Value As String)
+            mMicrosoftTranslatorAddress = Value
+        End Set
+    End Property
+
+    <ml_Category(9717, "Online translation")> _
+    <ml_DisplayName(9781, "Google Translation address")> _
+    <ml_Description(9782, "The address of the Google Cloud Translation service (API v2).")> _
+    Public Property GoogleTranslationAddress() As String
+        Get
+            Return mGoogleTranslationAddress
+        End Get
+        Set(ByVal Value As String)
+            mGoogleTranslationAddress = Value
         End Set
     End Property
 

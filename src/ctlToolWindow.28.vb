@@ -159,7 +159,7 @@ Partial Public Class ctlToolWindow
 		Dim JsonRequest = JsonConvert.SerializeObject(JsonList)
 		' The source and target use MicrosoftTranslatorIetfTag, which can differ from the
 		' project's IetfTag.
-		Dim BaseUri = String.Format("https://api.cognitive.microsofttranslator.com/{0}?api-version=3.0", "translate") +
+		Dim BaseUri = String.Format(GeneralSettings.MicrosoftTranslatorAddress & "/{0}?api-version=3.0", "translate") +
 			"&from={0}&to={1}"
 		Dim Uri = String.Format(
 			BaseUri,

@@ -330,7 +330,7 @@ Partial Public Class ctlToolWindow
         Try
             If AddInSettings.UseMicrosoftTranslator Then
                 MTStatus = enumMtStatus.mtCheckInProgress
-                Dim MTServiceUri As String = String.Format("https://api.cognitive.microsofttranslator.com/{0}?api-version=3.0",
+                Dim MTServiceUri As String = String.Format(GeneralSettings.MicrosoftTranslatorAddress & "/{0}?api-version=3.0",
                                                            "languages")
                 ' Put all parameters into the service endpoint descriptor
                 MTServiceUri &= "&scope=translation"

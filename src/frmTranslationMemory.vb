@@ -521,7 +521,7 @@ Friend Class frmTranslationMemory
             ' V3: https://docs.azure.cn/en-us/cognitive-services/translator/reference/v3-0-reference
             Dim djson As String = JsonConvert.SerializeObject(New Object() {New With {.Text = originalText}})
             Dim apiControllerUrl As String = String.Format(
-                $"https://api.cognitive.microsofttranslator.com/{apiControllerName}?api-version=3.0" +
+                $"{GeneralSettings.MicrosoftTranslatorAddress}/{apiControllerName}?api-version=3.0" +
                     "&from={0}&to={1}",
                     mOriginal.MicrosoftTranslatorIetfTag,
                     mNew.MicrosoftTranslatorIetfTag)

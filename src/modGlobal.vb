@@ -1294,9 +1294,13 @@ UtfCheckDone:
     End Sub
 
     ''' <summary>
-    ''' A new client is built from the credential JSON on every call.
+    ''' A new client is built on every call: from the Google API key, at the Google Translation address,
+    ''' when a key is set, else from the credential JSON.
     ''' </summary>
     Friend Function GoogleTranslationClient() As TranslationClient
+        If Not String.IsNullOrEmpty(GeneralSettings.GoogleApiKey) Then
+            Return New TranslationClientBuilder With {.ApiKey = GeneralSettings.GoogleApiKey, .BaseUri = GeneralSettings.GoogleTranslationAddress}.Build()
+        End If
         Dim js As New System.Xml.Linq.XElement(XName.Get("js", ""))
         js.Add("{
                             ""type"": ""service_account"",

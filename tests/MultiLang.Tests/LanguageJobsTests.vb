@@ -7,13 +7,15 @@ Imports TreeGridViewVirtual
 ''' Jobs of the tool window on a copy of the sample, through VsHost's main window: a
 ''' language is added (frmAddLanguage), a translation typed into its cell, and the resources stored
 ''' (frmExportToResX) into the form's and MultiLang's .resx files per language; resources are imported
-''' (frmImportFromResX); a search (frmSearch) is followed with its next and previous buttons.
+''' (frmImportFromResX); a search (frmSearch) is followed with its next and previous buttons; the online
+''' translators fill a language from their stand-in (stubs/TranslatorService).
 ''' </summary>
 Public Class LanguageJobsTests
     Implements IDisposable
 
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "LanguageJobsTests-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly mSession As VsHost.HostSession
+    Private mTranslatorService As Process
 
     Public Sub New()
         Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
@@ -58,7 +60,7 @@ Public Class LanguageJobsTests
     ''' main window closes, each modal dialog is handed to Answer first; one it leaves (False) is
     ''' accepted as Enter would.
     ''' </summary>
-    Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean)) As ctlToolWindow
+    Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean), Optional ByVal Options As Action = Nothing) As ctlToolWindow
         Dim Answerer As New Timer With {.Interval = 200}
         AddHandler Answerer.Tick, Sub()
                                       For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
@@ -73,6 +75,7 @@ Public Class LanguageJobsTests
         AddHandler Main.FormClosed, Sub() Answerer.Dispose()
         Answerer.Start()
         Main.Show()
+        If Options IsNot Nothing Then Options()
         Main.mnuToolsMultiLanguage.PerformClick()
         Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
         Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
@@ -203,7 +206,62 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Starts the translators' stand-in on a free local port and points the General options at it; German
+    ''' is added, and the online translator of the Tools drop-down (current project) translates into it.
+    ''' </summary>
+    Private Sub TranslateIntoGermanOnline(ByVal Google As Boolean)
+        Dim Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Listener.Start()
+        Dim Port As Integer = CType(Listener.LocalEndpoint, Net.IPEndPoint).Port
+        Listener.Stop()
+        Dim Service As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TranslatorService.exe")
+        mTranslatorService = Process.Start(New ProcessStartInfo("mono", $"""{Service}"" {Port}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        mTranslatorService.StandardOutput.ReadLine()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                            If AddLanguage Is Nothing Then Return False
+                                            AddLanguage.LocaleList.SelectedIetfTag = "de"
+                                            AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                            Return True
+                                        End Function,
+                                  Sub()
+                                      GeneralSettings.UseMicrosoftTranslator = Not Google
+                                      GeneralSettings.MicrosoftTranslatorAddress = "http://localhost:" & Port
+                                      GeneralSettings.UseGoogleTranslator = Google
+                                      GeneralSettings.GoogleApiKey = "any key"
+                                      GeneralSettings.GoogleTranslationAddress = "http://localhost:" & Port & "/language/translate/"
+                                  End Sub)
+            ' The tool window's start checks the translator in the background.
+            While Ctl.bwTestMicrosoftTranslator.IsBusy OrElse Ctl.bwTestGoogleTranslator.IsBusy
+                Application.DoEvents()
+            End While
+            Ctl.tsbAddLanguage.PerformClick()
+            Dim Project As clsProject = ActiveProjects(0)
+            Project.Languages.GetByIetfTag("de").Selected = True
+            Choose(Ctl.tsbToolsMenu, If(Google, Ctl.tsmiGoogleTranslatorCurrentProject, Ctl.tsmiMicrosoftTranslatorCurrentProject))
+            For Each Original In {"Close", "Say hello"}
+                Dim Translation As ITranslation = Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, Original).StringId, "de")
+                Assert.Equal("de: " & Original, Translation?.Text)
+                Assert.Equal(ITranslation.enumTranslationStatus.tsOnlineTranslation, Translation.Status)
+            Next
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MicrosoftTranslatorFillsTheGermanColumnOfTheCurrentProject()
+        TranslateIntoGermanOnline(False)
+    End Sub
+
+    <Fact>
+    Public Sub GoogleTranslatorFillsTheGermanColumnOfTheCurrentProjectThroughTheApiKeyClient()
+        TranslateIntoGermanOnline(True)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        If mTranslatorService IsNot Nothing Then mTranslatorService.Kill()
         mSession.Dispose()
         Directory.Delete(mFolder, True)
     End Sub

@@ -64,10 +64,11 @@ Public Class frmCleanup
 
                 For Each Component As String In ComponentsInDB
                     ' A component is missing when the database names it but the project has no
-                    ' form or control with that internal name, nor the controls tree a component
-                    ' of that name (the dialogs and menus of .rc files). The project's current
-                    ' names are passed along as the choices for a rename.
-                    If Not FormsInProject.Contains(Component) AndAlso FindComponentInControlsTreeByInternalName(Project, Component) Is Nothing Then
+                    ' form or control with that internal name, nor an .rc file a dialog or menu
+                    ' of that name in the controls tree. The project's current names are passed
+                    ' along as the choices for a rename.
+                    Dim Node As clsLanguageGridRow = FindComponentInControlsTreeByInternalName(Project, Component)
+                    If Not FormsInProject.Contains(Component) AndAlso Not (Node IsNot Nothing AndAlso Node.File IsNot Nothing AndAlso Node.File.InternalName.EndsWith(".rc", StringComparison.OrdinalIgnoreCase)) Then
                         MissingComponents.Add(New clsProjectAndComponent(Project, Component, FormsInProject))
                     End If
                 Next

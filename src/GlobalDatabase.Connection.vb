@@ -57,6 +57,9 @@ Partial Public Class GlobalDatabase
         Dim sMaskedConnectionString As String = Regex.Replace(mConnectionString, "pwd=.*?(?:;|$)", "pwd=XXXX;", RegexOptions.IgnoreCase)
         sMaskedConnectionString = Regex.Replace(sMaskedConnectionString, "Password=.*?(?:;|$)", "Password=XXXX;", RegexOptions.IgnoreCase)
         Log("Opening GDB with connection string {0}", sMaskedConnectionString)
+        ' Mono has no OleDb: its constructor throws, and the finalizer of that half-made connection
+        ' throws again on the finalizer thread, which ends the program. So none is made there.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotImplementedException("OleDb is not implemented.")
         mConnection = New OleDbConnection(mConnectionString)
         mConnection.Open()
         If mConnection.State = ConnectionState.Open Then

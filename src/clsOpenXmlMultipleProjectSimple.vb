@@ -26,7 +26,7 @@ Friend Class clsOpenXmlMultipleProjectSimple
 
     Public ReadOnly Property MultipleProject As Boolean Implements ifSpreadsheet.MultipleProject
         Get
-            Return False
+            Return True
         End Get
     End Property
 
@@ -324,7 +324,7 @@ Friend Class clsOpenXmlMultipleProjectSimple
                         RaiseEvent ProgressValue(RowsProcessed)
                     Next RowIndex
                 End If
-            Catch ex As Exception
+            Finally
                 MLProj.TranslationStore.BulkUpdate = False
             End Try
         Next

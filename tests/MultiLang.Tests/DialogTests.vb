@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class DialogTests
 
-    Private Shared Sub InitSettings()
+    Friend Shared Sub InitSettings()
         If GeneralSettings Is Nothing Then GeneralSettings = New GeneralOptions()
         If AddInSettings Is Nothing Then AddInSettings = New clsAddInSettings()
         If MultiLangRoot Is Nothing Then MultiLangRoot = AppDomain.CurrentDomain.BaseDirectory
@@ -19,7 +19,7 @@ Public Class DialogTests
     ''' The timer stops after the last step; after 10 seconds every window still open is closed so
     ''' that no test can hang.
     ''' </summary>
-    Private Shared Sub Drive(ParamArray Steps() As Func(Of Boolean))
+    Friend Shared Sub Drive(ParamArray Steps() As Func(Of Boolean))
         Dim Index As Integer = 0
         Dim Started As DateTime = DateTime.Now
         Dim T As New Timer With {.Interval = 100}
@@ -38,7 +38,7 @@ Public Class DialogTests
     End Sub
 
     ''' <summary>Clicks a button after the current tick, so a modal message it opens does not block the timer.</summary>
-    Private Shared Function Click(ByVal Button As Button) As Boolean
+    Friend Shared Function Click(ByVal Button As Button) As Boolean
         Button.BeginInvoke(New Action(AddressOf Button.PerformClick))
         Return True
     End Function

@@ -45,14 +45,13 @@ Public Class ExcelWorkbookTests
 
             ' Excel Export offers the multiple-project format for several projects, every language ticked.
             Dim Xlsx As String = Path.Combine(sln.Folder, "App.xlsx")
-            Using Dialog As New frmExcelCommonExport, T As New Timer With {.Interval = 100}
-                AddHandler T.Tick, Sub()
-                                       If Not Dialog.Visible Then Return
-                                       T.Stop()
-                                       Dialog.fnSpreadsheetFile.FileName = Xlsx
-                                       Dialog.btExport.PerformClick()
-                                   End Sub
-                T.Start()
+            DialogTests.InitSettings()
+            Using Dialog As New frmExcelCommonExport
+                DialogTests.Drive(Function()
+                                      If Not Dialog.Visible Then Return False
+                                      Dialog.fnSpreadsheetFile.FileName = Xlsx
+                                      Return DialogTests.Click(Dialog.btExport)
+                                  End Function)
                 Assert.Equal(DialogResult.OK, Dialog.ShowExcelExport(App, True))
             End Using
 

@@ -1291,7 +1291,7 @@ Friend Class clsHtmlParser
         Dim sName, sKey As String
         Dim ndx As Integer
         Select Case Node.AspNodeType
-            Case enumAspNodeType.Component, enumAspNodeType.AspTag, enumAspNodeType.AspChildTag
+            Case enumAspNodeType.Component, enumAspNodeType.Text, enumAspNodeType.AspTag, enumAspNodeType.AspChildTag
                 If Not Node.ResourceKeyPresent Then
                     ndx = -1
                     ' With an id, the id itself is tried first, then id0, id1 and so on.

@@ -643,16 +643,17 @@ Partial Public Class ctlToolWindow
         Select Case modGlobal.Enabled(Node.NodeType)
             Case enumNodeType.ntAspAttribute, enumNodeType.ntAspInferredAttrib
                 Dim AspTagParent As HtmlStringInfo = hni.Parent
-                ' The walk goes up to the nearest ASP or HTML tag and stops at the root if none is
-                ' found. That is why the tag type is checked again after the loop.
-                While AspTagParent.AspNodeType <> enumAspNodeType.AspTag AndAlso AspTagParent.AspNodeType <> enumAspNodeType.HtmlTag
+                ' The walk goes up to the nearest ASP or HTML tag, or to the page itself (the Page
+                ' directive's Title), and stops at the root if none is found. That is why the tag
+                ' type is checked again after the loop.
+                While AspTagParent.AspNodeType <> enumAspNodeType.AspTag AndAlso AspTagParent.AspNodeType <> enumAspNodeType.HtmlTag AndAlso AspTagParent.AspNodeType <> enumAspNodeType.Component
                     If AspTagParent.Parent Is Nothing Then
                         'this should not occur, need to throw out this Case...
                         Exit While
                     End If
                     AspTagParent = AspTagParent.Parent
                 End While
-                If AspTagParent.AspNodeType = enumAspNodeType.AspTag OrElse AspTagParent.AspNodeType = enumAspNodeType.HtmlTag Then
+                If AspTagParent.AspNodeType = enumAspNodeType.AspTag OrElse AspTagParent.AspNodeType = enumAspNodeType.HtmlTag OrElse AspTagParent.AspNodeType = enumAspNodeType.Component Then
                     ' A parent that already has a valid database name would not be found by the
                     ' scan under its automatic name, so it is left alone when hiding.
                     If ForHiddenNode AndAlso AspTagParent.DatabaseNameValid Then
@@ -714,10 +715,10 @@ Partial Public Class ctlToolWindow
                 Node.NodeType = enumNodeType.ntAspTagDisabled
             Case Else
                 Dim AspTagParent As HtmlStringInfo = hni
-                ' The walk stops at the nearest ASP tag, HTML tag or Algorithm node.
+                ' The walk stops at the nearest ASP tag, HTML tag, Algorithm node or the page itself.
                 Do Until AspTagParent Is Nothing
                     Select Case AspTagParent.AspNodeType
-                        Case enumAspNodeType.AspTag, enumAspNodeType.HtmlTag, enumAspNodeType.Algorithm
+                        Case enumAspNodeType.Component, enumAspNodeType.AspTag, enumAspNodeType.HtmlTag, enumAspNodeType.Algorithm
                             Exit Do
                         Case Else
                             AspTagParent = AspTagParent.Parent

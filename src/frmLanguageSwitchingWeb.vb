@@ -33,7 +33,7 @@ Friend Class frmLanguageSwitchingWeb
 
   ''' <summary>
   ''' mMLProject must be set before ShowDialog, because the list is filled from it on the first
-  ''' Activated event.
+  ''' Activated or Shown event.
   ''' </summary>
   Public Function AddSupport(ByVal MLProject As clsProject) As System.Windows.Forms.DialogResult
     mMLProject = MLProject
@@ -602,11 +602,12 @@ Friend Class frmLanguageSwitchingWeb
     End If
   End Sub
 
-  Private Sub frmLanguageSwitchingWeb_Activated(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
+  Private Sub frmLanguageSwitchingWeb_Activated(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
     Try
 
-      ' Activated fires every time the form regains focus; the flag keeps the slow code-model scan
-      ' to the first activation, after Refresh has painted the empty dialog.
+      ' Activated fires every time the form regains focus (Mono without a window manager raises
+      ' only Shown); the flag keeps the slow code-model scan to the first of them, after Refresh
+      ' has painted the empty dialog.
       If Not mActivated Then
         mActivated = True
         Me.Refresh()

@@ -18,6 +18,7 @@ Partial Class MainForm
         Me.mnuMain = New System.Windows.Forms.MenuStrip()
         Me.mnuFile = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuFileOpenItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuFileSaveAll = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuFileExit = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuTools = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuToolsMultiLanguage = New System.Windows.Forms.ToolStripMenuItem()
@@ -44,7 +45,7 @@ Partial Class MainForm
         '
         'mnuFile
         '
-        Me.mnuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFileOpenItem, Me.mnuFileExit})
+        Me.mnuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFileOpenItem, Me.mnuFileSaveAll, Me.mnuFileExit})
         Me.mnuFile.Name = "mnuFile"
         Me.mnuFile.Text = "&File"
         '
@@ -52,6 +53,12 @@ Partial Class MainForm
         '
         Me.mnuFileOpenItem.Name = "mnuFileOpenItem"
         Me.mnuFileOpenItem.Text = "&Open Item..."
+        '
+        'mnuFileSaveAll
+        '
+        Me.mnuFileSaveAll.Name = "mnuFileSaveAll"
+        Me.mnuFileSaveAll.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
+        Me.mnuFileSaveAll.Text = "Save A&ll"
         '
         'mnuFileExit
         '
@@ -148,6 +155,7 @@ Partial Class MainForm
     Friend WithEvents mnuMain As System.Windows.Forms.MenuStrip
     Friend WithEvents mnuFile As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuFileOpenItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileSaveAll As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuFileExit As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuTools As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuToolsMultiLanguage As System.Windows.Forms.ToolStripMenuItem

@@ -1,5 +1,5 @@
 ' Part of the Visual Studio stand-in (VsHost): the main window: File > Open Item (a project item's designer
-' or code window, whose activation the output pane reports), a Tools menu (the package's command and
+' or code window, whose activation the output pane reports) and Save All, a Tools menu (the package's command and
 ' its options pages), the area where a tool window's pane is shown, and the output pane.
 Imports System.Windows.Forms
 Imports Microsoft.VisualStudio.Shell
@@ -111,6 +111,11 @@ Public Class MainForm
 
     Private Sub mWindowEvents_WindowActivated(gotFocus As EnvDTE.Window, lostFocus As EnvDTE.Window) Handles mWindowEvents.WindowActivated
         HostMessage("Active document: " & gotFocus.Caption & vbCrLf)
+    End Sub
+
+    ''' <summary>File > Save All: Visual Studio's File.SaveAll, which writes the documents the package edited and left open.</summary>
+    Private Sub mnuFileSaveAll_Click(sender As Object, e As EventArgs) Handles mnuFileSaveAll.Click
+        mSession.Dte.ExecuteCommand("File.SaveAll")
     End Sub
 
     Private Sub mnuFileExit_Click(sender As Object, e As EventArgs) Handles mnuFileExit.Click

@@ -1,0 +1,130 @@
+Imports System.IO
+Imports System.Resources
+Imports System.Windows.Forms
+Imports TreeGridViewVirtual
+
+''' <summary>
+''' The small C# web application of tests/WebApp (Default.aspx with its code-behind, a Razor view), opened
+''' in VsHost's main window as a user does: the page's texts are selected one by one and stored, and the
+''' runtime language switching is added to the page's class.
+''' </summary>
+Public Class WebProjectTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "WebProjectTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+
+    Public Sub New()
+        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../tests/WebApp"))
+        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
+            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(Target))
+            File.Copy(f, Target)
+        Next
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "WebApp.sln"))
+    End Sub
+
+    Private Function PageFile(ByVal Name As String) As String
+        Return File.ReadAllText(Path.Combine(mFolder, "WebApp", Name))
+    End Function
+
+    ''' <summary>
+    ''' Shows VsHost's main window, opens the tool window and chooses the web project. Until the main
+    ''' window closes, each modal dialog goes to Answer first; one it leaves (False) is accepted as Enter would.
+    ''' </summary>
+    Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean)) As ctlToolWindow
+        Dim Answerer As New Timer With {.Interval = 200}
+        AddHandler Answerer.Tick, Sub()
+                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                          If Answer(Dialog) Then
+                                          ElseIf Dialog.AcceptButton IsNot Nothing Then
+                                              Dialog.AcceptButton.PerformClick()
+                                          Else
+                                              Dialog.DialogResult = DialogResult.OK
+                                          End If
+                                      Next
+                                  End Sub
+        AddHandler Main.FormClosed, Sub() Answerer.Dispose()
+        Answerer.Start()
+        Main.Show()
+        Main.mnuToolsMultiLanguage.PerformClick()
+        Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+        Return Ctl
+    End Function
+
+    Private Shared Function AllRows(ByVal Nodes As TreeGridNodeCollection) As List(Of clsLanguageGridRow)
+        Dim Rows As New List(Of clsLanguageGridRow)
+        For Each Node As clsLanguageGridRow In Nodes
+            Rows.Add(Node)
+            Rows.AddRange(AllRows(Node.Nodes))
+        Next
+        Return Rows
+    End Function
+
+    <Fact>
+    Public Sub PageTextsSelectedOneByOneGetTheirKeysInThePageAndTheirEntriesInTheLocalResx()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenProject(Main, Function(d) False)
+            ' Each click selects one row; the first leaves the page open in its editor, as Visual Studio shows it.
+            For Each Wanted In {"Hello there", "Go", "Hello web", "Welcome"}
+                Dim Row = AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = Wanted AndAlso IsTranslatable(r.NodeType))
+                Ctl.SelectOrDeselectControlsNodesAllProjects(True, New List(Of clsLanguageGridRow) From {Row})
+            Next
+            Ctl.tsbRuntimeSupportMenu.ShowDropDown()
+            Ctl.tsmiStoreResourcesCurrentProject.PerformClick()
+
+            ' The later keys wait in the open page until File > Save All.
+            Assert.DoesNotContain("meta:resourcekey=""btnGo""", PageFile("Default.aspx"))
+            Main.mnuFileSaveAll.PerformClick()
+            Dim Page = PageFile("Default.aspx")
+            Assert.Contains("Text=""Hello there"" meta:resourcekey=""lblHello""", Page)
+            Assert.Contains("OnClick=""btnGo_Click"" meta:resourcekey=""btnGo""/>", Page)
+            Assert.Contains("<h1><asp:Literal ID=""LiteralResource0"" runat=""server"" meta:resourcekey=""LiteralResource0"">Hello web</asp:Literal></h1>", Page)
+            Assert.Contains("Inherits=""WebApp._Default"" meta:resourcekey=""PageResource0""%>", Page)
+
+            Dim Entries As New Dictionary(Of String, String)
+            Using Reader As New ResXResourceReader(Path.Combine(mFolder, "WebApp", "App_LocalResources", "Default.aspx.resx"))
+                For Each Entry As DictionaryEntry In Reader
+                    Entries.Add(CStr(Entry.Key), CStr(Entry.Value))
+                Next
+            End Using
+            Assert.Equal("Hello there", Entries("lblHello.Text"))
+            Assert.Equal("Go", Entries("btnGo.Text"))
+            Assert.Equal("Hello web", Entries("LiteralResource0.Text"))
+            Assert.Equal("Welcome", Entries("PageResource0.Title"))
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RuntimeLanguageSwitchingListsThePageAndAddsInitializeCultureToItsClass()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Listed As Integer = -1
+            Dim Ctl = OpenProject(Main, Function(d)
+                                            Dim Dlg = TryCast(d, frmLanguageSwitchingWeb)
+                                            If Dlg Is Nothing Then Return False
+                                            Listed = Dlg.dgvComponents.Rows.Count
+                                            If Listed > 0 Then
+                                                Dlg.btAll.PerformClick()
+                                                Dlg.btAdd.PerformClick()
+                                            End If
+                                            Dlg.Close()
+                                            Return True
+                                        End Function)
+            Ctl.tsbRuntimeSupportMenu.ShowDropDown()
+            Ctl.tsmiSupportForRuntimeLanguageSwitching.PerformClick()
+
+            Assert.Equal(1, Listed)
+            Dim Code = PageFile("Default.aspx.cs")
+            Assert.Contains("ml_InitCulture", Code)
+            Assert.Contains("override void InitializeCulture()", Code)
+            Main.Close()
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

@@ -1519,6 +1519,9 @@ Friend Class clsHtmlParser
                     LocHtmlTagLen = mCurrentIndex - mStartOfTitle.AbsoluteOffset + 1
                     LocHtmlTagText = mHtmlFileText.Substring(mStartOfTitle.AbsoluteOffset, LocHtmlTagLen)
                     mAspTitleNode.SetTagPositionAndText(mStartOfTitle, New PosLineCol(mCurrentIndex + 1, mLineNumber, mCurrentIndex - mLineFileOffset + 2), LocHtmlTagText)
+                    ' An empty title holds nothing to translate, so it is removed; it would
+                    ' otherwise share its name with the Page directive's Title.
+                    If mAspTitleNode.Text.Length = 0 Then mAspTitleNode.Parent.ChildNodes.Remove(mAspTitleNode)
                 Case Else
                     If mMainTagText.EndsWith("TEMPLATE") Then
                         If mAspStack.Count <> 0 AndAlso mAspStack.Peek.TagIs(mMainTagText) Then

@@ -71,6 +71,9 @@ Public Class WebProjectTests
                 Dim Row = AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = Wanted AndAlso IsTranslatable(r.NodeType))
                 Ctl.SelectOrDeselectControlsNodesAllProjects(True, New List(Of clsLanguageGridRow) From {Row})
             Next
+            ' A rescan finds the keys again (the page's empty <title> does not take the Title's name).
+            Ctl.tsbRefreshMenu.ShowDropDown()
+            Ctl.tsmiRescanControlsCurrentProject.PerformClick()
             Ctl.tsbRuntimeSupportMenu.ShowDropDown()
             Ctl.tsmiStoreResourcesCurrentProject.PerformClick()
 

@@ -44,7 +44,7 @@ Public Class WebProjectTests
                                           End If
                                       Next
                                   End Sub
-        AddHandler Main.FormClosed, Sub() Answerer.Dispose()
+        AddHandler Main.Disposed, Sub() Answerer.Dispose()
         Answerer.Start()
         Main.Show()
         Main.mnuToolsMultiLanguage.PerformClick()

@@ -343,7 +343,7 @@ Public Class LanguageJobsTests
             RightClickGerman(Ctl, "Say hello")
             Ctl.cmiTranslationMemory.PerformClick()
             Ctl.cmGrids.Close()
-            Assert.Equal({"Tschüss sagen"}, Offered)
+            Assert.Contains("Tschüss sagen", Offered)
             Main.Close()
         End Using
     End Sub

@@ -42,10 +42,10 @@ Public Class CppProjectTests
 
     ''' <summary>
     ''' Shows the main window, opens the tool window and chooses the C++ project, the original language
-    ''' taken from the .rc (frmSelectLanguageFromRcFile). Each modal dialog goes to Answer first; one it
-    ''' leaves is accepted, an error dialog noted.
+    ''' taken from the .rc (frmSelectLanguageFromRcFile). frmAddLanguage picks AddedLanguage; any other
+    ''' modal dialog goes to Answer first, and one it leaves is accepted, an error dialog noted.
     ''' </summary>
-    Private Function OpenNative(ByVal Main As VsHost.MainForm, ByVal AddedLanguage As String) As ctlToolWindow
+    Private Function OpenNative(ByVal Main As VsHost.MainForm, ByVal AddedLanguage As String, Optional ByVal Answer As Func(Of Form, Boolean) = Nothing) As ctlToolWindow
         Dim Answerer As New Timer With {.Interval = 200}
         AddHandler Answerer.Tick, Sub()
                                       For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
@@ -55,6 +55,7 @@ Public Class CppProjectTests
                                               AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
                                               Continue For
                                           End If
+                                          If Answer IsNot Nothing AndAlso Answer(Dialog) Then Continue For
                                           If TypeOf Dialog Is frmError Then mErrors.Add(CType(Dialog, frmError).txtDetails.Text)
                                           If Dialog.AcceptButton IsNot Nothing Then Dialog.AcceptButton.PerformClick() Else Dialog.DialogResult = DialogResult.OK
                                       Next
@@ -129,6 +130,26 @@ Public Class CppProjectTests
             Assert.Equal(ITranslation.enumTranslationStatus.tsImportedLocalization, Caption.Status)
             Assert.Equal("Bonjour", Project.TranslationStore.TranslationForIDAndLang(AllRows(Ctl.tgvResources.Nodes).Single(Function(r) r.Name = "IDS_HELLO").StringId, "fr-FR").Text)
             Assert.Empty(mErrors)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheCleanupWizardDoesNotListTheDialogOfTheRcFileAsGone()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Missing As Integer = -1
+            Dim Ctl = OpenNative(Main, Nothing, Function(Dialog)
+                                                    Dim Wizard = TryCast(Dialog, frmCleanup)
+                                                    If Wizard Is Nothing Then Return False
+                                                    Dim WizardButton = Function(Text As String) Wizard.Wiz.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)()).OfType(Of Button)().First(Function(b) b.Text = Text)
+                                                    WizardButton("Next >").PerformClick()
+                                                    Missing = Wizard.dgvMissingComponents.RowCount
+                                                    WizardButton("Cancel").PerformClick()
+                                                    Return True
+                                                End Function)
+            Assert.Contains("IDD_ABOUT", ActiveProjects(0).ProjectInfo.Components)
+            Choose(Ctl.tsbToolsMenu, Ctl.tsmiCleanUpProjectDatabase)
+            Assert.Equal(0, Missing)
             Main.Close()
         End Using
     End Sub

@@ -16,12 +16,7 @@ Public Class CppProjectTests
     Private ReadOnly mErrors As New List(Of String)
 
     Public Sub New()
-        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
-        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
-            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
-            Directory.CreateDirectory(Path.GetDirectoryName(Target))
-            File.Copy(f, Target)
-        Next
+        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
         mSession = New VsHost.HostSession(Path.Combine(mFolder, "SampleCpp.sln"))
     End Sub
 

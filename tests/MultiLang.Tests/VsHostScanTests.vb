@@ -13,12 +13,7 @@ Public Class VsHostScanTests
     Private ReadOnly mSession As VsHost.HostSession
 
     Public Sub New()
-        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
-        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
-            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
-            Directory.CreateDirectory(Path.GetDirectoryName(Target))
-            File.Copy(f, Target)
-        Next
+        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
         mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
     End Sub
 

@@ -15,12 +15,7 @@ Public Class WebProjectTests
     Private ReadOnly mSession As VsHost.HostSession
 
     Public Sub New()
-        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../tests/WebApp"))
-        For Each f In Directory.GetFiles(Sample, "*", SearchOption.AllDirectories)
-            Dim Target = Path.Combine(mFolder, f.Substring(Sample.Length + 1))
-            Directory.CreateDirectory(Path.GetDirectoryName(Target))
-            File.Copy(f, Target)
-        Next
+        CopyFromRepository("tests/WebApp", mFolder)
         mSession = New VsHost.HostSession(Path.Combine(mFolder, "WebApp.sln"))
     End Sub
 

@@ -36,30 +36,22 @@ Public Class CppProjectTests
     End Sub
 
     ''' <summary>
-    ''' Shows the main window, opens the tool window and chooses the C++ project, the original language
+    ''' Opens the tool window (HostDriver.OpenToolWindow) and chooses the C++ project, the original language
     ''' taken from the .rc (frmSelectLanguageFromRcFile). frmAddLanguage picks AddedLanguage; any other
     ''' modal dialog goes to Answer first, and one it leaves is accepted, an error dialog noted.
     ''' </summary>
     Private Function OpenNative(ByVal Main As VsHost.MainForm, ByVal AddedLanguage As String, Optional ByVal Answer As Func(Of Form, Boolean) = Nothing) As ctlToolWindow
-        Dim Answerer As New Timer With {.Interval = 200}
-        AddHandler Answerer.Tick, Sub()
-                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
-                                          Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                          If AddLanguage IsNot Nothing Then
-                                              AddLanguage.LocaleList.SelectedIetfTag = AddedLanguage
-                                              AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                              Continue For
-                                          End If
-                                          If Answer IsNot Nothing AndAlso Answer(Dialog) Then Continue For
-                                          If TypeOf Dialog Is frmError Then mErrors.Add(CType(Dialog, frmError).txtDetails.Text)
-                                          If Dialog.AcceptButton IsNot Nothing Then Dialog.AcceptButton.PerformClick() Else Dialog.DialogResult = DialogResult.OK
-                                      Next
-                                  End Sub
-        AddHandler Main.FormClosed, Sub() Answerer.Dispose()
-        Answerer.Start()
-        Main.Show()
-        Main.mnuToolsMultiLanguage.PerformClick()
-        Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Dim Ctl = OpenToolWindow(mSession, Main, Function(Dialog)
+                                                     Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                                     If AddLanguage IsNot Nothing Then
+                                                         AddLanguage.LocaleList.SelectedIetfTag = AddedLanguage
+                                                         AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                                         Return True
+                                                     End If
+                                                     If Answer IsNot Nothing AndAlso Answer(Dialog) Then Return True
+                                                     If TypeOf Dialog Is frmError Then mErrors.Add(CType(Dialog, frmError).txtDetails.Text)
+                                                     Return False
+                                                 End Function)
         Ctl.cboProjects.SelectedItem = Ctl.cboProjects.Items.OfType(Of clsProject)().Single(Function(p) p.ProjectName = "Native")
         Return Ctl
     End Function

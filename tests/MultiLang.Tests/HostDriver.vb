@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Windows.Forms
 
 ''' <summary>What the tests that work on a copy of a solution share.</summary>
 Friend Module HostDriver
@@ -12,4 +13,30 @@ Friend Module HostDriver
             File.Copy(f, FileTarget)
         Next
     End Sub
+
+    ''' <summary>
+    ''' Shows VsHost's main window and opens the tool window (Options runs before). Until the main window
+    ''' is disposed, each modal dialog goes to Answer first; one it leaves (False) is accepted as Enter would.
+    ''' </summary>
+    Friend Function OpenToolWindow(ByVal Session As VsHost.HostSession, ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean), Optional ByVal Options As Action = Nothing) As ctlToolWindow
+        Dim Answerer As New Timer With {.Interval = 200}
+        AddHandler Answerer.Tick, Sub()
+                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                          If Answer(Dialog) Then
+                                          ElseIf Dialog.AcceptButton IsNot Nothing Then
+                                              Dialog.AcceptButton.PerformClick()
+                                          Else
+                                              Dialog.DialogResult = DialogResult.OK
+                                          End If
+                                      Next
+                                  End Sub
+        ' Disposed, not FormClosed: a test that fails before it closes the window must not leave the
+        ' timer answering the dialogs of the tests after it.
+        AddHandler Main.Disposed, Sub() Answerer.Dispose()
+        Answerer.Start()
+        Main.Show()
+        If Options IsNot Nothing Then Options()
+        Main.mnuToolsMultiLanguage.PerformClick()
+        Return Assert.IsType(Of ctlToolWindow)(Assert.Single(Session.ShownToolWindows).Window)
+    End Function
 End Module

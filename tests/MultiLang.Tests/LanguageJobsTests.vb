@@ -50,29 +50,9 @@ Public Class LanguageJobsTests
         Menu.HideDropDown()
     End Sub
 
-    ''' <summary>
-    ''' Shows VsHost's main window, opens the tool window and chooses the sample's project. Until the
-    ''' main window closes, each modal dialog is handed to Answer first; one it leaves (False) is
-    ''' accepted as Enter would.
-    ''' </summary>
+    ''' <summary>Opens the tool window (HostDriver.OpenToolWindow) and chooses the sample's project.</summary>
     Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean), Optional ByVal Options As Action = Nothing) As ctlToolWindow
-        Dim Answerer As New Timer With {.Interval = 200}
-        AddHandler Answerer.Tick, Sub()
-                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
-                                          If Answer(Dialog) Then
-                                          ElseIf Dialog.AcceptButton IsNot Nothing Then
-                                              Dialog.AcceptButton.PerformClick()
-                                          Else
-                                              Dialog.DialogResult = DialogResult.OK
-                                          End If
-                                      Next
-                                  End Sub
-        AddHandler Main.FormClosed, Sub() Answerer.Dispose()
-        Answerer.Start()
-        Main.Show()
-        If Options IsNot Nothing Then Options()
-        Main.mnuToolsMultiLanguage.PerformClick()
-        Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Dim Ctl = OpenToolWindow(mSession, Main, Answer, Options)
         Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
         Return Ctl
     End Function

@@ -23,27 +23,9 @@ Public Class WebProjectTests
         Return File.ReadAllText(Path.Combine(mFolder, "WebApp", Name))
     End Function
 
-    ''' <summary>
-    ''' Shows VsHost's main window, opens the tool window and chooses the web project. Until the main
-    ''' window closes, each modal dialog goes to Answer first; one it leaves (False) is accepted as Enter would.
-    ''' </summary>
+    ''' <summary>Opens the tool window (HostDriver.OpenToolWindow) and chooses the web project.</summary>
     Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean)) As ctlToolWindow
-        Dim Answerer As New Timer With {.Interval = 200}
-        AddHandler Answerer.Tick, Sub()
-                                      For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
-                                          If Answer(Dialog) Then
-                                          ElseIf Dialog.AcceptButton IsNot Nothing Then
-                                              Dialog.AcceptButton.PerformClick()
-                                          Else
-                                              Dialog.DialogResult = DialogResult.OK
-                                          End If
-                                      Next
-                                  End Sub
-        AddHandler Main.Disposed, Sub() Answerer.Dispose()
-        Answerer.Start()
-        Main.Show()
-        Main.mnuToolsMultiLanguage.PerformClick()
-        Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
+        Dim Ctl = OpenToolWindow(mSession, Main, Answer)
         Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
         Return Ctl
     End Function

@@ -216,7 +216,8 @@ Public Class LanguageJobsTests
             Dim Project As clsProject = ActiveProjects(0)
             Project.Languages.GetByIetfTag("de").Selected = True
             Choose(Ctl.tsbToolsMenu, If(Google, Ctl.tsmiGoogleTranslatorCurrentProject, Ctl.tsmiMicrosoftTranslatorCurrentProject))
-            For Each Original In {"Close", "Say hello"}
+            ' Texts that no other test translates into German, so the global database has none for them.
+            For Each Original In {"Your name:", "Say hello"}
                 Dim Translation As ITranslation = Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, Original).StringId, "de")
                 Assert.Equal("de: " & Original, Translation?.Text)
                 Assert.Equal(ITranslation.enumTranslationStatus.tsOnlineTranslation, Translation.Status)

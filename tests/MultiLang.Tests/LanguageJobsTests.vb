@@ -74,13 +74,14 @@ Public Class LanguageJobsTests
             Assert.True(Project.Languages.ExistsByIetfTag("de"))
             Dim German As clsDgvLanguageTextColumn = Assert.Single(Ctl.tgvControls.Columns.OfType(Of clsDgvLanguageTextColumn)().Where(Function(c) c.LanguageIetfTag = "de"))
 
-            ' Nothing is translated yet: the German MultiLang file is written all the same, empty.
+            ' Nothing is typed yet: the German MultiLang file is written all the same, without the caption
+            ' (it holds what the global database, shared by the tests of a run, already knows in German).
             Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
             Dim MultiLangDe As String = Path.Combine(mFolder, "Sample", "MultiLang.de.resx")
-            Assert.Empty(ReadResx(MultiLangDe))
+            Dim Caption As clsLanguageGridRow = FindRow(Ctl.tgvControls.Nodes, "Greeting")
+            Assert.False(ReadResx(MultiLangDe).ContainsKey("_" & Caption.StringId))
 
             ' The form's caption is translated in its German cell.
-            Dim Caption As clsLanguageGridRow = FindRow(Ctl.tgvControls.Nodes, "Greeting")
             Caption.ExpandParent()
             Ctl.tgvControls.CurrentCell = Ctl.tgvControls.Rows(Caption.VirtualIndex).Cells(German.Index)
             Assert.True(Ctl.tgvControls.BeginEdit(True))

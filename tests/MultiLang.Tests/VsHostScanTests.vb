@@ -32,12 +32,10 @@ Public Class VsHostScanTests
     Public Sub AFullRescanOfTheSampleListsItsControlTextsAndSourceStrings()
         ' A project seen for the first time asks for its original language, and the trial says its new
         ' store has no status hash yet: the answerer accepts each question as the user's Enter would.
-        Using Answerer As New DialogAnswerer(), Main As New VsHost.MainForm(mSession)
+        Using Main As New VsHost.MainForm(mSession)
             ' Showing the main window loads the package; its Tools > Multi-Language runs the package's command.
-            Main.Show()
+            Dim Ctl As ctlToolWindow = OpenToolWindow(mSession, Main, Function(Dialog) False)
             Assert.NotNull(mSession.Package)
-            Main.mnuToolsMultiLanguage.PerformClick()
-            Dim Ctl As ctlToolWindow = Assert.IsType(Of ctlToolWindow)(Assert.Single(mSession.ShownToolWindows).Window)
             Dim Project As clsProject = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
             Assert.Equal("Sample", Project.ProjectName)
 
@@ -63,29 +61,4 @@ Public Class VsHostScanTests
         mSession.Dispose()
         Directory.Delete(mFolder, True)
     End Sub
-
-    ''' <summary>While it lives, accepts every dialog the package shows (its default button), as a user pressing Enter.</summary>
-    Private NotInheritable Class DialogAnswerer
-        Implements IDisposable
-
-        Private WithEvents mTimer As New Timer With {.Interval = 200}
-
-        Public Sub New()
-            mTimer.Start()
-        End Sub
-
-        Private Sub mTimer_Tick(sender As Object, e As EventArgs) Handles mTimer.Tick
-            For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
-                If Dialog.AcceptButton IsNot Nothing Then
-                    Dialog.AcceptButton.PerformClick()
-                Else
-                    Dialog.DialogResult = DialogResult.OK
-                End If
-            Next
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            mTimer.Dispose()
-        End Sub
-    End Class
 End Class

@@ -224,7 +224,7 @@ Partial Public Class ctlToolWindow
             ' With UseShellExecute the shell opens the folder in its default handler instead of
             ' trying to run it as a program.
             p2.StartInfo.UseShellExecute = True
-            p2.Start()
+            StartWithDesktop(p2)
 
         Catch Ex As Exception
             ShowErrorAndCleanUp(Ex, "Unhandled error", True)
@@ -245,7 +245,7 @@ Partial Public Class ctlToolWindow
             Dim p2 As System.Diagnostics.Process = New System.Diagnostics.Process
             p2.StartInfo.FileName = LogDir
             p2.StartInfo.UseShellExecute = True
-            p2.Start()
+            StartWithDesktop(p2)
 
         Catch Ex As Exception
             ShowErrorAndCleanUp(Ex, "Unhandled error", True)
@@ -260,7 +260,7 @@ Partial Public Class ctlToolWindow
             ' The shell opens the log file with whatever program is associated with its extension.
             p2.StartInfo.FileName = LogName
             p2.StartInfo.UseShellExecute = True
-            p2.Start()
+            StartWithDesktop(p2)
 
         Catch Ex As Exception
             ShowErrorAndCleanUp(Ex, "Unhandled error", True)
@@ -276,7 +276,7 @@ Partial Public Class ctlToolWindow
             Dim p As System.Diagnostics.Process = New System.Diagnostics.Process
             p.StartInfo.FileName = URL
             p.StartInfo.UseShellExecute = True
-            p.Start()
+            StartWithDesktop(p)
 
         Catch Ex As Exception
             ShowErrorAndCleanUp(Ex, "Unhandled error", True)
@@ -292,7 +292,7 @@ Partial Public Class ctlToolWindow
             ' from the query string.
             email.StartInfo.FileName = "MailTo:support@addin-vendor.example?Subject=Feedback about Multi-Language for Visual Studio"
             email.StartInfo.UseShellExecute = True
-            email.Start()
+            StartWithDesktop(email)
 
         Catch Ex As Exception
             ShowErrorAndCleanUp(Ex, "Unhandled error", True)

@@ -1294,6 +1294,19 @@ UtfCheckDone:
     End Sub
 
     ''' <summary>
+    ''' Starts a process that hands a folder, file or address to the desktop (UseShellExecute). Mono on Linux
+    ''' finds xdg-open for such a target but then does not run it, so there xdg-open is started with the target,
+    ''' its backslashes turned into the separator that xdg-open knows (MONO_IOMAP maps them for Mono's own file calls).
+    ''' </summary>
+    Friend Sub StartWithDesktop(ByVal p As System.Diagnostics.Process)
+        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Environment.OSVersion.Platform = PlatformID.Unix Then
+            p.StartInfo.Arguments = """" & p.StartInfo.FileName.Replace("\"c, IO.Path.DirectorySeparatorChar) & """"
+            p.StartInfo.FileName = "xdg-open"
+        End If
+        p.Start()
+    End Sub
+
+    ''' <summary>
     ''' A new client is built on every call: from the Google API key, at the Google Translation address,
     ''' when a key is set, else from the credential JSON.
     ''' </summary>

@@ -20,21 +20,6 @@ Public Class CppProjectTests
         mSession = New VsHost.HostSession(Path.Combine(mFolder, "SampleCpp.sln"))
     End Sub
 
-    Private Shared Iterator Function AllRows(ByVal Nodes As TreeGridNodeCollection) As IEnumerable(Of clsLanguageGridRow)
-        For Each Row As clsLanguageGridRow In Nodes
-            Yield Row
-            For Each Child In AllRows(Row.Nodes)
-                Yield Child
-            Next
-        Next
-    End Function
-
-    Private Shared Sub Choose(ByVal Menu As ToolStripDropDownItem, ByVal Item As ToolStripItem)
-        Menu.ShowDropDown()
-        Item.PerformClick()
-        Menu.HideDropDown()
-    End Sub
-
     ''' <summary>
     ''' Opens the tool window (HostDriver.OpenToolWindow) and chooses the C++ project, the original language
     ''' taken from the .rc (frmSelectLanguageFromRcFile). frmAddLanguage picks AddedLanguage; any other
@@ -79,10 +64,10 @@ Public Class CppProjectTests
             Project.StoreText(AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "About Native").StringId, German, "Info zu Native", ITranslation.enumTranslationStatus.tsEdited)
             Project.StoreText(AllRows(Ctl.tgvResources.Nodes).Single(Function(r) r.Name = "IDS_HELLO").StringId, German, "Hallo, Welt", ITranslation.enumTranslationStatus.tsEdited)
 
-            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
             ' Regenerating keeps one German block.
-            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
-            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
             Dim Rc As String = File.ReadAllText(mRcFile)
             Assert.Matches("IDS_APP_TITLE\s+""Native""", Rc)
             Assert.Matches("IDS_HELLO\s+""Hello, world""", Rc)
@@ -111,7 +96,7 @@ Public Class CppProjectTests
                 "IDD_ABOUT DIALOGEX 0, 0, 170, 62" & vbCrLf & "CAPTION ""À propos de Native""" & vbCrLf & "BEGIN" & vbCrLf & "END" & vbCrLf &
                 "STRINGTABLE" & vbCrLf & "BEGIN" & vbCrLf & "    IDS_HELLO ""Bonjour""" & vbCrLf & "END" & vbCrLf, Encoding)
 
-            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
             Dim Caption = Project.TranslationStore.TranslationForIDAndLang(AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "About Native").StringId, "fr-FR")
             Assert.Equal("À propos de Native", Caption.Text)
             Assert.Equal(ITranslation.enumTranslationStatus.tsImportedLocalization, Caption.Status)
@@ -135,7 +120,7 @@ Public Class CppProjectTests
                                                     Return True
                                                 End Function)
             Assert.Contains("IDD_ABOUT", ActiveProjects(0).ProjectInfo.Components)
-            Choose(Ctl.tsbToolsMenu, Ctl.tsmiCleanUpProjectDatabase)
+            ChooseAndClose(Ctl.tsbToolsMenu, Ctl.tsmiCleanUpProjectDatabase)
             Assert.Equal(0, Missing)
             Main.Close()
         End Using

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Windows.Forms
+Imports TreeGridViewVirtual
 
 ''' <summary>What the tests that work on a copy of a solution share.</summary>
 Friend Module HostDriver
@@ -39,4 +40,21 @@ Friend Module HostDriver
         Main.mnuToolsMultiLanguage.PerformClick()
         Return Assert.IsType(Of ctlToolWindow)(Assert.Single(Session.ShownToolWindows).Window)
     End Function
+
+    ''' <summary>Every row under Nodes, the rows of collapsed nodes included.</summary>
+    Friend Function AllRows(ByVal Nodes As TreeGridNodeCollection) As List(Of clsLanguageGridRow)
+        Dim Rows As New List(Of clsLanguageGridRow)
+        For Each Node As clsLanguageGridRow In Nodes
+            Rows.Add(Node)
+            Rows.AddRange(AllRows(Node.Nodes))
+        Next
+        Return Rows
+    End Function
+
+    ''' <summary>Opens a toolbar menu (its opening handler picks the project it acts on), chooses an item and closes the menu.</summary>
+    Friend Sub ChooseAndClose(ByVal Menu As ToolStripDropDownItem, ByVal Item As ToolStripItem)
+        Menu.ShowDropDown()
+        Item.PerformClick()
+        Menu.HideDropDown()
+    End Sub
 End Module

@@ -43,13 +43,6 @@ Public Class LanguageJobsTests
         Return Nothing
     End Function
 
-    ''' <summary>Opens a toolbar menu (its DropDownOpening sets the project it acts on) and clicks one of its items.</summary>
-    Private Shared Sub Choose(ByVal Menu As ToolStripDropDownItem, ByVal Item As ToolStripItem)
-        Menu.ShowDropDown()
-        Item.PerformClick()
-        Menu.HideDropDown()
-    End Sub
-
     ''' <summary>Opens the tool window (HostDriver.OpenToolWindow) and chooses the sample's project.</summary>
     Private Function OpenProject(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean), Optional ByVal Options As Action = Nothing) As ctlToolWindow
         Dim Ctl = OpenToolWindow(mSession, Main, Answer, Options)
@@ -76,7 +69,7 @@ Public Class LanguageJobsTests
 
             ' Nothing is typed yet: the German MultiLang file is written all the same, without the caption
             ' (it holds what the global database, shared by the tests of a run, already knows in German).
-            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
             Dim MultiLangDe As String = Path.Combine(mFolder, "Sample", "MultiLang.de.resx")
             Dim Caption As clsLanguageGridRow = FindRow(Ctl.tgvControls.Nodes, "Greeting")
             Assert.False(ReadResx(MultiLangDe).ContainsKey("_" & Caption.StringId))
@@ -89,7 +82,7 @@ Public Class LanguageJobsTests
             Assert.True(Ctl.tgvControls.EndEdit())
             Assert.Equal("Begrüßung", Project.TranslationStore.TranslationForIDAndLang(Caption.StringId, "de").Text)
 
-            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
             Assert.Equal("Begrüßung", ReadResx(Path.Combine(mFolder, "Sample", "Form1.de.resx"))("$this.Text"))
             Assert.Equal("Begrüßung", ReadResx(MultiLangDe)("_" & Caption.StringId))
             ' The neutral form keeps its original text.
@@ -138,7 +131,7 @@ Public Class LanguageJobsTests
             End Using
             Project.Project.ProjectItems.Item("Form1.vb").ProjectItems.AddFromFile(French)
 
-            Choose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
             Assert.True(Project.Languages.ExistsByIetfTag("fr"))
             Dim Imported As ITranslation = Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Close").StringId, "fr")
             Assert.Equal("Fermer", Imported.Text)
@@ -216,7 +209,7 @@ Public Class LanguageJobsTests
             Ctl.tsbAddLanguage.PerformClick()
             Dim Project As clsProject = ActiveProjects(0)
             Project.Languages.GetByIetfTag("de").Selected = True
-            Choose(Ctl.tsbToolsMenu, If(Google, Ctl.tsmiGoogleTranslatorCurrentProject, Ctl.tsmiMicrosoftTranslatorCurrentProject))
+            ChooseAndClose(Ctl.tsbToolsMenu, If(Google, Ctl.tsmiGoogleTranslatorCurrentProject, Ctl.tsmiMicrosoftTranslatorCurrentProject))
             ' Texts that no other test translates into German, so the global database has none for them.
             For Each Original In {"Your name:", "Say hello"}
                 Dim Translation As ITranslation = Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, Original).StringId, "de")
@@ -288,7 +281,7 @@ Public Class LanguageJobsTests
             RightClickGerman(Ctl, "Say hello")
             Ctl.cmiRemoveTranslation.PerformClick()
             Ctl.cmGrids.Close()
-            Choose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
+            ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
             Assert.DoesNotContain("frmError", Dialogs)
             Assert.Null(ActiveProjects(0).TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Say hello").StringId, "de-DE"))
             Assert.Equal(0, gdb.GeneralTexts_FillByLanguageIDAndText(German.LanguageID, "Hallo sagen"))

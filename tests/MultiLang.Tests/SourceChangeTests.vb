@@ -54,16 +54,6 @@ Public Class SourceChangeTests
         Return File.ReadAllText(Path.Combine(mFolder, "Sample", Name))
     End Function
 
-    ''' <summary>Every row under Nodes, the rows of collapsed nodes included.</summary>
-    Private Shared Function AllRows(ByVal Nodes As TreeGridNodeCollection) As List(Of clsLanguageGridRow)
-        Dim Rows As New List(Of clsLanguageGridRow)
-        For Each Node As clsLanguageGridRow In Nodes
-            Rows.Add(Node)
-            Rows.AddRange(AllRows(Node.Nodes))
-        Next
-        Return Rows
-    End Function
-
     <Fact>
     Public Sub SelectingAndHidingSourceStringsRewritesTheCode()
         Dim Ctl = OpenProject()

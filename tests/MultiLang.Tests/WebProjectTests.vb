@@ -30,15 +30,6 @@ Public Class WebProjectTests
         Return Ctl
     End Function
 
-    Private Shared Function AllRows(ByVal Nodes As TreeGridNodeCollection) As List(Of clsLanguageGridRow)
-        Dim Rows As New List(Of clsLanguageGridRow)
-        For Each Node As clsLanguageGridRow In Nodes
-            Rows.Add(Node)
-            Rows.AddRange(AllRows(Node.Nodes))
-        Next
-        Return Rows
-    End Function
-
     <Fact>
     Public Sub PageTextsSelectedOneByOneGetTheirKeysInThePageAndTheirEntriesInTheLocalResx()
         Using Main As New VsHost.MainForm(mSession)

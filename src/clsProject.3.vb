@@ -348,7 +348,8 @@ Partial Class clsProject
       Log("Dropping translation << {0} >> for StringID {1} Language {2}", DeletedText, StringID, mci.CultureInfo.DisplayName)
       mTranslationStore.RemoveTranslation(translation)
       Dirty = True
-      mci.Dirty = True
+      ' The project's own language is marked, which may not be the object the caller passes in.
+      mLanguages.GetByIetfTag(mci.IetfTag).Dirty = True
 
       If gdb IsNot Nothing AndAlso AddInSettings.GlobalDBStoreAll Then
 

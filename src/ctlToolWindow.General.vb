@@ -541,7 +541,7 @@ Partial Public Class ctlToolWindow
                 ' Only OK writes the text and stores resources. Cancel leaves everything
                 ' unchanged.
                 If Res = DialogResult.OK Then
-                    UpdateLanguageString(MouseClickNode, NewText, NewStatus, MouseClickLang, False, enumMultipleUsageBehaviour.ShowDialogForAnyStatus, True, ModifiedLine)
+                    UpdateLanguageString(MouseClickNode, NewText, NewStatus, MLProject.Languages.GetByIetfTag(MouseClickIetfTag), False, enumMultipleUsageBehaviour.ShowDialogForAnyStatus, True, ModifiedLine)
                     StoreDirtyResources(MLProject, True)
                 End If
 

@@ -260,10 +260,11 @@ Public Class LanguageJobsTests
     End Sub
 
     <Fact>
-    Public Sub ARemovedTranslationLeavesTheGlobalDatabaseAndStaysRemovedAfterARescan()
+    Public Sub ARemovedTranslationLeavesTheGlobalDatabaseAndStaysRemovedAfterARescanAndAReopen()
         Dim Dialogs As New List(Of String)
         Using Main As New VsHost.MainForm(mSession)
-            ' "Say hello" is translated in a German cell, which stores it in the global database too.
+            ' "Say hello" is translated in a German cell, which stores it in the global database too, and
+            ' the resources are stored.
             Dim Ctl = OpenProjectInGerman(Main, Function(Dialog)
                                                     Dialogs.Add(Dialog.GetType().Name)
                                                     Return False
@@ -274,6 +275,7 @@ Public Class LanguageJobsTests
                                               Assert.True(c.tgvControls.BeginEdit(True))
                                               c.tgvControls.EditingControl.Text = "Hallo sagen"
                                               Assert.True(c.tgvControls.EndEdit())
+                                              ChooseAndClose(c.tsbRuntimeSupportMenu, c.tsmiStoreResourcesCurrentProject)
                                           End Sub)
             Dim German = gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("de-DE"))
             Assert.Equal(1, gdb.GeneralTexts_FillByLanguageIDAndText(German.LanguageID, "Hallo sagen"))
@@ -285,6 +287,11 @@ Public Class LanguageJobsTests
             Assert.DoesNotContain("frmError", Dialogs)
             Assert.Null(ActiveProjects(0).TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Say hello").StringId, "de-DE"))
             Assert.Equal(0, gdb.GeneralTexts_FillByLanguageIDAndText(German.LanguageID, "Hallo sagen"))
+
+            ' Opened again, the project does not take the text back from its German MultiLang file.
+            Ctl.cboProjects.SelectedIndex = 0
+            Ctl.cboProjects.SelectedItem = Ctl.cboProjects.Items.OfType(Of clsProject)().Single()
+            Assert.Null(ActiveProjects(0).TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Say hello").StringId, "de-DE"))
             Main.Close()
         End Using
     End Sub

@@ -174,19 +174,19 @@ Public Class frmCleanup
     End Sub
 
     ''' <summary>
-    ''' Hiding the form ends the modal ShowDialog call.
+    ''' Setting the form's DialogResult ends the modal ShowDialog call and gives the owner back.
     ''' </summary>
     Private Sub Wiz_FinishButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Wiz.FinishButtonClick
         Response = DialogResult.OK
-        Me.Hide()
+        Me.DialogResult = Response
     End Sub
 
     ''' <summary>
-    ''' Hiding the form ends the modal ShowDialog call.
+    ''' Setting the form's DialogResult ends the modal ShowDialog call and gives the owner back.
     ''' </summary>
     Private Sub Wiz_CancelButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Wiz.CancelButtonClick
         Response = DialogResult.Cancel
-        Me.Hide()
+        Me.DialogResult = Response
     End Sub
 
     Private MissingComponents As BindingList(Of clsProjectAndComponent)

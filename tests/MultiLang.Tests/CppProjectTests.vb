@@ -114,14 +114,20 @@ Public Class CppProjectTests
                                                     Dim Wizard = TryCast(Dialog, frmCleanup)
                                                     If Wizard Is Nothing Then Return False
                                                     Dim WizardButton = Function(Text As String) Wizard.Wiz.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)()).OfType(Of Button)().First(Function(b) b.Text = Text)
-                                                    WizardButton("Next >").PerformClick()
+                                                    Dim NextButton = WizardButton("Next >")
+                                                    NextButton.PerformClick()
                                                     Missing = Wizard.dgvMissingComponents.RowCount
-                                                    WizardButton("Cancel").PerformClick()
+                                                    Do While NextButton.Text <> "Finish"
+                                                        NextButton.PerformClick()
+                                                    Loop
+                                                    NextButton.PerformClick()
                                                     Return True
                                                 End Function)
             Assert.Contains("IDD_ABOUT", ActiveProjects(0).ProjectInfo.Components)
             ChooseAndClose(Ctl.tsbToolsMenu, Ctl.tsmiCleanUpProjectDatabase)
             Assert.Equal(0, Missing)
+            ' After Finish the main window is usable again.
+            Assert.True(Main.Enabled)
             Main.Close()
         End Using
     End Sub

@@ -497,10 +497,15 @@ Partial Public Class ctlToolWindow
         ' the code page and the status of the google translator support for the resource
         ' language in that project.
         If GTStatus = enumMtStatus.mtAvailable Then
-            ' Unlike the Microsoft path, only projects are initialised here; languages are not.
             For Each MLProject As clsProject In ActiveProjects
                 MLProject.InitGoogleTranslatorSupport()
             Next
+            ' ActiveLanguages can be Nothing, and then only the projects are initialised.
+            If ActiveLanguages IsNot Nothing Then
+                For Each lang As MyCultureInfo In ActiveLanguages
+                    lang.InitGoogleTranslatorSupport()
+                Next
+            End If
 
         End If
 

@@ -175,11 +175,8 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
-    ''' <summary>
-    ''' Starts the translators' stand-in on a free local port and points the General options at it; German
-    ''' is added, and the online translator of the Tools drop-down (current project) translates into it.
-    ''' </summary>
-    Private Sub TranslateIntoGermanOnline(ByVal Google As Boolean)
+    ''' <summary>Starts the translators' stand-in on a free local port and returns the port.</summary>
+    Private Function StartTranslatorService() As Integer
         Dim Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         Listener.Start()
         Dim Port As Integer = CType(Listener.LocalEndpoint, Net.IPEndPoint).Port
@@ -187,6 +184,15 @@ Public Class LanguageJobsTests
         Dim Service As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TranslatorService.exe")
         mTranslatorService = Process.Start(New ProcessStartInfo("mono", $"""{Service}"" {Port}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         mTranslatorService.StandardOutput.ReadLine()
+        Return Port
+    End Function
+
+    ''' <summary>
+    ''' Starts the translators' stand-in on a free local port and points the General options at it; German
+    ''' is added, and the online translator of the Tools drop-down (current project) translates into it.
+    ''' </summary>
+    Private Sub TranslateIntoGermanOnline(ByVal Google As Boolean)
+        Dim Port As Integer = StartTranslatorService()
         Using Main As New VsHost.MainForm(mSession)
             Dim Ctl = OpenProject(Main, Function(Dialog)
                                             Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
@@ -292,6 +298,33 @@ Public Class LanguageJobsTests
             Ctl.cboProjects.SelectedIndex = 0
             Ctl.cboProjects.SelectedItem = Ctl.cboProjects.Items.OfType(Of clsProject)().Single()
             Assert.Null(ActiveProjects(0).TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Say hello").StringId, "de-DE"))
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GoogleTurnedOnInTheOptionsTranslatesALanguageAlreadyShown()
+        Dim Port As Integer = StartTranslatorService()
+        Using Main As New VsHost.MainForm(mSession)
+            ' German is shown; then Tools > Options turns Google on and points it at the stand-in.
+            Dim Ctl = OpenProjectInGerman(Main, Function(Dialog)
+                                                    If TypeOf Dialog Is VsHost.OptionsForm Then
+                                                        GeneralSettings.UseGoogleTranslator = True
+                                                        GeneralSettings.GoogleApiKey = "any key"
+                                                        GeneralSettings.GoogleTranslationAddress = "http://localhost:" & Port & "/language/translate/"
+                                                    End If
+                                                    Return False
+                                                End Function, Sub(c)
+                                                              End Sub)
+            Main.mnuToolsOptions.PerformClick()
+            While Ctl.bwTestGoogleTranslator.IsBusy
+                Application.DoEvents()
+            End While
+            RightClickGerman(Ctl, "Your name:")
+            Assert.True(Ctl.cmiLanguageGoogleTranslator.Enabled)
+            Ctl.cmiLanguageGoogleTranslator.PerformClick()
+            Ctl.cmGrids.Close()
+            Assert.Equal("de: Your name:", ActiveProjects(0).TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Your name:").StringId, "de-DE")?.Text)
             Main.Close()
         End Using
     End Sub

@@ -325,6 +325,9 @@ Public Class LanguageJobsTests
             Ctl.cmiLanguageGoogleTranslator.PerformClick()
             Ctl.cmGrids.Close()
             Assert.Equal("de: Your name:", ActiveProjects(0).TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Your name:").StringId, "de-DE")?.Text)
+            ' Tools > Options stored the settings: Google is off again for the tests after this one.
+            GeneralSettings.UseGoogleTranslator = False
+            GeneralSettings.SaveSettingsToStorage()
             Main.Close()
         End Using
     End Sub

@@ -290,8 +290,11 @@ Partial Friend Class clsRcFile
                                             'no Language tag between #if and #endif
                                             Exit For
                                         End If
+                                        ' The #endif of an AFX_RESOURCE_DLL or AFX_TARG_ section also takes a LANGUAGE
+                                        ' statement in a nested #ifdef _WIN32, as in older files and in the blocks
+                                        ' ExportRcStringsCommon appends.
                                         If mBlockList(i).Type = BlockType.Language AndAlso _
-                                            mBlockList(i).Level = HashifLevel Then
+                                            (mBlockList(i).Level = HashifLevel OrElse HashifLevel = ResDllTagLevel) Then
 
                                             'a Language tag between #if and #endif was found
                                             mBlockList(i).ci = CurrentCulture
@@ -305,9 +308,7 @@ Partial Friend Class clsRcFile
 
                                             End If
 
-                                            ' The LANGUAGE statement may also sit in a nested #ifdef _WIN32, as in older
-                                            ' files and in the blocks ExportRcStringsCommon appends.
-                                            If ResDllTagLevel > 0 AndAlso HashifLevel >= ResDllTagLevel AndAlso CurrentCulture IsNot Nothing Then
+                                            If HashifLevel = ResDllTagLevel AndAlso CurrentCulture IsNot Nothing Then
                                                 ResDllTag = ""
                                                 ResDllTagLevel = -1
                                                 If ApstudioInvoked = False Then

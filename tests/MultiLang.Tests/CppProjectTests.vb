@@ -4,7 +4,7 @@ Imports TreeGridViewVirtual
 
 ''' <summary>
 ''' The .rc jobs on the sample's C++ project (SampleCpp.sln: Native.vcxproj with Native.rc, its dialog
-''' IDD_ABOUT and a string table, and resource.h) through VsHost's main window.
+''' IDD_ABOUT, menu IDR_MAINMENU and a string table, and resource.h) through VsHost's main window.
 ''' </summary>
 Public Class CppProjectTests
     Implements IDisposable
@@ -65,10 +65,18 @@ Public Class CppProjectTests
             Project.StoreText(AllRows(Ctl.tgvResources.Nodes).Single(Function(r) r.Name = "IDS_HELLO").StringId, German, "Hallo, Welt", ITranslation.enumTranslationStatus.tsEdited)
 
             ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            Dim Rc As String = File.ReadAllText(mRcFile)
+            Dim Original As String = Rc.Remove(Rc.IndexOf("LANGUAGE LANG_GERMAN"))
+            ' Storing again keeps the original block and one copy of the dialog, the menu and the string table in the German block.
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            Rc = File.ReadAllText(mRcFile)
+            Assert.Equal(Original, Rc.Remove(Rc.IndexOf("LANGUAGE LANG_GERMAN")))
+            Dim GermanBlock As String = Rc.Substring(Rc.IndexOf("LANGUAGE LANG_GERMAN"))
+            Assert.Equal({1, 1, 1}, {"IDD_ABOUT DIALOGEX", "IDR_MAINMENU MENU", "STRINGTABLE"}.Select(Function(r) Text.RegularExpressions.Regex.Matches(GermanBlock, r).Count).ToArray())
             ' Regenerating keeps one German block.
             ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
             ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiRegenreateUnmanagedRes)
-            Dim Rc As String = File.ReadAllText(mRcFile)
+            Rc = File.ReadAllText(mRcFile)
             Assert.Matches("IDS_APP_TITLE\s+""Native""", Rc)
             Assert.Matches("IDS_HELLO\s+""Hello, world""", Rc)
             Assert.Single(Text.RegularExpressions.Regex.Matches(Rc, "LANGUAGE LANG_GERMAN"))

@@ -591,7 +591,10 @@ Friend Class clsFormsAndControls
                             Add(FormOrControl)
 
                         Case ".resx"
-                            If Pit.Name.StartsWith("MultiLang.", StringComparison.OrdinalIgnoreCase) Then
+                            ' The MultiLang files of ml_string stand in the global resx folder; the
+                            ' named-resource file of that name (e.g. in My Project) is listed.
+                            If Pit.Name.StartsWith("MultiLang.", StringComparison.OrdinalIgnoreCase) AndAlso _
+                                String.Compare(IO.Path.GetDirectoryName(Pit.FileNames(0)), mProject.GlobalResxDirectory, True) = 0 Then
                                 Continue For
                             End If
 

@@ -565,7 +565,8 @@ Partial Public Class ctlToolWindow
                                                    MessageBoxDefaultButton.Button1)
                         ElseIf MLProject.OriginalLanguageDefined AndAlso TgvNode.OriginalText.Length > 0 Then
                             ' Windows Store apps and WPF with named resources keep the resource
-                            ' name. All other cases store the StringID with the property.
+                            ' name. All other cases store the StringID with the property (WPF
+                            ' also the name in the named-resource file).
                             If MLProject.WindowsStoreApp Then
                                 StringId = NewPropertyWithString(MLProject, _
                                                                  PropertyComponentName, PropertyPropName, _
@@ -599,6 +600,9 @@ Partial Public Class ctlToolWindow
                                 If IsWinForms(TgvNode.File.ParentFOC.UiType) AndAlso AddInSettings.ScanLocalResources Then
                                     AddWindowsFormsLocalResource(TgvNode)
                                 End If
+                                ' The XAML parser writes the name as {m:Lang name}, which is read from the
+                                ' named-resource file (created here when missing), so the name goes there too.
+                                If XamlNode IsNot Nothing Then MLProject.CommonStuffNamedResources(StringId, TgvNode.OriginalText, ResourceName, False)
                             End If
 
                             If AddInSettings.GlobalDBAlwaysScan Then

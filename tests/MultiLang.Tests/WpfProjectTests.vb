@@ -1,0 +1,63 @@
+Imports System.IO
+Imports System.Windows.Forms
+
+''' <summary>
+''' The small VB WPF project of tests/WpfApp (MainWindow.xaml with six texts) through VsHost's main window.
+''' </summary>
+Public Class WpfProjectTests
+    Implements IDisposable
+
+    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "WpfProjectTests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mSession As VsHost.HostSession
+
+    Public Sub New()
+        CopyFromRepository("tests/WpfApp", mFolder)
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, "WpfApp.sln"))
+    End Sub
+
+    <Fact>
+    Public Sub StoredXamlTextsAreListedWithTheirGermanAfterAFullRescan()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Errors As New List(Of String)
+            Dim Ctl = OpenToolWindow(mSession, Main, Function(Dialog)
+                                                         Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+                                                         If AddLanguage IsNot Nothing Then
+                                                             AddLanguage.LocaleList.SelectedIetfTag = "de"
+                                                             AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+                                                             Return True
+                                                         End If
+                                                         If TypeOf Dialog Is frmError Then Errors.Add(CType(Dialog, frmError).txtDetails.Text)
+                                                         Return False
+                                                     End Function)
+            Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+            Ctl.tsbAddLanguage.PerformClick()
+            Dim German = Ctl.tgvControls.Columns.OfType(Of clsDgvLanguageTextColumn)().Single(Function(c) c.LanguageIetfTag = "de")
+            Dim Texts = {"Order form", "Customer name:", "Enter the name", "Express delivery", "Place order", "Sends the order"}
+            Dim Row = Function(Text As String) AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = Text)
+            ' Two texts are selected and their German typed into their cells; the texts are stored.
+            For Each Typed In {({"Customer name:", "Kundenname:"}), ({"Place order", "Bestellung aufgeben"})}
+                Dim Selected = Row(Typed(0))
+                Ctl.SelectOrDeselectControlsNodesAllProjects(True, New List(Of clsLanguageGridRow) From {Selected})
+                Selected.ExpandParent()
+                Ctl.tgvControls.CurrentCell = Ctl.tgvControls.Rows(Selected.VirtualIndex).Cells(German.Index)
+                Assert.True(Ctl.tgvControls.BeginEdit(True))
+                Ctl.tgvControls.EditingControl.Text = Typed(1)
+                Assert.True(Ctl.tgvControls.EndEdit())
+            Next
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+
+            ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
+            Assert.Empty(Errors)
+            Assert.All(Texts, Sub(Text) Row(Text))
+            Dim GermanOf = Function(Text As String) ActiveProjects(0).TranslationStore.TranslationForIDAndLang(Row(Text).StringId, "de").Text
+            Assert.Equal("Kundenname:", GermanOf("Customer name:"))
+            Assert.Equal("Bestellung aufgeben", GermanOf("Place order"))
+            Main.Close()
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

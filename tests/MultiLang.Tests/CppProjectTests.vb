@@ -27,12 +27,7 @@ Public Class CppProjectTests
     ''' </summary>
     Private Function OpenNative(ByVal Main As VsHost.MainForm, ByVal AddedLanguage As String, Optional ByVal Answer As Func(Of Form, Boolean) = Nothing) As ctlToolWindow
         Dim Ctl = OpenToolWindow(mSession, Main, Function(Dialog)
-                                                     Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                                     If AddLanguage IsNot Nothing Then
-                                                         AddLanguage.LocaleList.SelectedIetfTag = AddedLanguage
-                                                         AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                                         Return True
-                                                     End If
+                                                     If ChooseLanguage(Dialog, AddedLanguage) Then Return True
                                                      If Answer IsNot Nothing AndAlso Answer(Dialog) Then Return True
                                                      If TypeOf Dialog Is frmError Then mErrors.Add(CType(Dialog, frmError).txtDetails.Text)
                                                      Return False

@@ -41,6 +41,15 @@ Friend Module HostDriver
         Return Assert.IsType(Of ctlToolWindow)(Assert.Single(Session.ShownToolWindows).Window)
     End Function
 
+    ''' <summary>Picks IetfTag in frmAddLanguage and presses OK (True); any other dialog is left (False).</summary>
+    Friend Function ChooseLanguage(ByVal Dialog As Form, ByVal IetfTag As String) As Boolean
+        Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
+        If AddLanguage Is Nothing Then Return False
+        AddLanguage.LocaleList.SelectedIetfTag = IetfTag
+        AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
+        Return True
+    End Function
+
     ''' <summary>Every row under Nodes, the rows of collapsed nodes included.</summary>
     Friend Function AllRows(ByVal Nodes As TreeGridNodeCollection) As List(Of clsLanguageGridRow)
         Dim Rows As New List(Of clsLanguageGridRow)

@@ -54,13 +54,7 @@ Public Class LanguageJobsTests
     Public Sub AnAddedLanguageGetsItsTypedTranslationIntoTheResxFilesOfTheProject()
         Using Main As New VsHost.MainForm(mSession)
             ' The user picks German in frmAddLanguage.
-            Dim Ctl = OpenProject(Main, Function(Dialog)
-                                            Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                            If AddLanguage Is Nothing Then Return False
-                                            AddLanguage.LocaleList.SelectedIetfTag = "de"
-                                            AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                            Return True
-                                        End Function)
+            Dim Ctl = OpenProject(Main, Function(Dialog) ChooseLanguage(Dialog, "de"))
             Dim Project As clsProject = ActiveProjects(0)
 
             Ctl.tsbAddLanguage.PerformClick()
@@ -146,12 +140,7 @@ Public Class LanguageJobsTests
         Using Main As New VsHost.MainForm(mSession)
             ' German is added; then the user opens Form1's designer through File > Open Item.
             Dim Ctl = OpenProject(Main, Function(Dialog)
-                                            Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                            If AddLanguage IsNot Nothing Then
-                                                AddLanguage.LocaleList.SelectedIetfTag = "de"
-                                                AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                                Return True
-                                            End If
+                                            If ChooseLanguage(Dialog, "de") Then Return True
                                             Dim OpenItem = TryCast(Dialog, VsHost.OpenItemForm)
                                             If OpenItem Is Nothing Then Return False
                                             OpenItem.lstItems.SelectedItem = "Sample\Form1.vb"
@@ -194,13 +183,7 @@ Public Class LanguageJobsTests
     Private Sub TranslateIntoGermanOnline(ByVal Google As Boolean)
         Dim Port As Integer = StartTranslatorService()
         Using Main As New VsHost.MainForm(mSession)
-            Dim Ctl = OpenProject(Main, Function(Dialog)
-                                            Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                            If AddLanguage Is Nothing Then Return False
-                                            AddLanguage.LocaleList.SelectedIetfTag = "de"
-                                            AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                            Return True
-                                        End Function,
+            Dim Ctl = OpenProject(Main, Function(Dialog) ChooseLanguage(Dialog, "de"),
                                   Sub()
                                       GeneralSettings.UseMicrosoftTranslator = Not Google
                                       GeneralSettings.MicrosoftTranslatorAddress = "http://localhost:" & Port
@@ -241,13 +224,7 @@ Public Class LanguageJobsTests
     ''' its languages are set up as at a fresh start. Dialogs other than frmAddLanguage go to Answer.
     ''' </summary>
     Private Function OpenProjectInGerman(ByVal Main As VsHost.MainForm, ByVal Answer As Func(Of Form, Boolean), ByVal Before As Action(Of ctlToolWindow)) As ctlToolWindow
-        Dim Ctl = OpenProject(Main, Function(Dialog)
-                                        Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                        If AddLanguage Is Nothing Then Return Answer(Dialog)
-                                        AddLanguage.LocaleList.SelectedIetfTag = "de-DE"
-                                        AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                        Return True
-                                    End Function)
+        Dim Ctl = OpenProject(Main, Function(Dialog) ChooseLanguage(Dialog, "de-DE") OrElse Answer(Dialog))
         Ctl.tsbAddLanguage.PerformClick()
         Before(Ctl)
         Ctl.cboProjects.SelectedIndex = 0

@@ -20,12 +20,7 @@ Public Class WpfProjectTests
         Using Main As New VsHost.MainForm(mSession)
             Dim Errors As New List(Of String)
             Dim Ctl = OpenToolWindow(mSession, Main, Function(Dialog)
-                                                         Dim AddLanguage = TryCast(Dialog, frmAddLanguage)
-                                                         If AddLanguage IsNot Nothing Then
-                                                             AddLanguage.LocaleList.SelectedIetfTag = "de"
-                                                             AddLanguage.BeginInvoke(New Action(AddressOf AddLanguage.cmdOK.PerformClick))
-                                                             Return True
-                                                         End If
+                                                         If ChooseLanguage(Dialog, "de") Then Return True
                                                          If TypeOf Dialog Is frmError Then Errors.Add(CType(Dialog, frmError).txtDetails.Text)
                                                          Return False
                                                      End Function)

@@ -7,17 +7,14 @@ Imports TreeGridViewVirtual
 ''' IDD_ABOUT, menu IDR_MAINMENU and a string table, and resource.h) through VsHost's main window.
 ''' </summary>
 Public Class CppProjectTests
-    Implements IDisposable
+    Inherits SolutionCopyFixture
 
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "CppProjectTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
     Private ReadOnly mRcFile As String = Path.Combine(mFolder, "Native", "Native.rc")
     ''' <summary>The error dialogs the package showed.</summary>
     Private ReadOnly mErrors As New List(Of String)
 
     Public Sub New()
-        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "SampleCpp.sln"))
+        MyBase.New("stubs/VisualStudio/sample", "SampleCpp.sln")
     End Sub
 
     ''' <summary>
@@ -133,10 +130,5 @@ Public Class CppProjectTests
             Assert.True(Main.Enabled)
             Main.Close()
         End Using
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
     End Sub
 End Class

@@ -7,14 +7,10 @@ Imports System.Windows.Forms
 ''' again, leaving the main window usable.
 ''' </summary>
 Public Class GlobalDatabaseWindowTests
-    Implements IDisposable
-
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "GlobalDatabaseWindowTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
+    Inherits SolutionCopyFixture
 
     Public Sub New()
-        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+        MyBase.New("stubs/VisualStudio/sample", "Sample.sln")
     End Sub
 
     <Fact>
@@ -58,10 +54,5 @@ Public Class GlobalDatabaseWindowTests
             Assert.True(Main.Enabled)
             Main.Close()
         End Using
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
     End Sub
 End Class

@@ -67,3 +67,24 @@ Friend Module HostDriver
         Menu.HideDropDown()
     End Sub
 End Module
+
+''' <summary>
+''' A test class's copy of a folder of the repository (given from its root) in a temporary folder, with a VsHost
+''' session on its solution; both go on Dispose.
+''' </summary>
+Public MustInherit Class SolutionCopyFixture
+    Implements IDisposable
+
+    Protected ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), Me.GetType().Name & "-" & Guid.NewGuid().ToString("N"))
+    Protected ReadOnly mSession As VsHost.HostSession
+
+    Protected Sub New(ByVal RelativePath As String, ByVal Solution As String)
+        CopyFromRepository(RelativePath, mFolder)
+        mSession = New VsHost.HostSession(Path.Combine(mFolder, Solution))
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        mSession.Dispose()
+        Directory.Delete(mFolder, True)
+    End Sub
+End Class

@@ -11,15 +11,12 @@ Imports TreeGridViewVirtual
 ''' translators fill a language from their stand-in (stubs/TranslatorService).
 ''' </summary>
 Public Class LanguageJobsTests
-    Implements IDisposable
+    Inherits SolutionCopyFixture
 
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "LanguageJobsTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
     Private mTranslatorService As Process
 
     Public Sub New()
-        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+        MyBase.New("stubs/VisualStudio/sample", "Sample.sln")
     End Sub
 
     ''' <summary>The resources of a .resx file by name.</summary>
@@ -338,9 +335,8 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         If mTranslatorService IsNot Nothing Then mTranslatorService.Kill()
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
+        MyBase.Dispose()
     End Sub
 End Class

@@ -8,10 +8,8 @@ Imports TreeGridViewVirtual
 ''' context-menu handlers and the runtime-support dialogs rewrite the files on disk.
 ''' </summary>
 Public Class SourceChangeTests
-    Implements IDisposable
+    Inherits SolutionCopyFixture
 
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "SourceChangeTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
     Private ReadOnly mAnswer As New Timer With {.Interval = 200}
     ''' <summary>What the answerer does with a modal dialog; by default it accepts it as Enter would.</summary>
     Private mAnswerDialog As Func(Of Form, Boolean) = AddressOf Accept
@@ -19,8 +17,7 @@ Public Class SourceChangeTests
     Private mErrors As Integer
 
     Public Sub New()
-        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+        MyBase.New("stubs/VisualStudio/sample", "Sample.sln")
         AddHandler mAnswer.Tick, Sub()
                                      For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible).ToList()
                                          If TypeOf f Is frmError Then mErrors += 1
@@ -369,9 +366,8 @@ Public Class SourceChangeTests
         Assert.Contains("Return ml_string(" & Id & ",""Hello, "") & name", SampleFile("Messages.vb"))
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         mAnswer.Dispose()
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
+        MyBase.Dispose()
     End Sub
 End Class

@@ -6,14 +6,10 @@ Imports Microsoft.CodeAnalysis.VisualBasic
 ''' Templates folder lands beside MultiLang.dll, where the option pages' default paths point.
 ''' </summary>
 Public Class TemplateTests
-    Implements IDisposable
-
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "TemplateTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
+    Inherits SolutionCopyFixture
 
     Public Sub New()
-        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+        MyBase.New("stubs/VisualStudio/sample", "Sample.sln")
     End Sub
 
     <Fact>
@@ -37,10 +33,5 @@ Public Class TemplateTests
         Assert.Matches("\n  Public SupportedCultures\(\) As String = \{ ""en[-A-Z]*"" \} 'MLHIDE\n  Private RootNamespace As String = ""Sample"" 'MLHIDE\nEnd Module", MlString)
         Assert.Empty(VisualBasicSyntaxTree.ParseText(MlString).GetDiagnostics())
         Assert.Contains("<Compile Include=""MlString.vb"" />", File.ReadAllText(Path.Combine(mFolder, "Sample", "Sample.vbproj")))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
     End Sub
 End Class

@@ -6,25 +6,10 @@ Imports Microsoft.VisualStudio.Shell
 ''' package, and runs the command the package registered, which creates MyToolWindow and its ctlToolWindow.
 ''' </summary>
 Public Class ToolWindowTests
-    Implements IDisposable
-
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "ToolWindowTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
+    Inherits SolutionCopyFixture
 
     Public Sub New()
-        Dim Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/VisualStudio/sample"))
-        CopyFolder(Sample, mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
-    End Sub
-
-    Private Shared Sub CopyFolder(ByVal Source As String, ByVal Target As String)
-        Directory.CreateDirectory(Target)
-        For Each f In Directory.GetFiles(Source)
-            File.Copy(f, Path.Combine(Target, Path.GetFileName(f)))
-        Next
-        For Each d In Directory.GetDirectories(Source)
-            CopyFolder(d, Path.Combine(Target, Path.GetFileName(d)))
-        Next
+        MyBase.New("stubs/VisualStudio/sample", "Sample.sln")
     End Sub
 
     ''' <summary>Runs the package's menu command and returns the control of the tool window it showed.</summary>
@@ -88,10 +73,5 @@ Public Class ToolWindowTests
             Ctl.tsmiStoreResourcesCurrentProject.PerformClick()
         End Using
         Assert.True(File.Exists(Path.Combine(mFolder, "Sample", "MultiLang.resx")))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
     End Sub
 End Class

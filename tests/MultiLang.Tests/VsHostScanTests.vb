@@ -7,14 +7,10 @@ Imports TreeGridViewVirtual
 ''' sites the package and runs its command; in the tool window the sample's project is chosen and fully rescanned.
 ''' </summary>
 Public Class VsHostScanTests
-    Implements IDisposable
-
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "VsHostScanTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
+    Inherits SolutionCopyFixture
 
     Public Sub New()
-        CopyFromRepository("stubs/VisualStudio/sample", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "Sample.sln"))
+        MyBase.New("stubs/VisualStudio/sample", "Sample.sln")
     End Sub
 
     ''' <summary>Every text of the grid's rows, the rows under collapsed nodes included.</summary>
@@ -55,10 +51,5 @@ Public Class VsHostScanTests
             Next
             Main.Close()
         End Using
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
     End Sub
 End Class

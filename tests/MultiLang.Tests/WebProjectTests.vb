@@ -9,14 +9,10 @@ Imports TreeGridViewVirtual
 ''' runtime language switching is added to the page's class.
 ''' </summary>
 Public Class WebProjectTests
-    Implements IDisposable
-
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "WebProjectTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
+    Inherits SolutionCopyFixture
 
     Public Sub New()
-        CopyFromRepository("tests/WebApp", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "WebApp.sln"))
+        MyBase.New("tests/WebApp", "WebApp.sln")
     End Sub
 
     Private Function PageFile(ByVal Name As String) As String
@@ -92,10 +88,5 @@ Public Class WebProjectTests
             Assert.Contains("override void InitializeCulture()", Code)
             Main.Close()
         End Using
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
     End Sub
 End Class

@@ -5,14 +5,10 @@ Imports System.Windows.Forms
 ''' The small VB WPF project of tests/WpfApp (MainWindow.xaml with six texts) through VsHost's main window.
 ''' </summary>
 Public Class WpfProjectTests
-    Implements IDisposable
-
-    Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "WpfProjectTests-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mSession As VsHost.HostSession
+    Inherits SolutionCopyFixture
 
     Public Sub New()
-        CopyFromRepository("tests/WpfApp", mFolder)
-        mSession = New VsHost.HostSession(Path.Combine(mFolder, "WpfApp.sln"))
+        MyBase.New("tests/WpfApp", "WpfApp.sln")
     End Sub
 
     <Fact>
@@ -49,10 +45,5 @@ Public Class WpfProjectTests
             Assert.Equal("Bestellung aufgeben", GermanOf("Place order"))
             Main.Close()
         End Using
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mSession.Dispose()
-        Directory.Delete(mFolder, True)
     End Sub
 End Class

@@ -494,12 +494,12 @@ Partial Friend Class clsRcFile
     Dim NodeType As enumNodeType
     Dim StringID As Integer = -1
     Dim Hidden As Boolean = False
-    Dim IsStringUnused As Boolean = False
+    Dim InProjectDB As Boolean = False
     Dim HasString As Boolean = False
     Dim PropertyID As String = ParentID & "." & ItemID
     Dim ControlNode As clsControlsNode
     StringID = GetStringIDForProperty(mMLProject, ParentID, PropertyID, _
-                               HasString, Hidden, IsStringUnused)
+                               HasString, Hidden, InProjectDB)
     Select Case ControlType
       Case "AUTO3STATE", "AUTOCHECKBOX", "AUTORADIOBUTTON", _
             "CHECKBOX", "CONTROL", "CTEXT", "DEFPUSHBUTTON", _
@@ -510,9 +510,9 @@ Partial Friend Class clsRcFile
 
     ' IDC_STATIC controls never get a string ID created here.
     If ItemID <> "IDC_STATIC" Then
-      ' A string is created only when the property has none, an original language is set and the
-      ' caption has content.
-      If Not HasString AndAlso mMLProject.OriginalLanguageDefined _
+      ' A string is created only for a property the project does not know yet (an unticked one
+      ' stays unticked), when an original language is set and the caption has content.
+      If Not InProjectDB AndAlso mMLProject.OriginalLanguageDefined _
       AndAlso HasContent(Caption) Then
         StringID = GetOrCreateStringIdForProperty(mMLProject, ParentID, PropertyID, PropertyID, Caption)
         HasString = True

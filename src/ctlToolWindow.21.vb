@@ -531,8 +531,12 @@ Partial Public Class ctlToolWindow
                     Dim PropertyPropName As String = TgvNode.FullName
                     Dim ResourceName As String = Node.ResourceName
 
+                    ' Windows - Web Forms Compatibility 
+                    ' Mark Form or control Dirty. A C++ .rc file has no form.
+                    Dim FormOrControl As clsFormOrControl = TgvNode.File.ParentFOC
+
                     ' 2016-08-01: Adjust XAML Node properties with InlineString .Text
-                    If IsWPF(TgvNode.File.ParentFOC.UiType) AndAlso PropertyPropName.EndsWith(".Inlines") Then
+                    If FormOrControl IsNot Nothing AndAlso IsWPF(FormOrControl.UiType) AndAlso PropertyPropName.EndsWith(".Inlines") Then
                         PropertyPropName = PropertyPropName.Replace(".Inlines", ".Text")
                         ResourceName = ResourceName.Replace(".Inlines", ".Text")
                     End If
@@ -549,10 +553,6 @@ Partial Public Class ctlToolWindow
                         ' ****************************************************************************
                         MLProject.ProjectInfo.SetSelected(Property1, NewState)
                     End If
-
-                    ' Windows - Web Forms Compatibility 
-                    ' Mark Form or control Dirty
-                    Dim FormOrControl As clsFormOrControl = TgvNode.File.ParentFOC
 
                     ' ****************************************************************************
                     ' Assign new StringId
@@ -576,7 +576,7 @@ Partial Public Class ctlToolWindow
                                 ' StringId is not stored in ProjectInfo.xml
                                 MLProject.CommonStuffNamedResources(StringId, _
                                                                     TgvNode.OriginalText, ResourceName, False)
-                            ElseIf IsWPF(TgvNode.File.ParentFOC.UiType) _
+                            ElseIf FormOrControl IsNot Nothing AndAlso IsWPF(FormOrControl.UiType) _
                                 AndAlso MLProject.SourceCodeSupport = enumSourceCodeSupport.NamedResources Then
                                 StringId = NewNamedResourcePropertyWithString(MLProject, _
                                                                               PropertyComponentName, _
@@ -597,7 +597,7 @@ Partial Public Class ctlToolWindow
                                 TgvNode.StringId = StringId
 
                                 ' Windows - Web Forms Compatibility 
-                                If IsWinForms(TgvNode.File.ParentFOC.UiType) AndAlso AddInSettings.ScanLocalResources Then
+                                If FormOrControl IsNot Nothing AndAlso IsWinForms(FormOrControl.UiType) AndAlso AddInSettings.ScanLocalResources Then
                                     AddWindowsFormsLocalResource(TgvNode)
                                 End If
                                 ' The XAML parser writes the name as {m:Lang name}, which is read from the

@@ -26,9 +26,9 @@ Friend Class frmAddLanguage
         Me.Response = DialogResult.Cancel
         NewCulture = Nothing
         cbTranslateAll.Checked = TranslateAllFromGlobalDb
-        cbMicrosoftTranslator.Enabled = AddInSettings.UseMicrosoftTranslator
+        cbMicrosoftTranslator.Enabled = AddInSettings.UseMicrosoftTranslator AndAlso MTStatus = enumMtStatus.mtAvailable
         cbMicrosoftTranslator.Checked = MicrosoftTranslateAll AndAlso cbMicrosoftTranslator.Enabled
-        cbGoogleTranslator.Enabled = AddInSettings.UseGoogleTranslator
+        cbGoogleTranslator.Enabled = AddInSettings.UseGoogleTranslator AndAlso GTStatus = enumMtStatus.mtAvailable
         cbGoogleTranslator.Checked = GoogleTranslateAll AndAlso cbGoogleTranslator.Enabled
 
         Me.ShowDialog(controlToolWindow)

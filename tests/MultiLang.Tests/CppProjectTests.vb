@@ -131,4 +131,18 @@ Public Class CppProjectTests
             Main.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AnUntickedDialogTextStaysUntickedAfterAFullRescan()
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenNative(Main, Nothing)
+            Dim Row = Function() AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "Native, Version 1.0")
+            Assert.True(IsEnabled(Row().NodeType))
+            Ctl.SelectOrDeselectControlsNodesAllProjects(False, New List(Of clsLanguageGridRow) From {Row()})
+            ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
+            Assert.False(IsEnabled(Row().NodeType))
+            Assert.Empty(mErrors)
+            Main.Close()
+        End Using
+    End Sub
 End Class

@@ -161,12 +161,17 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
-    ''' <summary>Starts the translators' stand-in on a free local port and returns the port.</summary>
-    Private Function StartTranslatorService() As Integer
+    ''' <summary>A local port where nothing listens.</summary>
+    Private Shared Function FreePort() As Integer
         Dim Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         Listener.Start()
-        Dim Port As Integer = CType(Listener.LocalEndpoint, Net.IPEndPoint).Port
+        FreePort = CType(Listener.LocalEndpoint, Net.IPEndPoint).Port
         Listener.Stop()
+    End Function
+
+    ''' <summary>Starts the translators' stand-in on a free local port and returns the port.</summary>
+    Private Function StartTranslatorService() As Integer
+        Dim Port As Integer = FreePort()
         Dim Service As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TranslatorService.exe")
         mTranslatorService = Process.Start(New ProcessStartInfo("mono", $"""{Service}"" {Port}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         mTranslatorService.StandardOutput.ReadLine()
@@ -214,6 +219,29 @@ Public Class LanguageJobsTests
     <Fact>
     Public Sub GoogleTranslatorFillsTheGermanColumnOfTheCurrentProjectThroughTheApiKeyClient()
         TranslateIntoGermanOnline(True)
+    End Sub
+
+    <Fact>
+    Public Sub AddLanguageDoesNotOfferATranslatorWhoseServiceCheckFailed()
+        Dim Offered As Boolean = True
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            If TypeOf Dialog Is frmAddLanguage Then Offered = CType(Dialog, frmAddLanguage).cbMicrosoftTranslator.Enabled
+                                            Return ChooseLanguage(Dialog, "de")
+                                        End Function,
+                                  Sub()
+                                      ' As at a fresh start, the tool window checks the translator.
+                                      MTStatus = enumMtStatus.mtCheckRequired
+                                      GeneralSettings.UseMicrosoftTranslator = True
+                                      GeneralSettings.MicrosoftTranslatorAddress = "http://localhost:" & FreePort()
+                                  End Sub)
+            While Ctl.bwTestMicrosoftTranslator.IsBusy
+                Application.DoEvents()
+            End While
+            Ctl.tsbAddLanguage.PerformClick()
+            Assert.False(Offered)
+            Main.Close()
+        End Using
     End Sub
 
     ''' <summary>

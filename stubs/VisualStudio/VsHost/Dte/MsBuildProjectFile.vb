@@ -87,6 +87,7 @@ Public Class MsBuildProjectFile
 
     ''' <summary>A full path made relative to the project folder ("..\" for files beside or above it), written with backslashes.</summary>
     Public Function ToRelative(fullPath As String) As String
+        If SamePath(fullPath, Directory) Then Return ""
         Dim root = Directory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
         Dim rel = If(fullPath.StartsWith(root, StringComparison.OrdinalIgnoreCase), fullPath.Substring(root.Length), Uri.UnescapeDataString(New Uri(root).MakeRelativeUri(New Uri(fullPath)).ToString()))
         Return rel.Replace("/"c, "\"c).Replace(Path.DirectorySeparatorChar, "\"c)

@@ -83,7 +83,8 @@ Partial Class clsProject
     If eStatus <> ITranslationStore.AddTranslationStatus.IdenticalText Then
       If mManagedCode Then
         Dirty = True
-        mci.Dirty = True
+        ' The project's own language is marked, which may not be the object the caller passes in.
+        mLanguages.GetByIetfTag(mci.IetfTag).Dirty = True
       Else
         'In unmanaged code the resources might also be repeated
         'So simply make the project Dirty, so the project resources

@@ -29,9 +29,9 @@ Partial Public Class ctlToolWindow
                 MyProject.DeletedAspCoreResources.Add(MouseClickNode.ComponentName, ResId)
                 MyProject.DirtyAspCoreLanguages.Add(MouseClickNode.ComponentName, MyProject.OriginalIetfTag)
             Else
-                ' Other projects keep named resources in one component, found through
-                ' FileForNamedResources. Nothing is deleted if it is not found.
-                Dim MyFAC As clsFormOrControl = MyProject.FormsAndControls.FindByInternalName(MyProject.FileForNamedResources)
+                ' Other projects delete the resource from the clicked row's own component.
+                ' Nothing is deleted if it is not found.
+                Dim MyFAC As clsFormOrControl = MyProject.FormsAndControls.FindByInternalName(MouseClickNode.ComponentName)
                 If Not MyFAC Is Nothing Then
                     MyFAC.DeleteResource(ResId)
                 End If

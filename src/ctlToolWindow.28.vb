@@ -263,6 +263,8 @@ Partial Public Class ctlToolWindow
 			Dim ReplicationMode As enumMultipleUsageBehaviour = enumMultipleUsageBehaviour.MultipleUsageAlwaysForGlobalOrOnline
 			Dim UsedMultiUseSolutionInMetaProject As Boolean = False
 			UpdateLanguageString(Node, NewText, ITranslation.enumTranslationStatus.tsOnlineTranslation, ToLanguage, True, ReplicationMode, False, UsedMultiUseSolutionInMetaProject)
+			' The store collects each dirty form's rows itself, not only this last string's.
+			DirtyNodes = Nothing
 		End If
 
 	End Sub

@@ -200,6 +200,8 @@ Public Class LanguageJobsTests
             Ctl.tsbAddLanguage.PerformClick()
             Dim Project As clsProject = ActiveProjects(0)
             Project.Languages.GetByIetfTag("de").Selected = True
+            ' The form's rows are shown, as after typing into them.
+            FindRow(Ctl.tgvControls.Nodes, "Your name:").ExpandParent()
             ChooseAndClose(Ctl.tsbToolsMenu, If(Google, Ctl.tsmiGoogleTranslatorCurrentProject, Ctl.tsmiMicrosoftTranslatorCurrentProject))
             ' Texts that no other test translates into German, so the global database has none for them.
             For Each Original In {"Your name:", "Say hello"}
@@ -207,6 +209,8 @@ Public Class LanguageJobsTests
                 Assert.Equal("de: " & Original, Translation?.Text)
                 Assert.Equal(ITranslation.enumTranslationStatus.tsOnlineTranslation, Translation.Status)
             Next
+            ' The form's German file holds the translated control texts too, not only the last one.
+            Assert.True(ReadResx(Path.Combine(mFolder, "Sample", "Form1.de.resx")).Values.Where(Function(v) v.StartsWith("de: ")).Count() >= 2)
             Main.Close()
         End Using
     End Sub
@@ -259,12 +263,64 @@ Public Class LanguageJobsTests
 
     ''' <summary>Right-clicks the German cell of a controls row, which opens the grid's context menu for it.</summary>
     Private Shared Sub RightClickGerman(ByVal Ctl As ctlToolWindow, ByVal OriginalText As String)
-        Dim Grid = Ctl.tgvControls
-        Dim Row As clsLanguageGridRow = FindRow(Grid.Nodes, OriginalText)
+        RightClick(Ctl.tgvControls, FindRow(Ctl.tgvControls.Nodes, OriginalText), Ctl.tgvControls.Columns.OfType(Of clsDgvLanguageTextColumn)().Single(Function(c) c.LanguageIetfTag = "de-DE").Index)
+    End Sub
+
+    ''' <summary>Right-clicks a row's cell in a column, which opens the grid's context menu for it.</summary>
+    Private Shared Sub RightClick(ByVal Grid As TreeGridView, ByVal Row As clsLanguageGridRow, ByVal Column As Integer)
         Row.ExpandParent()
-        Grid.CurrentCell = Grid.Rows(Row.VirtualIndex).Cells(Grid.Columns.OfType(Of clsDgvLanguageTextColumn)().Single(Function(c) c.LanguageIetfTag = "de-DE").Index)
+        Grid.CurrentCell = Grid.Rows(Row.VirtualIndex).Cells(Column)
         Dim r = Grid.GetCellDisplayRectangle(Grid.CurrentCell.ColumnIndex, Grid.CurrentCell.RowIndex, False)
         GetType(DataGridView).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid, {New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + 5, 0)})
+    End Sub
+
+    ''' <summary>Types a German text into the cell of a controls row and stores the resources.</summary>
+    Private Shared Sub TypeGermanAndStore(ByVal Ctl As ctlToolWindow, ByVal OriginalText As String, ByVal German As String)
+        RightClickGerman(Ctl, OriginalText)
+        Ctl.cmGrids.Close()
+        Assert.True(Ctl.tgvControls.BeginEdit(True))
+        Ctl.tgvControls.EditingControl.Text = German
+        Assert.True(Ctl.tgvControls.EndEdit())
+        ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+    End Sub
+
+    <Fact>
+    Public Sub CopyFromCurrentTextReplacesTheStoredGermanInTheMultiLangFile()
+        Dim MultiLangDe As String = Path.Combine(mFolder, "Sample", "MultiLang.de-DE.resx")
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenProjectInGerman(Main, Function(Dialog) False,
+                                          Sub(c)
+                                              TypeGermanAndStore(c, "Close", "Schließen")
+                                              Assert.Contains("Schließen", ReadResx(MultiLangDe).Values)
+                                          End Sub)
+            RightClickGerman(Ctl, "Close")
+            Ctl.cmiCopyFromCurrentText.PerformClick()
+            Ctl.cmGrids.Close()
+            Assert.DoesNotContain("Schließen", ReadResx(MultiLangDe).Values)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeleteResourceTakesAnUnusedEntryOutOfItsOwnResxFile()
+        Dim Strings As String = Path.Combine(mFolder, "Sample", "Strings.resx")
+        Using Writer As New ResXResourceWriter(Strings)
+            Writer.AddResource("RetryText", "Try again")
+        End Using
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenProject(Main, Function(Dialog) False)
+            ActiveProjects(0).Project.ProjectItems.AddFromFile(Strings)
+            ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
+            Dim Retry = Function() AllRows(Ctl.tgvResources.Nodes).SingleOrDefault(Function(r) r.Name = "RetryText")
+            Ctl.Tabber.SelectedTab = Ctl.tpAdditionalResources
+            RightClick(Ctl.tgvResources, Retry(), Ctl.colNameResource.Index)
+            Ctl.cmiDeleteResource.PerformClick()
+            Ctl.cmGrids.Close()
+            Assert.False(ReadResx(Strings).ContainsKey("RetryText"))
+            ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
+            Assert.Null(Retry())
+            Main.Close()
+        End Using
     End Sub
 
     <Fact>
@@ -277,14 +333,7 @@ Public Class LanguageJobsTests
                                                     Dialogs.Add(Dialog.GetType().Name)
                                                     Return False
                                                 End Function,
-                                          Sub(c)
-                                              RightClickGerman(c, "Say hello")
-                                              c.cmGrids.Close()
-                                              Assert.True(c.tgvControls.BeginEdit(True))
-                                              c.tgvControls.EditingControl.Text = "Hallo sagen"
-                                              Assert.True(c.tgvControls.EndEdit())
-                                              ChooseAndClose(c.tsbRuntimeSupportMenu, c.tsmiStoreResourcesCurrentProject)
-                                          End Sub)
+                                          Sub(c) TypeGermanAndStore(c, "Say hello", "Hallo sagen"))
             Dim German = gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("de-DE"))
             Assert.Equal(1, gdb.GeneralTexts_FillByLanguageIDAndText(German.LanguageID, "Hallo sagen"))
 

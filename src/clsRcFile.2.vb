@@ -237,8 +237,9 @@ Partial Friend Class clsRcFile
 #Region "Get translations from File"
     ''' <summary>
     ''' The property is looked up as Component.Property, for example "IDD_MAIN.CAPTION". Text for
-    ''' properties the project does not know is dropped. An existing translation for that language
-    ''' is never overwritten. A token shorter than two characters makes Substring throw.
+    ''' properties the project does not know, or that have no string (an unticked text), is dropped.
+    ''' An existing translation for that language is never overwritten. A token shorter than two
+    ''' characters makes Substring throw.
     ''' </summary>
     Private Sub StoreQuotedText2(QuotedString As String, mci As MyCultureInfo, ComponentName As String, PropertyName As String)
         Dim sQuotedText As String = QuotedString.Substring(1, QuotedString.Length - 2) 'Strip quotes
@@ -248,7 +249,7 @@ Partial Friend Class clsRcFile
         Fullname = ComponentName & "." & ilp
 
         Dim ct As IControlProperty = mMLProject.ProjectInfo.FindProperty(ComponentName, Fullname)
-        If ct IsNot Nothing Then
+        If ct IsNot Nothing AndAlso ct.StringID <> -1 Then
             If mMLProject.TranslationStore.TranslationForIDAndLang(ct.StringID, mci.IetfTag) Is Nothing Then
                 mMLProject.StoreText(ct.StringID, mci, sQuotedText, ITranslation.enumTranslationStatus.tsImportedLocalization)
             End If

@@ -430,8 +430,8 @@ Partial Friend Class clsRcFile
 
     PropertyID = ParentID & "." & ItemID
     Property1 = mMLProject.ProjectInfo.FindProperty(ParentID, PropertyID)
-    ' Nothing is stored when the property does not exist.
-    If Not Property1 Is Nothing Then
+    ' Nothing is stored when the property does not exist or has no string (an unticked text).
+    If Not Property1 Is Nothing AndAlso Property1.StringID <> -1 Then
       StoreQuotedTextForStringId(Property1.StringID, IetfTag, _
         NeutralIetfTag, OriginalIetfTag, mci, QuotedString, _
         StringsImported, UnlicensedLimit)

@@ -135,12 +135,18 @@ Public Class CppProjectTests
     <Fact>
     Public Sub AnUntickedDialogTextStaysUntickedAfterAFullRescan()
         Using Main As New VsHost.MainForm(mSession)
-            Dim Ctl = OpenNative(Main, Nothing)
+            Dim Ctl = OpenNative(Main, "de-DE")
             Dim Row = Function() AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "Native, Version 1.0")
             Assert.True(IsEnabled(Row().NodeType))
             Ctl.SelectOrDeselectControlsNodesAllProjects(False, New List(Of clsLanguageGridRow) From {Row()})
             ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
             Assert.False(IsEnabled(Row().NodeType))
+            ' The German block that a store writes holds the unticked text, and a rescan reads it back
+            ' without giving it a string.
+            Ctl.tsbAddLanguage.PerformClick()
+            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
+            Assert.Null(ActiveProjects(0).TranslationStore.GetStringID(-1))
             Assert.Empty(mErrors)
             Main.Close()
         End Using

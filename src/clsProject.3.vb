@@ -83,8 +83,10 @@ Partial Class clsProject
     If eStatus <> ITranslationStore.AddTranslationStatus.IdenticalText Then
       If mManagedCode Then
         Dirty = True
-        ' The project's own language is marked, which may not be the object the caller passes in.
-        mLanguages.GetByIetfTag(mci.IetfTag).Dirty = True
+        ' The project's own language is marked, which may not be the object the caller passes in;
+        ' a project without that language marks the object passed in.
+        Dim ProjectLanguage As MyCultureInfo = If(mLanguages.GetByIetfTag(mci.IetfTag), mci)
+        ProjectLanguage.Dirty = True
       Else
         'In unmanaged code the resources might also be repeated
         'So simply make the project Dirty, so the project resources
@@ -349,8 +351,10 @@ Partial Class clsProject
       Log("Dropping translation << {0} >> for StringID {1} Language {2}", DeletedText, StringID, mci.CultureInfo.DisplayName)
       mTranslationStore.RemoveTranslation(translation)
       Dirty = True
-      ' The project's own language is marked, which may not be the object the caller passes in.
-      mLanguages.GetByIetfTag(mci.IetfTag).Dirty = True
+      ' The project's own language is marked, which may not be the object the caller passes in;
+      ' a project without that language marks the object passed in.
+      Dim ProjectLanguage As MyCultureInfo = If(mLanguages.GetByIetfTag(mci.IetfTag), mci)
+      ProjectLanguage.Dirty = True
 
       If gdb IsNot Nothing AndAlso AddInSettings.GlobalDBStoreAll Then
 

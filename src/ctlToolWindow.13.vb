@@ -129,6 +129,8 @@ Partial Public Class ctlToolWindow
                                         Case enumCopySelect.ctSelectedLang
                                             UpdateLanguageString(Node, Original, EditStatus, CopyInfo.DestLang, _
                                                  True, enumMultipleUsageBehaviour.ShowDialogForAnyStatus, False, bUserCancelled)
+                                            ' The store collects each dirty form's rows itself, not only this last string's.
+                                            DirtyNodes = Nothing
                                         Case enumCopySelect.ctAllLanguages
                                             UpdateAllLanguageString(Node, Original, EditStatus, _
                                         True, bUserCancelled)

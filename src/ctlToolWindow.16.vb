@@ -185,6 +185,8 @@ Partial Public Class ctlToolWindow
                                             ' relying on its fallback.
                                             If TranslationForLanguage Is Nothing OrElse NewText <> TranslationForLanguage.Text Then
                                                 UpdateLanguageString(Node, NewText, ITranslation.enumTranslationStatus.tsGlobalDatabase, language, True, enumMultipleUsageBehaviour.MultipleUsageAlwaysForGlobalOrOnline, False, EnabledLanguageCountDecremented)
+                                                ' The store collects each dirty form's rows itself, not only this last string's.
+                                                DirtyNodes = Nothing
                                                 ' The flag starts False and is only changed by the
                                                 ' call above. Once it is True, the whole search
                                                 ' ends, and Finally still restores the project list.

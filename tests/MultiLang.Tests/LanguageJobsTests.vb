@@ -109,20 +109,26 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A French resource file of the form, made elsewhere, is added to the project under the form, and the
+    ''' resources are imported.
+    ''' </summary>
+    Private Sub ImportFrenchForm(ByVal Ctl As ctlToolWindow)
+        Dim French As String = Path.Combine(mFolder, "Sample", "Form1.fr.resx")
+        Using Writer As New ResXResourceWriter(French)
+            Writer.AddResource("$this.Text", "Salutation")
+            Writer.AddResource("btnClose.Text", "Fermer")
+        End Using
+        ActiveProjects(0).Project.ProjectItems.Item("Form1.vb").ProjectItems.AddFromFile(French)
+        ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
+    End Sub
+
     <Fact>
     Public Sub ImportingResourcesTakesANewLanguageAndItsTextsFromTheFormsResxFiles()
         Using Main As New VsHost.MainForm(mSession)
             Dim Ctl = OpenProject(Main, Function(Dialog) False)
             Dim Project As clsProject = ActiveProjects(0)
-            ' A French resource file of the form, made elsewhere, is added to the project under the form.
-            Dim French As String = Path.Combine(mFolder, "Sample", "Form1.fr.resx")
-            Using Writer As New ResXResourceWriter(French)
-                Writer.AddResource("$this.Text", "Salutation")
-                Writer.AddResource("btnClose.Text", "Fermer")
-            End Using
-            Project.Project.ProjectItems.Item("Form1.vb").ProjectItems.AddFromFile(French)
-
-            ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiImportResources)
+            ImportFrenchForm(Ctl)
             Assert.True(Project.Languages.ExistsByIetfTag("fr"))
             Dim Imported As ITranslation = Project.TranslationStore.TranslationForIDAndLang(FindRow(Ctl.tgvControls.Nodes, "Close").StringId, "fr")
             Assert.Equal("Fermer", Imported.Text)
@@ -302,6 +308,34 @@ Public Class LanguageJobsTests
     End Sub
 
     <Fact>
+    Public Sub CopyFromCurrentTextOnALanguageTheRowsProjectLacksLeavesItsLanguagesAsTheyAre()
+        ' A copy of the project, Sample2, is in the solution too; only Sample gets German.
+        CopyFromRepository("stubs/VisualStudio/sample/Sample", Path.Combine(mFolder, "Sample2"))
+        File.Move(Path.Combine(mFolder, "Sample2", "Sample.vbproj"), Path.Combine(mFolder, "Sample2", "Sample2.vbproj"))
+        mSession.Dte.Solution.AddFromFile(Path.Combine(mFolder, "Sample2", "Sample2.vbproj"))
+        Dim Dialogs As New List(Of String)
+        Using Main As New VsHost.MainForm(mSession)
+            Dim Ctl = OpenToolWindow(mSession, Main, Function(Dialog)
+                                                         If ChooseLanguage(Dialog, "de-DE") Then Return True
+                                                         If TypeOf Dialog Is frmSelectProjects Then CType(Dialog, frmSelectProjects).btAll.PerformClick()
+                                                         Dialogs.Add(Dialog.GetType().Name)
+                                                         Return False
+                                                     End Function)
+            Ctl.cboProjects.SelectedItem = Ctl.cboProjects.Items.OfType(Of clsProject)().Single(Function(p) p.ProjectName = "Sample")
+            Ctl.tsbAddLanguage.PerformClick()
+            Ctl.cboProjects.SelectedIndex = 1 ' <Select projects>
+            Dim Sample2 As clsProject = ActiveProjects.Single(Function(p) p.ProjectName = "Sample2")
+            Dim Close = AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.MLProject Is Sample2 AndAlso r.OriginalText = "Close" AndAlso r.StringId > 0)
+            RightClick(Ctl.tgvControls, Close, Ctl.tgvControls.Columns.OfType(Of clsDgvLanguageTextColumn)().Single(Function(c) c.LanguageIetfTag = "de-DE").Index)
+            Ctl.cmiCopyFromCurrentText.PerformClick()
+            Ctl.cmGrids.Close()
+            Assert.DoesNotContain("frmError", Dialogs)
+            Assert.False(Sample2.Languages.ExistsByIetfTag("de-DE"))
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteResourceTakesAnUnusedEntryOutOfItsOwnResxFile()
         Dim Strings As String = Path.Combine(mFolder, "Sample", "Strings.resx")
         Using Writer As New ResXResourceWriter(Strings)
@@ -408,6 +442,54 @@ Public Class LanguageJobsTests
             Ctl.cmiTranslationMemory.PerformClick()
             Ctl.cmGrids.Close()
             Assert.Contains("Tschüss sagen", Offered)
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheGlobalDatabaseLookupAndAdvancedCopyWriteEveryTextIntoTheFormsResxFiles()
+        Using Main As New VsHost.MainForm(mSession)
+            ' French comes from the form's French resources and the global database; Italian is added, and
+            ' Advanced Copy takes all French texts of the project into Italian (German would leave them in the
+            ' global database for the other tests).
+            Dim Ctl = OpenProject(Main, Function(Dialog)
+                                            Dim Copy = TryCast(Dialog, frmCopy)
+                                            If Copy Is Nothing Then Return ChooseLanguage(Dialog, "it")
+                                            Copy.rbFromLanguage.Checked = True
+                                            Copy.cboFromLanguage.SelectedItem = Copy.cboFromLanguage.Items.Cast(Of MyCultureInfo)().Single(Function(l) l.IetfTag = "fr")
+                                            Copy.rbToLanguage.Checked = True
+                                            Copy.cboToLanguage.SelectedItem = Copy.cboToLanguage.Items.Cast(Of MyCultureInfo)().Single(Function(l) l.IetfTag = "it")
+                                            Copy.rbProject.Checked = True
+                                            Copy.rbAllKinds.Checked = True
+                                            Copy.BeginInvoke(New Action(AddressOf Copy.btOK.PerformClick))
+                                            Return True
+                                        End Function)
+            ImportFrenchForm(Ctl)
+            Dim Close As clsLanguageGridRow = FindRow(Ctl.tgvControls.Nodes, "Close")
+            Close.ExpandParent()
+            ' The global database knows two more texts in French, under the string that a search for the
+            ' English text finds first (the tests of a run share it), which Tools > Look for Translations in
+            ' Global Database brings into the form's French file.
+            Dim English = gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("en-US"))
+            For Each Pair In {({"Your name:", "Votre nom :"}), ({"Say hello", "Dire bonjour"})}
+                Dim StringID As Integer = -1, TextID As Integer = -1
+                gdb.SaveString(StringID, TextID, English, Pair(0))
+                gdb.GeneralTexts.Clear()
+                gdb.GeneralTexts_FillByNeutralIDAndText(English.NeutralID, Pair(0))
+                StringID = gdb.GeneralTexts.Item(0).StringID
+                TextID = -1
+                gdb.SaveString(StringID, TextID, gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("fr")), Pair(1))
+            Next
+            ChooseAndClose(Ctl.tsbToolsMenu, Ctl.tsmiLookInGdbCurrentProject)
+            Dim French = ReadResx(Path.Combine(mFolder, "Sample", "Form1.fr.resx")).Values
+            Assert.Contains("Votre nom :", French)
+            Assert.Contains("Dire bonjour", French)
+            Ctl.tsbAddLanguage.PerformClick()
+            Ctl.tgvControls.CurrentCell = Ctl.tgvControls.Rows(Close.VirtualIndex).Cells(0)
+            Ctl.tsbAdvancedCopy.PerformClick()
+            Dim Italian = ReadResx(Path.Combine(mFolder, "Sample", "Form1.it.resx"))
+            Assert.Equal("Salutation", Italian("$this.Text"))
+            Assert.Equal("Fermer", Italian("btnClose.Text"))
             Main.Close()
         End Using
     End Sub

@@ -83,10 +83,7 @@ Partial Class clsProject
     If eStatus <> ITranslationStore.AddTranslationStatus.IdenticalText Then
       If mManagedCode Then
         Dirty = True
-        ' The project's own language is marked, which may not be the object the caller passes in;
-        ' a project without that language marks the object passed in.
-        Dim ProjectLanguage As MyCultureInfo = If(mLanguages.GetByIetfTag(mci.IetfTag), mci)
-        ProjectLanguage.Dirty = True
+        MarkLanguageDirty(mci)
       Else
         'In unmanaged code the resources might also be repeated
         'So simply make the project Dirty, so the project resources
@@ -351,10 +348,7 @@ Partial Class clsProject
       Log("Dropping translation << {0} >> for StringID {1} Language {2}", DeletedText, StringID, mci.CultureInfo.DisplayName)
       mTranslationStore.RemoveTranslation(translation)
       Dirty = True
-      ' The project's own language is marked, which may not be the object the caller passes in;
-      ' a project without that language marks the object passed in.
-      Dim ProjectLanguage As MyCultureInfo = If(mLanguages.GetByIetfTag(mci.IetfTag), mci)
-      ProjectLanguage.Dirty = True
+      MarkLanguageDirty(mci)
 
       If gdb IsNot Nothing AndAlso AddInSettings.GlobalDBStoreAll Then
 
@@ -388,6 +382,15 @@ Partial Class clsProject
     End If
   End Sub
 #End Region
+
+  ''' <summary>
+  ''' Marks the project's own language of mci's tag dirty, which may not be the object the caller
+  ''' passes in; a project without that language marks the object passed in.
+  ''' </summary>
+  Private Sub MarkLanguageDirty(ByVal mci As MyCultureInfo)
+    Dim ProjectLanguage As MyCultureInfo = If(mLanguages.GetByIetfTag(mci.IetfTag), mci)
+    ProjectLanguage.Dirty = True
+  End Sub
 
   Sub IncludeMlHeaderFile(ByVal MLHeaderName As String)
     Dim pi As ProjectItem = FindStdAfxH()

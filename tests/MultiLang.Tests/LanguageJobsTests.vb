@@ -417,6 +417,21 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Saves an English text in the global database, which the tests of a run share, and puts its translation
+    ''' under the string that a search for the English text finds first, as a lookup does.
+    ''' </summary>
+    Private Shared Sub SaveInGlobalDatabase(ByVal English As String, ByVal IetfTag As String, ByVal Translation As String)
+        Dim EnglishRow = gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("en-US"))
+        Dim StringID As Integer = -1, TextID As Integer = -1
+        gdb.SaveString(StringID, TextID, EnglishRow, English)
+        gdb.GeneralTexts.Clear()
+        gdb.GeneralTexts_FillByNeutralIDAndText(EnglishRow.NeutralID, English)
+        StringID = gdb.GeneralTexts.Item(0).StringID
+        TextID = -1
+        gdb.SaveString(StringID, TextID, gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo(IetfTag)), Translation)
+    End Sub
+
     <Fact>
     Public Sub TheTranslationMemoryOffersTheGermanTextOfASimilarSentenceFromTheGlobalDatabase()
         Dim Offered As New List(Of String)
@@ -432,12 +447,7 @@ Public Class LanguageJobsTests
                                                     Memory.DialogResult = DialogResult.Cancel
                                                     Return True
                                                 End Function,
-                                          Sub(c)
-                                              Dim StringID As Integer = -1, TextID As Integer = -1
-                                              gdb.SaveString(StringID, TextID, gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("en-US")), "Say goodbye")
-                                              TextID = -1
-                                              gdb.SaveString(StringID, TextID, gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("de-DE")), "Tschüss sagen")
-                                          End Sub)
+                                          Sub(c) SaveInGlobalDatabase("Say goodbye", "de-DE", "Tschüss sagen"))
             RightClickGerman(Ctl, "Say hello")
             Ctl.cmiTranslationMemory.PerformClick()
             Ctl.cmGrids.Close()
@@ -467,19 +477,10 @@ Public Class LanguageJobsTests
             ImportFrenchForm(Ctl)
             Dim Close As clsLanguageGridRow = FindRow(Ctl.tgvControls.Nodes, "Close")
             Close.ExpandParent()
-            ' The global database knows two more texts in French, under the string that a search for the
-            ' English text finds first (the tests of a run share it), which Tools > Look for Translations in
+            ' The global database knows two more texts in French, which Tools > Look for Translations in
             ' Global Database brings into the form's French file.
-            Dim English = gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("en-US"))
-            For Each Pair In {({"Your name:", "Votre nom :"}), ({"Say hello", "Dire bonjour"})}
-                Dim StringID As Integer = -1, TextID As Integer = -1
-                gdb.SaveString(StringID, TextID, English, Pair(0))
-                gdb.GeneralTexts.Clear()
-                gdb.GeneralTexts_FillByNeutralIDAndText(English.NeutralID, Pair(0))
-                StringID = gdb.GeneralTexts.Item(0).StringID
-                TextID = -1
-                gdb.SaveString(StringID, TextID, gdb.AddCultureInfoToGlobalDb(New Globalization.CultureInfo("fr")), Pair(1))
-            Next
+            SaveInGlobalDatabase("Your name:", "fr", "Votre nom :")
+            SaveInGlobalDatabase("Say hello", "fr", "Dire bonjour")
             ChooseAndClose(Ctl.tsbToolsMenu, Ctl.tsmiLookInGdbCurrentProject)
             Dim French = ReadResx(Path.Combine(mFolder, "Sample", "Form1.fr.resx")).Values
             Assert.Contains("Votre nom :", French)

@@ -19,5 +19,5 @@ Public Class FixedTabControl
     End Sub
 
 
-    Private Declare Ansi Function SetWindowTheme Lib "uxtheme.dll" (ByVal hWnd As IntPtr, Optional ByVal pszSubAppName As String = "", Optional ByVal pszSubIdList As String = "") As Integer
+    Private Declare Unicode Function SetWindowTheme Lib "uxtheme.dll" (ByVal hWnd As IntPtr, Optional ByVal pszSubAppName As String = "", Optional ByVal pszSubIdList As String = "") As Integer
 End Class

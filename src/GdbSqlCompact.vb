@@ -196,11 +196,13 @@ Partial Public Class GdbSqlCompact
     ''' </summary>
     Private Function GetUsedStringIDs() As List(Of Integer) Implements IGlobalDatabase.GetUsedStringIDs
         Dim UsedIDs As New List(Of Integer)
-        Dim cmd As New System.Data.SqlServerCe.SqlCeCommand("SELECT DISTINCT StringID FROM GeneralTexts ORDER BY StringID", mConnection)
-        Dim dr As System.Data.SqlServerCe.SqlCeDataReader = cmd.ExecuteReader()
-        Do While dr.Read
-            UsedIDs.Add(CInt(dr("StringId")))
-        Loop
+        Using cmd As New System.Data.SqlServerCe.SqlCeCommand("SELECT DISTINCT StringID FROM GeneralTexts ORDER BY StringID", mConnection)
+            Using dr As System.Data.SqlServerCe.SqlCeDataReader = cmd.ExecuteReader()
+                Do While dr.Read
+                    UsedIDs.Add(CInt(dr("StringId")))
+                Loop
+            End Using
+        End Using
         Return UsedIDs
     End Function
 

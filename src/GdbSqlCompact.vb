@@ -383,7 +383,8 @@ Partial Public Class GdbSqlCompact
             Else
                 FoundTextRow = GdbTranslation.Rows(0)
                 ' Update existing item only if it has changed
-                If FoundTextRow.LanguageText = NewTextNoAcc Then
+                If FoundTextRow.LanguageText = NewTextNoAcc AndAlso _
+                    If(FoundTextRow.IsAcceleratorPositionNull(), -1, FoundTextRow.AcceleratorPosition) = AcceleratorPos Then
                     UpdateRequired = False
                 Else
                     ' Leave PreferredTranslation alone for a change

@@ -369,7 +369,8 @@ Partial Public Class GdbSqlite
                 NewInsert = True
             Else
                 FoundTextRow = GdbTranslation.Rows(0)
-                If FoundTextRow.LanguageText = NewTextNoAcc Then
+                If FoundTextRow.LanguageText = NewTextNoAcc AndAlso _
+                    If(FoundTextRow.IsAcceleratorPositionNull(), -1, FoundTextRow.AcceleratorPosition) = AcceleratorPos Then
                     UpdateRequired = False
                 Else
                     FoundTextRow.LanguageText = NewTextNoAcc

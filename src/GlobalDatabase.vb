@@ -181,6 +181,7 @@ Partial Public Class GlobalDatabase
         While Reader.Read
             IdList.Add(CInt(Reader("StringId")))
         End While
+        Reader.Close()
         Return IdList
     End Function
 
@@ -332,7 +333,8 @@ Partial Public Class GlobalDatabase
                 IsNewText = True
             Else
                 TextRow = TextTab.Rows(0)
-                If TextRow.LanguageText = NewTextWithoutAccelerator Then
+                If TextRow.LanguageText = NewTextWithoutAccelerator AndAlso _
+                    If(TextRow.IsAcceleratorPositionNull(), -1, TextRow.AcceleratorPosition) = APosText Then
                     TextChanged = False '-- text did not change
                 Else
                     TextRow.LanguageText = NewTextWithoutAccelerator
@@ -607,6 +609,7 @@ Partial Public Class GlobalDatabase
             DataReader.Read()
             GdbVersion = CInt(DataReader.Item("NumValue"))
         End If
+        DataReader.Close()
         ' The steps are cumulative: version 1 or 2 runs both conversions, and version 3 runs only
         ' the second. Only the first step creates the word tables, so only it asks for a new word
         ' index.

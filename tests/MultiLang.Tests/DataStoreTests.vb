@@ -196,6 +196,11 @@ Public Class DataStoreTests
         Db.GeneralTexts_FillByNeutralIDAndText(En.NeutralID, "Open the selected file")
         Assert.Equal(1, Db.GeneralTexts.Count)
         Assert.Equal("&Open the selected file", Db.GeneralTexts(0).TextWithAccelerator)
+        ' Moving the accelerator alone is a change that is saved.
+        Dim TextID As Integer = Db.GeneralTexts(0).TextID
+        Db.SaveString(StringID, TextID, En, "Op&en the selected file")
+        Db.GeneralTexts_FillByNeutralIDAndText(En.NeutralID, "Open the selected file")
+        Assert.Equal("Op&en the selected file", Db.GeneralTexts(0).TextWithAccelerator)
         Db.GeneralTexts_FillByStringIDAndLanguageID(StringID, De.LanguageID)
         Assert.Equal("Die ausgewählte Datei öffnen", Db.GeneralTexts(0).LanguageText)
 

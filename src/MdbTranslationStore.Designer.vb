@@ -119,14 +119,17 @@ Partial Public Class MdbTranslationStore
         If mStorageMode = enumStorageMode.AccessDatabase Then
             'Store changes in property row in database
             Dim pdbAdoNetConnection As New Data.OleDb.OleDbConnection(mConnectionString)
-            pdbAdoNetConnection.Open()
             Dim pdbPropsTableAdapter As New MultiLang.MdbTranslationStoreTableAdapters.PropertiesTableAdapter
-            pdbPropsTableAdapter.Connection = pdbAdoNetConnection
-            pdbPropsTableAdapter.Update(DirectCast(pirogue, PropertiesRow))
-            pdbPropsTableAdapter.Connection = Nothing
-            pdbPropsTableAdapter.Dispose()
-            pdbAdoNetConnection.Close()
-            pdbAdoNetConnection.Dispose()
+            Try
+                pdbAdoNetConnection.Open()
+                pdbPropsTableAdapter.Connection = pdbAdoNetConnection
+                pdbPropsTableAdapter.Update(DirectCast(pirogue, PropertiesRow))
+            Finally
+                pdbPropsTableAdapter.Connection = Nothing
+                pdbPropsTableAdapter.Dispose()
+                pdbAdoNetConnection.Close()
+                pdbAdoNetConnection.Dispose()
+            End Try
             pdbAdoNetConnection = Nothing
             Return
         End If
@@ -136,8 +139,8 @@ Partial Public Class MdbTranslationStore
 
     Private Sub SaveProperties() Implements IProjectInfo.SaveProperties
         If mStorageMode = enumStorageMode.AccessDatabase Then
+            Dim pdbAdoNetConnection As New Data.OleDb.OleDbConnection(mConnectionString)
             Try
-                Dim pdbAdoNetConnection As New Data.OleDb.OleDbConnection(mConnectionString)
                 pdbAdoNetConnection.Open()
                 Dim pdbTableAdapter As New MultiLang.MdbTranslationStoreTableAdapters.PropertiesTableAdapter
                 pdbTableAdapter.Connection = pdbAdoNetConnection
@@ -159,6 +162,8 @@ Partial Public Class MdbTranslationStore
                         Log("Concurrency violation updating properties row: Component={0}, Name={1}", properow.Component, properow.Name)
                     End If
                 Next
+            Finally
+                If pdbAdoNetConnection IsNot Nothing Then pdbAdoNetConnection.Dispose()
             End Try
             Return
         End If
@@ -260,14 +265,17 @@ Partial Public Class MdbTranslationStore
         ElseIf mStorageMode = enumStorageMode.AccessDatabase Then
             'Store changes in property row in database
             Dim pdbAdoNetConnection As New Data.OleDb.OleDbConnection(mConnectionString)
-            pdbAdoNetConnection.Open()
             Dim pdbAttributesTableAdapter As New MultiLang.MdbTranslationStoreTableAdapters.GeneralAttributesTableAdapter
-            pdbAttributesTableAdapter.Connection = pdbAdoNetConnection
-            pdbAttributesTableAdapter.Update(arow)
-            pdbAttributesTableAdapter.Connection = Nothing
-            pdbAttributesTableAdapter.Dispose()
-            pdbAdoNetConnection.Close()
-            pdbAdoNetConnection.Dispose()
+            Try
+                pdbAdoNetConnection.Open()
+                pdbAttributesTableAdapter.Connection = pdbAdoNetConnection
+                pdbAttributesTableAdapter.Update(arow)
+            Finally
+                pdbAttributesTableAdapter.Connection = Nothing
+                pdbAttributesTableAdapter.Dispose()
+                pdbAdoNetConnection.Close()
+                pdbAdoNetConnection.Dispose()
+            End Try
             pdbAdoNetConnection = Nothing
             Return
         End If
@@ -298,14 +306,17 @@ Partial Public Class MdbTranslationStore
         ElseIf mStorageMode = enumStorageMode.AccessDatabase Then
             'Store changes in property row in database
             Dim pdbAdoNetConnection As New Data.OleDb.OleDbConnection(mConnectionString)
-            pdbAdoNetConnection.Open()
             Dim pdbAttributesTableAdapter As New MultiLang.MdbTranslationStoreTableAdapters.GeneralAttributesTableAdapter
-            pdbAttributesTableAdapter.Connection = pdbAdoNetConnection
-            pdbAttributesTableAdapter.Update(arow)
-            pdbAttributesTableAdapter.Connection = Nothing
-            pdbAttributesTableAdapter.Dispose()
-            pdbAdoNetConnection.Close()
-            pdbAdoNetConnection.Dispose()
+            Try
+                pdbAdoNetConnection.Open()
+                pdbAttributesTableAdapter.Connection = pdbAdoNetConnection
+                pdbAttributesTableAdapter.Update(arow)
+            Finally
+                pdbAttributesTableAdapter.Connection = Nothing
+                pdbAttributesTableAdapter.Dispose()
+                pdbAdoNetConnection.Close()
+                pdbAdoNetConnection.Dispose()
+            End Try
             pdbAdoNetConnection = Nothing
             Return
         End If
@@ -332,14 +343,17 @@ Partial Public Class MdbTranslationStore
             If mStorageMode = enumStorageMode.AccessDatabase Then
                 'Store changes in property row in database
                 Dim pdbAdoNetConnection As New Data.OleDb.OleDbConnection(mConnectionString)
-                pdbAdoNetConnection.Open()
-                Using pdbModulesTableAdapter As New MultiLang.MdbTranslationStoreTableAdapters.IgnoredModulesTableAdapter
-                    pdbModulesTableAdapter.Connection = pdbAdoNetConnection
-                    pdbModulesTableAdapter.Update(iRow)
-                    pdbModulesTableAdapter.Connection = Nothing
-                End Using
-                pdbAdoNetConnection.Close()
-                pdbAdoNetConnection.Dispose()
+                Try
+                    pdbAdoNetConnection.Open()
+                    Using pdbModulesTableAdapter As New MultiLang.MdbTranslationStoreTableAdapters.IgnoredModulesTableAdapter
+                        pdbModulesTableAdapter.Connection = pdbAdoNetConnection
+                        pdbModulesTableAdapter.Update(iRow)
+                        pdbModulesTableAdapter.Connection = Nothing
+                    End Using
+                Finally
+                    pdbAdoNetConnection.Close()
+                    pdbAdoNetConnection.Dispose()
+                End Try
                 pdbAdoNetConnection = Nothing
             Else
                 InternalWriteXmlIfNotBulkUpdate()
@@ -353,7 +367,9 @@ Partial Public Class MdbTranslationStore
         Dim mrow As IgnoredModulesRow
         Dim NameSet As New [Set](Of String)
         For Each mrow In Me.IgnoredModules.Rows
-            NameSet.Add(mrow.ModuleName)
+            If mrow.RowState <> DataRowState.Deleted Then
+                NameSet.Add(mrow.ModuleName)
+            End If
         Next
         Return NameSet
     End Function
@@ -590,6 +606,8 @@ Partial Public Class MdbTranslationStore
                         If OK = System.Windows.Forms.DialogResult.OK Then
                             Log("Adding file to project: " & mMdbFileName)
                             Project.ProjectItems.AddFromFile(mMdbFileName)
+                        Else
+                            Exit Function
                         End If
                     End If
                     CheckOutFile(mMdbFileName)
@@ -649,8 +667,9 @@ Partial Public Class MdbTranslationStore
             End If
 
         Catch theError As Exception
-            Dim FormToShow As New frmError()
-            FormToShow.ShowError(theError, "Unhandled reading dataset")
+            Using FormToShow As New frmError()
+                FormToShow.ShowError(theError, "Unhandled reading dataset")
+            End Using
             Return False
         End Try
 
@@ -672,8 +691,9 @@ Partial Public Class MdbTranslationStore
             clsMessage.ShowMessage(String.Format("{1}{0}{2}", vbNewLine, ioex.GetType.ToString, ioex.Message), _
                                    MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
         Catch oops As Exception
-            Dim FormToShow As New frmError()
-            FormToShow.ShowError(oops, "Error saving XML project database")
+            Using FormToShow As New frmError()
+                FormToShow.ShowError(oops, "Error saving XML project database")
+            End Using
         End Try
     End Sub
 

@@ -186,6 +186,8 @@ Partial Public Class MdbTranslationStore
             OleDbDataReader1.Read()
             CurDbVersion = CInt(OleDbDataReader1.Item("NumValue"))
         End If
+        Dim HasVersionRow As Boolean = OleDbDataReader1.HasRows
+        OleDbDataReader1.Close()
 
         Log("Checking database version. Current version = " & CurDbVersion.ToString)
 
@@ -213,9 +215,9 @@ Partial Public Class MdbTranslationStore
         ' This must equal the target of the last conversion step, or the same steps run again on
         ' the next open.
         Dim NewDbVersion As Integer = 25
-        ' HasRows tells whether a DatabaseVersion row already exists, so the update and insert
+        ' HasVersionRow tells whether a DatabaseVersion row already exists, so the update and insert
         ' cases never both apply. TextValue stores the same number as text.
-        If OleDbDataReader1.HasRows Then
+        If HasVersionRow Then
             S = String.Format("UPDATE GeneralAttributes SET NumValue={0}, TextValue='{0}' WHERE NAME='DatabaseVersion'", NewDbVersion)
         Else
             S = String.Format("INSERT INTO GeneralAttributes ( Name, TextValue, NumValue ) Values ( 'DatabaseVersion', '{0}', {0} )", NewDbVersion)
@@ -262,15 +264,30 @@ Partial Public Class MdbTranslationStore
         Do While r2.Read
             StringId = CInt(r2.Item("StringID"))
             LanguageId = CInt(r2.Item("LanguageID"))
-            cmd1 = New OleDb.OleDbCommand("SELECT DISTINCT LanguageText   FROM GeneralTexts  WHERE StringID = " & StringId & "   AND LanguageID = " & LanguageId, mPdbAdoNetConnection)
+            cmd1 = New OleDb.OleDbCommand("SELECT * FROM GeneralTexts WHERE StringID = " & StringId & " AND LanguageID = " & LanguageId, mPdbAdoNetConnection)
             Dim da2 As New OleDb.OleDbDataAdapter(cmd1)
             Dim dt2 As New DataTable
             da2.Fill(dt2)
 
-            For n As Integer = dt2.Rows.Count - 1 To 1 Step -1
-                dt2.Rows.RemoveAt(n)
-            Next
-            da2.Update(dt2)
+            If dt2.Rows.Count > 1 Then
+                Dim Kept As DataRow = dt2.Rows(0)
+                cmd1 = New OleDb.OleDbCommand("DELETE FROM GeneralTexts WHERE StringID = ? AND LanguageID = ?", mPdbAdoNetConnection)
+                cmd1.Parameters.AddWithValue("@StringID", StringId)
+                cmd1.Parameters.AddWithValue("@LanguageID", LanguageId)
+                cmd1.ExecuteNonQuery()
+                Dim ColNames As New List(Of String)
+                Dim Marks As New List(Of String)
+                cmd1 = New OleDb.OleDbCommand("", mPdbAdoNetConnection)
+                For Each c As DataColumn In dt2.Columns
+                    If Not IsDBNull(Kept(c)) Then
+                        ColNames.Add("[" & c.ColumnName & "]")
+                        Marks.Add("?")
+                        cmd1.Parameters.AddWithValue("@p" & ColNames.Count.ToString, Kept(c))
+                    End If
+                Next
+                cmd1.CommandText = "INSERT INTO GeneralTexts (" & String.Join(", ", ColNames.ToArray) & ") VALUES (" & String.Join(", ", Marks.ToArray) & ")"
+                cmd1.ExecuteNonQuery()
+            End If
         Loop
         r2.Close()
         r2 = Nothing

@@ -70,7 +70,7 @@ Friend Class MyCultureInfo
             mResSet = Nothing
         End If
         If mFont IsNot Nothing Then
-            DirectCast(mFont, IDisposable).Dispose()
+            If mFont IsNot DefaultFont Then DirectCast(mFont, IDisposable).Dispose()
             mFont = Nothing
         End If
     End Sub
@@ -502,6 +502,7 @@ Friend Class MyCultureInfo
         ' Rounded to a whole number, e.g. 9.75 is stored as 10, so fractional sizes are lost.
         ValueSize = CInt(mFont.Size)
         Reg.SetValue(ValueName & "size", ValueSize)
+        Reg.Close()
     End Sub
 
     Private Sub GetStoredLanguageFont()
@@ -548,6 +549,7 @@ Friend Class MyCultureInfo
             End If
             mFont = New System.Drawing.Font(FontName, FontHeight)
         End If
+        Reg.Close()
     End Sub
 
     Private Function IsLanguageColumnHidden(IetfTag As String) As Boolean
@@ -560,7 +562,9 @@ Friend Class MyCultureInfo
             Return False
         Else
             ' A missing value reads as 0, so a column is visible unless it is marked hidden.
-            Return CBool(Registry.CurrentUser.CreateSubKey(AddInSettings.RegKeySettings & "\HiddenLanguageColumns").GetValue(IetfTag, 0))
+            Using Reg As RegistryKey = Registry.CurrentUser.CreateSubKey(AddInSettings.RegKeySettings & "\HiddenLanguageColumns")
+                Return CBool(Reg.GetValue(IetfTag, 0))
+            End Using
         End If
     End Function
 
@@ -581,6 +585,7 @@ Friend Class MyCultureInfo
                 ' error when the value is already absent.
                 Reg.DeleteValue(IetfTag, False)
             End If
+            Reg.Close()
         End If
     End Sub
 

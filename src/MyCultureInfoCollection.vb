@@ -143,6 +143,7 @@ Friend Class MyCultureInfoCollection
         Log("Initialising languages collection from project database")
         For Each lang As ILanguage In Store.ProjectLanguages
             mci = Me.AddIetfTag(lang.IetfTag)
+            If mci Is Nothing Then Continue For
             LCID = lang.LCID
             mci.AddSpecificAndNeutralToGDB()
             Log("Language={0}, IetfTag {1}, ProjectLanguageID={2:X8}", _

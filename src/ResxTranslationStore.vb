@@ -86,6 +86,7 @@ Friend Class ResxTranslationStore
             ' The tag "fr-FR" gives "<resxDir>\MultiLang.fr-FR.resx". The file is expected
             ' directly in resxDir, whichever folder the scan found it in.
             resxPathName = String.Format("{0}\MultiLang.{1}.resx", resxDir, Lang.IetfTag)
+            If Not System.IO.File.Exists(resxPathName) Then Continue For
             ' The same resolver is used to open the file and to read each value, so both
             ' resolve types the same way.
             Dim TypeResolver = modVisualStudioSdkUtil.GetTypeResolver(Project)
@@ -126,6 +127,7 @@ Friend Class ResxTranslationStore
                                     ' changes show through it.
                                     Dim NewTrans As New ResxTranslation(mProjectStringIDs(ID), Text, Lang.IetfTag, status)
                                     mProjectTranslations.Add(ID, NewTrans)
+                                    mProjectTranslations_0.Add(NewTrans)
                                 End If
                             End If
                         End If
@@ -139,8 +141,7 @@ Friend Class ResxTranslationStore
     End Function
     ''' <summary>
     ''' Walks the project tree recursively. Every physical file whose name matches adds a
-    ''' language, and nothing removes duplicates, so two matching files with the same tag add
-    ''' that language twice.
+    ''' language, unless a language with the same tag is already listed.
     ''' </summary>
     Private Sub ScanProjectItemsForMultiLang(Pits As EnvDTE.ProjectItems)
         For Each Pit As EnvDTE.ProjectItem In Pits
@@ -152,7 +153,8 @@ Friend Class ResxTranslationStore
                     ' An unknown tag makes the CultureInfo constructor throw, and that file is
                     ' then skipped without any notice.
                     Try
-                        mProjectLanguages.Add(New ResxLanguage(New System.Globalization.CultureInfo(IetfTag)))
+                        Dim NewLang As New ResxLanguage(New System.Globalization.CultureInfo(IetfTag))
+                        If Not mProjectLanguages.Exists(Function(L) L.IetfTag = NewLang.IetfTag) Then mProjectLanguages.Add(NewLang)
                     Catch ex As Exception
                     End Try
                 End If

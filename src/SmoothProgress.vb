@@ -206,6 +206,11 @@ Friend Class SmoothProgress
             drawBrush.Color = Drawing.Color.White
             g.DrawString(MyBase.Text, drawFont, drawBrush, Me.ClientRectangle.Width / 2, Me.ClientRectangle.Height / 2, textFormat)
 
+            textFormat.Dispose()
+            drawBrush.Dispose()
+            drawFont.Dispose()
+            SolidBrush.Dispose()
+
         Catch ex As Exception
             ' NOTE: we can error on this control a LOT.
             Dim dlg As frmError = New frmError()

@@ -432,13 +432,13 @@ Friend Class SubStringInfo
     ''' </summary>
     Public Sub QuickInsertMlString(ByVal NewStringID As Integer, ByVal ViewWrapper As TextViewWrapper, Optional ByVal ProjectProgLang As enumProgrammingLanguage = enumProgrammingLanguage.clVisualBasic)
         StringID = NewStringID
-        Dim NewOuter As String = FabricateOuterString(enumProgrammingLanguage.clVisualBasic)
+        Dim NewOuter As String = FabricateOuterString(ProjectProgLang)
         QuickInsertOuterString(NewOuter, ViewWrapper)
     End Sub
 
     Public Sub QuickUpdateString(ByVal NewString As String, ByVal ViewWrapper As TextViewWrapper, Optional ByVal ProjectProgLang As enumProgrammingLanguage = enumProgrammingLanguage.clVisualBasic)
         _Text = NewString
-        Dim NewOuter As String = FabricateOuterString(enumProgrammingLanguage.clVisualBasic)
+        Dim NewOuter As String = FabricateOuterString(ProjectProgLang)
         QuickInsertOuterString(NewOuter, ViewWrapper)
     End Sub
 

@@ -141,8 +141,8 @@ Friend Class clsClassArray
             End If
           End If
         Case EnvDTE.vsCMElement.vsCMElementUsingStmt
-          Add(ce)
           If TypeOf ce Is EnvDTE.CodeClass Then
+            Add(ce)
             Dim et = DirectCast(ce, EnvDTE.CodeClass)
             If Not et.Members Is Nothing Then
               For Each ce2 In et.Members

@@ -66,8 +66,9 @@ Public Class clsDgvLanguageTextCell
     Else
       ' Cells outside the project get only the hatch and the border. No text is drawn, whatever
       ' the value.
-      Dim textureBrush As New System.Drawing.Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.ForwardDiagonal, SystemColors.ControlDark, Color.White)
-      graphics.FillRectangle(textureBrush, cellBounds)
+      Using textureBrush As New System.Drawing.Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.ForwardDiagonal, SystemColors.ControlDark, Color.White)
+        graphics.FillRectangle(textureBrush, cellBounds)
+      End Using
       MyBase.PaintBorder(graphics, clipBounds, cellBounds, cellStyle, advancedBorderStyle)
     End If
   End Sub

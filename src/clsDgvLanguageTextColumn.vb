@@ -50,6 +50,7 @@ Public Class clsDgvLanguageTextColumn
   Public Overrides Function Clone() As Object
     ' The clone shares the same Font object with this column.
     Dim dataGridViewColumn As clsDgvLanguageTextColumn = CType(MyBase.Clone, clsDgvLanguageTextColumn)
+    dataGridViewColumn.mLanguageName = mLanguageName
     dataGridViewColumn.mLanguageIetfTag = mLanguageIetfTag
     dataGridViewColumn.mFont = mFont
     Return dataGridViewColumn

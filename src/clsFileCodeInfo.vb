@@ -481,7 +481,7 @@ Friend Class clsFileCodeInfo
         End While
         LastFuncIndex = FuncIndex
 
-        If FuncIndex <= 0 Then Return Nothing
+        If FuncIndex < 0 Then Return Nothing
 
         Dim FI As FunctionInfo = Functions.Values(FuncIndex)
 

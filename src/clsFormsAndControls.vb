@@ -395,7 +395,7 @@ Friend Class clsFormsAndControls
                                         Add(FormOrControl)
                                     Else
                                         ' Already detected (probably in FindFormsAndControls)
-                                        FormOrControl = FindByProjectItem(Pit)
+                                        FormOrControl = FindByProjectItem(Pit, False)
                                     End If
                                 Else
                                     NewFile = mFiles.AddProjectItem(mProject, Pit)
@@ -673,16 +673,17 @@ Friend Class clsFormsAndControls
 
                     ' Translate for other cultures if it's a recognised App_GlobalResources tree
                     ' Determine IETF tag from .NET culture if it's recognised (normally en-us)
+                    Dim FolderCulture As CultureInfo = CultureForResources
                     Try
-                        ' The parameter itself is reassigned. The culture therefore applies to
-                        ' this folder's children and also to the items that follow in this loop. A
+                        ' A local copy is reassigned. The culture therefore applies only to
+                        ' this folder's children, not to the items that follow in this loop. A
                         ' folder name the constructor rejects keeps whatever value was there
                         ' before.
-                        CultureForResources = New CultureInfo(Pit.Name)
+                        FolderCulture = New CultureInfo(Pit.Name)
                     Catch ex As Exception
                     End Try
                     If Pit.ProjectItems IsNot Nothing Then
-                        AddChildren(Pit.ProjectItems, CultureForResources, Nothing)
+                        AddChildren(Pit.ProjectItems, FolderCulture, Nothing)
                     End If
 
                 Case Else

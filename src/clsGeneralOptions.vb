@@ -184,7 +184,7 @@ Public Class TranslationMemoryOptions
     <ml_Category(875, "Translation Memory")> _
     <ml_DisplayName(1793, "Save all translations")> _
     <ml_Description(1794, "Save all translations to the global database.")> _
-    <DefaultValue(False)> _
+    <DefaultValue(True)> _
     Public Property GlobalDBStoreAll() As Boolean
         Get
             Return mGlobalDBStoreAll
@@ -197,7 +197,7 @@ Public Class TranslationMemoryOptions
     <ml_Category(875, "Translation Memory")> _
     <ml_DisplayName(1795, "Database connection mode")> _
     <ml_Description(1796, "Database type: Access, SQL Server Compact or generic ADO Connection string.")> _
-    <DefaultValue(2)> _
+    <DefaultValue(clsAddInSettings.enumGbdConnectionMode.SQLite)> _
     Public Property GlobalDBConnectionMode() As clsAddInSettings.enumGbdConnectionMode
         Get
             Return mGlobalDBConnectionMode

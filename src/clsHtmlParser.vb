@@ -1049,11 +1049,11 @@ Friend Class clsHtmlParser
                     End If
                     mAttribValueText = ValueText.ToString()
                     ValueText.Length = 0
-                    ' A closing double quote is counted into the attribute's span. For
+                    ' A closing double or single quote is counted into the attribute's span. For
                     ' Title="Home" with the name starting at 50, the closing quote is at 61,
                     ' giving an end of 62 and a length of 12 that covers Title="Home".
                     Dim miAttribEnd As Integer = mCurrentIndex
-                    If ch = """"c Then
+                    If ch = """"c OrElse ch = "'"c Then
                         miAttribEnd += 1
                     End If
 
@@ -1456,6 +1456,9 @@ Friend Class clsHtmlParser
                     mInStyle = False
                 Case "HEAD"
                     mInHead = False
+                    If mAspTree.TagIs("Master") AndAlso mAspStack.Count > 1 AndAlso mAspStack.Peek.TagIs("Head") Then
+                        mAspStack.Pop()
+                    End If
                 Case "BODY"
                     mInBody = False
                 Case "ASP"
@@ -1738,7 +1741,9 @@ Friend Class clsHtmlParser
                 End If
             End If
             If TagMap.ContainsKey(MyTagMapKey) Then
-                TagMap(MyTagMapKey).Add(NewRegistration)
+                Dim copiedList As New List(Of RegisteredComponent)(TagMap(MyTagMapKey))
+                copiedList.Add(NewRegistration)
+                TagMap(MyTagMapKey) = copiedList
             Else
                 Dim newList As New List(Of RegisteredComponent)
                 newList.Add(NewRegistration)

@@ -338,6 +338,9 @@ Friend Class clsMultipleProjectSimpleExcel
                         Next
                     End If
                 Catch ex As Exception
+                    Log("Import of project {0} failed: {1}", Key, ex.Message)
+                    clsMessage.ShowMessage(ex.Message, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+                Finally
                     objProject.TranslationStore.BulkUpdate = False
                 End Try
             End If
@@ -463,6 +466,7 @@ Friend Class clsMultipleProjectSimpleExcel
                 If Not blnWriteOK Then
                     clsMessage.ShowMessage(String.Format(ml_string(2188, "Failed to write Excel file{0}{1}{0}This might mean that it is write protected, or that you cancelled the operation."), vbCrLf, DestinationFile), MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
                 End If
+                Return blnWriteOK
 
             End If
 
@@ -477,7 +481,7 @@ Friend Class clsMultipleProjectSimpleExcel
             ExcelApp.EnableEvents = True
         End Try
 
-        Return True
+        Return False
 
     End Function
 

@@ -248,7 +248,7 @@ Partial Friend Class clsOpenXmlSimpleFormat
         Implements ifSpreadsheet.ImportFromWorksheet
         Dim Sheet As Worksheet = ExlSheetPart?.Worksheet
         Try
-            LangAdded = True
+            LangAdded = False
             MLProject.TranslationStore.BulkUpdate = True
             AddInSettings.ImportSetStatusOfAllTexts = UpdateStatusOfAllTexts
             AddInSettings.SaveToRegistry()

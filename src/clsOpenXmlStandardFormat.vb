@@ -193,7 +193,7 @@ Partial Friend Class clsOpenXmlStandardFormat
       ' Held in a member so ImportLine can record original-language IDs that change; it is
       ' cleared in Finally.
       mOrigIDsForProject = OrigIDsForProject
-      LangAdded = True
+      LangAdded = False
 
       ' Bulk mode is switched off again in Finally, also after an error.
       MLProject.TranslationStore.BulkUpdate = True

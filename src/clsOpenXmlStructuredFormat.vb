@@ -206,12 +206,12 @@ Class clsOpenXmlStructuredFormat
     If SourceFile.Length = 0 Then
       clsMessage.ShowMessage(ml_string(518, "No template file for Excel export.") & vbCrLf & _
                   ml_string(519, "You can configure the location of the template via the Multi-Language for Visual Studio settings dialog."), MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
-      Return True
+      Return False
     End If
     If Not System.IO.File.Exists(SourceFile) Then
       clsMessage.ShowMessage("Template file for Excel Export missing." & vbCrLf & _
                   ml_string(519, "You can configure the location of the template via the Multi-Language for Visual Studio settings dialog."), MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
-      Return True
+      Return False
     End If
     Log("Copy Excel worksheet from template")
     ' The template carries macros, so the result is always saved as .xlsm and a requested .xlsx
@@ -221,6 +221,7 @@ Class clsOpenXmlStructuredFormat
     ' Any existing file at the destination is overwritten without asking.
     System.IO.File.Copy(SourceFile, DestinationFile, True)
     MySpreadSheet = SpreadsheetDocument.Open(DestinationFile, True)
+    Try
     MyWorkbookPart = MySpreadSheet.WorkbookPart
     MyWorkbook = MyWorkbookPart.Workbook
 
@@ -231,19 +232,19 @@ Class clsOpenXmlStructuredFormat
     MacrosSheetPart = MyWorkbookPart.WorksheetParts.FirstOrDefault(Function(s) CStr(s.Worksheet.SheetProperties.CodeName) = "WelcomePage")
     If AgrSheetPart Is Nothing Then
       clsMessage.ShowMessage(ml_string(520, "Controls worksheet (CodeName=""VBAControls"") not found in Excel template"), MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
-      Return True
+      Return False
     End If
     If SourceSheetPart Is Nothing Then
       clsMessage.ShowMessage(ml_string(521, "Source code worksheet (CodeName=""VBASource"") not found in Excel template"), MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
-      Return True
+      Return False
     End If
     If TextsSheetPart Is Nothing Then
       clsMessage.ShowMessage(ml_string(522, "Texts worksheet (CodeName=""VBATexts"") not found in Excel template"), MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
-      Return True
+      Return False
     End If
     If MacrosSheetPart Is Nothing Then
       clsMessage.ShowMessage("Welcome worksheet (CodeName=""WelcomePage"") not found in Excel template", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
-      Return True
+      Return False
     End If
 
     ' Name and visibility live on the Sheet element of the workbook part, which refers to the
@@ -328,7 +329,9 @@ Class clsOpenXmlStructuredFormat
     ' Save writes the workbook part, and Close writes the package to the copied file and releases
     ' it.
     MyWorkbook.Save()
-    MySpreadSheet.Close()
+    Finally
+      MySpreadSheet.Close()
+    End Try
 
     Return True
   End Function

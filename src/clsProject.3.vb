@@ -356,10 +356,10 @@ Partial Class clsProject
         ' dropped language's ID equals the original culture's neutral ID.
         If OriginalText.Length > 0 AndAlso DeletedText.Length > 0 AndAlso mci.GdbLanguageId <> mOriginalCulture.GdbNeutralId Then
 
-          ' Only the first '&' is stripped from each text, the same as the original text in
-          ' StoreText.
+          ' Only the first '&' is stripped from the original text, the same as in StoreText.
+          ' The deleted text loses every '&', as the translated text does in StoreText.
           OriginalText = Replace(OriginalText, "&", "", 1, 1)
-          DeletedText = Replace(DeletedText, "&", "", 1, 1)
+          DeletedText = DeletedText.Replace("&", "")
 
           ' Now find if there is already a translation
           Dim GeneralText As IGdbGeneralTexts = gdb.GeneralTexts_GetDataByNeutralIDAndText(mOriginalCulture.GdbNeutralId, OriginalText)
@@ -419,7 +419,7 @@ Partial Class clsProject
   ''' </summary>
   Function GetRelativePath(ByVal FullPath As String) As String
 
-    If FullPath.StartsWith(mBaseDirectory) Then
+    If FullPath.StartsWith(If(mBaseDirectory.EndsWith("\"), mBaseDirectory, mBaseDirectory & IO.Path.DirectorySeparatorChar)) Then
       If mBaseDirectory.EndsWith("\") Then
         GetRelativePath = FullPath.Substring(mBaseDirectory.Length)
       Else

@@ -680,6 +680,8 @@ Partial Friend Class clsProject
             Next
         End If
 
+        If form Is Nothing Then Return
+
         Dim fileParentNode As clsLanguageGridRow
         fileParentNode = modNewGridsUtil.FindOrCreateComponentNodeInNodes(Me, mRootNodeResources.Nodes, form.RelativePath, form)
 

@@ -227,7 +227,7 @@ Partial Friend Class clsProject
                     File.Copy(MlTemplate, MlString, True)
                 End If
             End If
-            If AddToProject Then
+            If AddToProject AndAlso ret <> DialogResult.Cancel Then
                 Pit = mProj.ProjectItems.AddFromFile(MlString)
                 ' The two kinds listed are, per the comment below, web projects. Every other
                 ' project gets the file compiled.

@@ -158,7 +158,7 @@ Partial Friend Class clsProject
                     ' Stored under the key "SupportSource", not the property name.
                     mProjectInfo.SetBooleanAttribute("SupportSource", mSupportSourceCode)
                 End If
-                Me.NotifyPropertyChanged("SupportSource")
+                Me.NotifyPropertyChanged("SupportSourceCode")
             End If
         End Set
     End Property

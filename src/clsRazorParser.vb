@@ -278,7 +278,7 @@ Friend Class clsRazorParser
                                             ' GetString throws InvalidOperationException when the
                                             ' resource is not a string. In that case the key
                                             ' itself stays as the displayed text.
-                                            replacementString = mResSet.GetString(lcv)
+                                            replacementString = If(mResSet.GetString(lcv), lcv)
                                         Catch ex As InvalidOperationException
                                         End Try
                                     End If
@@ -419,7 +419,7 @@ Friend Class clsRazorParser
                     ' it starts. The whitespace is only added to mText when more text follows, so
                     ' recorded text never ends in whitespace.
                     If hs.Type = HtmlSymbolType.WhiteSpace OrElse hs.Type = HtmlSymbolType.NewLine Then
-                        mEnd = startLocation
+                        If Not mEndValid Then mEnd = startLocation
                         mEndValid = True
                         mTrailingText &= t.Content
                     Else
@@ -476,6 +476,8 @@ Friend Class clsRazorParser
                 VBSymbolToCSharpSymbol = CSharpSymbolType.RightBrace
             Case VBSymbolType.LeftBrace
                 VBSymbolToCSharpSymbol = CSharpSymbolType.LeftBrace
+            Case VBSymbolType.LeftParenthesis
+                VBSymbolToCSharpSymbol = CSharpSymbolType.LeftParenthesis
             Case VBSymbolType.RightParenthesis
                 VBSymbolToCSharpSymbol = CSharpSymbolType.RightParenthesis
             Case VBSymbolType.Hash

@@ -54,8 +54,8 @@ Partial Friend Class clsRcFile
                     files.Add(lang.IetfTag, sw)
 
                 Catch ex As Exception
-                    Log("Failed to open output file {0}", mFullPath)
-                    clsMessage.ShowMessage(String.Format(MLString.ml_string(1416, "Failed to open resource file {0}{1}{0}in order to update the resources"), vbCrLf, mFullPath), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                    Log("Failed to open output file {0}", rcOutFileName)
+                    clsMessage.ShowMessage(String.Format(MLString.ml_string(1416, "Failed to open resource file {0}{1}{0}in order to update the resources"), vbCrLf, rcOutFileName), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                 End Try
             End If
         Next
@@ -65,6 +65,11 @@ Partial Friend Class clsRcFile
         ' The original is read back from the backup, so that mFullPath can be rewritten in place
         ' as the root file.
         If Not RenameFileToBackup(mFullPath, bakfile) Then
+            For Each file As StreamWriter In files.Values
+                file.Close()
+                file.Dispose()
+            Next
+            files.Clear()
             Exit Sub
         End If
 

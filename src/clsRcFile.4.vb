@@ -165,7 +165,7 @@ Partial Friend Class clsRcFile
               ' a StringTable insertion point, a setupDlg insertion point, etc...
               Log("Resource insertion point for {0}", SingleLanguageName)
               If AddSomethingForLanguage(SingleLCID, mnOriginalLCID, LanguageList, IgnoreTheseLanguages, SectionList) Then
-                InsertStuffForLanguage(ci_block, OriginalName, IDList, DisabledIDs, sOut, LanguageList, IgnoreTheseLanguages, SectionList)
+                InsertStuffForLanguage(If(ci, ci_block), OriginalName, IDList, DisabledIDs, sOut, LanguageList, IgnoreTheseLanguages, SectionList)
               End If
               Log(New String("-"c, 100))
             End If

@@ -79,6 +79,7 @@ Partial Friend Class clsRcFile
         ' passed them.
         If ts Is Nothing Then Exit Sub
 
+        Try
         'Did not use ts.EndOfStream, because it is affected by reading BLOCKS until we reach end of file.
 
         Dim line As String
@@ -349,12 +350,14 @@ Partial Friend Class clsRcFile
             End If 'line
         Loop While Not line Is Nothing
 
+        Finally
         ' Release the reader.
         If ts IsNot Nothing Then
             ts.Close()
             ts.Dispose()
             ts = Nothing
         End If
+        End Try
     End Sub
 
     Public Sub RemoveLanguageFromRcFiles(ByVal IetfTag As String)
@@ -369,9 +372,9 @@ Partial Friend Class clsRcFile
 
     Public Sub ChangeOriginalLanguage(ByVal OldMci As MyCultureInfo, ByVal NewMci As MyCultureInfo)
         For Each File As String In AllFiles
-            ' Only files that already contain the new language are rewritten. OldMci's LANGUAGE
+            ' Only files that already contain the old language are rewritten. OldMci's LANGUAGE
             ' statements are then replaced by NewMci's.
-            If LanguageInFile(File, NewMci.IetfTag) Then
+            If LanguageInFile(File, OldMci.IetfTag) Then
                 ChangeOriginalLanguageInFile(File, OldMci, NewMci)
             End If
         Next File
@@ -507,7 +510,7 @@ Partial Friend Class clsRcFile
                             InBlock = mBlockList(BlockId).ci.Name = IetfTag
                         End If
                     End If 'IsNewBlock
-                    If Not InBlock Then
+                    If Not InBlock AndAlso line IsNot Nothing Then
                         NewRc.WriteLine(line)
                     End If
                 Loop While line IsNot Nothing
@@ -562,7 +565,7 @@ Partial Friend Class clsRcFile
                 Dim Pattern As String
                 ' Any whitespace around the names and the comma is matched. Every match in the
                 ' file is rewritten to the single-space form "LANGUAGE x, y".
-                Pattern = String.Format("LANGUAGE\s+{0}\s*,\s*{1}", LcidLanguage, LcidSublanguage)
+                Pattern = String.Format("LANGUAGE\s+{0}\s*,\s*{1}\b", LcidLanguage, LcidSublanguage)
                 Dim RegexLanguage As New Regex(Pattern)
 
                 Dim NewLcidLanguage As String = Nothing
@@ -694,10 +697,16 @@ Partial Friend Class clsRcFile
                 If v.ToLower.StartsWith("0x") Then
                     ' With HexNumber, eight-digit hex values at or above 0x80000000 parse as
                     ' negative Integers. Longer hex values, and decimal values above
-                    ' Integer.MaxValue, throw OverflowException.
-                    value = Integer.Parse(v.Substring(2), System.Globalization.NumberStyles.HexNumber)
+                    ' Integer.MaxValue, are logged and skipped.
+                    If Not Integer.TryParse(v.Substring(2), System.Globalization.NumberStyles.HexNumber, Nothing, value) Then
+                        Log("Value out of range for symbol {0}", name)
+                        Continue For
+                    End If
                 Else
-                    value = Integer.Parse(v)
+                    If Not Integer.TryParse(v, value) Then
+                        Log("Value out of range for symbol {0}", name)
+                        Continue For
+                    End If
                 End If
 
                 ' The first definition of a name wins, and later ones are only logged.

@@ -181,8 +181,8 @@ Partial Class clsRcFile
 
         Catch ex As Exception
             ' Any exception raised anywhere in the procedure ends up here, not only a failure
-            ' to open the file. It is logged with this message and not rethrown.
-            Log("Failed to open input file {0}", FileName)
+            ' to open the file. It is logged with its message and not rethrown, so the scan goes on.
+            Log("Failed to check resources in file {0}: {1}", FileName, ex.Message)
         End Try
     End Sub
 

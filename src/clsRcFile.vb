@@ -412,6 +412,7 @@ Partial Friend Class clsRcFile
             sr = Nothing
         End Try
 
+        Try
         If sr IsNot Nothing Then
             ' Start with the assumption that we are reading text
             ' in the project original language
@@ -738,11 +739,13 @@ Partial Friend Class clsRcFile
             Loop Until TextLine Is Nothing
         End If
 
+        Finally
         If Not sr Is Nothing Then
             sr.Close()
             sr.Dispose()
             sr = Nothing
         End If
+        End Try
 
     End Sub
 

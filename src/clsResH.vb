@@ -200,8 +200,9 @@ Public Class clsResH
     End Sub
 
     Public Function SymbolExists(ByVal Symbol As String) As Boolean
-        ' Needs the header text to be loaded. Symbol is used as regex pattern text, and only
+        ' Returns False when no header text is loaded. Symbol is used as regex pattern text, and only
         ' decimal values count.
+        If mFullText Is Nothing Then Return False
         Dim m As Match = Regex.Match(mFullText, String.Format("#define\s+{0}\s+[0-9]+", Symbol))
         Return m.Success
     End Function

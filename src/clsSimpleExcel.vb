@@ -357,8 +357,8 @@ Partial Friend Class clsSimpleExcel
         Dim dctStringIdsWithTexts As OrderedMultiDictionary(Of Integer, clsFormOrControl)
 
         Try
-            ' LangAdded is set True before any work, whether or not a language is added.
-            LangAdded = True
+            ' LangAdded starts False and is set True only when a language is added.
+            LangAdded = False
 
             MLProject.TranslationStore.BulkUpdate = True
 
@@ -737,7 +737,7 @@ Partial Friend Class clsSimpleExcel
             ExcelApp.EnableEvents = True
         End Try
 
-        Return True
+        Return fSuccess
 
     End Function
 

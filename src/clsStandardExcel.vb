@@ -310,7 +310,7 @@ Friend Class clsStandardExcel
             ' field is cleared in Finally, but the caller keeps the entries.
             mOrigIDsForProject = OrigIDsForProject
 
-            LangAdded = True
+            LangAdded = False
 
             ' Update registry entries
             AddInSettings.ImportSetStatusOfAllTexts = UpdateStatusOfAllTexts
@@ -782,7 +782,7 @@ Friend Class clsStandardExcel
             ExcelApp.EnableEvents = True
         End Try
 
-        Return True
+        Return bOk
     End Function
 
     ''' <summary>

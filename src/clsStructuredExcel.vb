@@ -1054,18 +1054,21 @@ Friend Class clsStructuredExcel
 				If ControlsSheet Is Nothing Then
 					clsMessage.ShowMessage(MLString.ml_string(520, "Controls worksheet (CodeName=""VBAControls"") not found in Excel template"), _
 							MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+					ExportedOK = False
 					Exit Try
 				End If
 
 				If SourceSheet Is Nothing Then
 					clsMessage.ShowMessage(MLString.ml_string(521, "Source code worksheet (CodeName=""VBASource"") not found in Excel template"), _
 							MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+					ExportedOK = False
 					Exit Try
 				End If
 
 				If TextsSheet Is Nothing Then
 					clsMessage.ShowMessage(MLString.ml_string(522, "Texts worksheet (CodeName=""VBATexts"") not found in Excel template"), _
 							MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+					ExportedOK = False
 					Exit Try
 				End If
 
@@ -1097,6 +1100,7 @@ Friend Class clsStructuredExcel
 		Catch ex As Exception
 			Dim ErrForm As New frmError
 			ErrForm.ShowError(ex, "Unhandled error performing Excel Export")
+			ExportedOK = False
 		Finally
 
 			' The sheet switch happens only when the template has a WelcomePage sheet. Very hidden
@@ -1130,7 +1134,7 @@ Friend Class clsStructuredExcel
 
 		End Try
 
-		Return True
+		Return ExportedOK
 
 	End Function
 

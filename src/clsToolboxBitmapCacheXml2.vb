@@ -107,18 +107,23 @@ Friend Class clsToolboxBitmapCacheXml2
                     ElseIf Key = "System.Windows.Forms.StatusBarPanel" Then
                         Name = "System.Windows.Forms.StatusBar"
                     End If
-                    Dim S As IO.Stream = Reflection.Assembly.GetAssembly(CompType).GetManifestResourceStream(Name & ".bmp")
-                    If Not S Is Nothing Then
-                        Bmp = New Bitmap(S)
-                        If Not Bmp Is Nothing Then
-                            Dim ColTranparent As Color = Bmp.GetPixel(0, VB_Height)
-                            Bmp.MakeTransparent(ColTranparent)
-                            Grap.Clear(Color.White)
-                            Grap.DrawImage(Bmp, 1, 0)
-                            Bmp17And16 = New Bitmap(Bmp1716)
-                            FoundResource = True
+                    Using S As IO.Stream = Reflection.Assembly.GetAssembly(CompType).GetManifestResourceStream(Name & ".bmp")
+                        If Not S Is Nothing Then
+                            Bmp = New Bitmap(S)
+                            Try
+                                If Not Bmp Is Nothing Then
+                                    Dim ColTranparent As Color = Bmp.GetPixel(0, VB_Height)
+                                    Bmp.MakeTransparent(ColTranparent)
+                                    Grap.Clear(Color.White)
+                                    Grap.DrawImage(Bmp, 1, 0)
+                                    Bmp17And16 = New Bitmap(Bmp1716)
+                                    FoundResource = True
+                                End If
+                            Finally
+                                Bmp.Dispose()
+                            End Try
                         End If
-                    End If
+                    End Using
                 Catch
                 End Try
 
@@ -176,6 +181,10 @@ Friend Class clsToolboxBitmapCacheXml2
                 If Not (ds Is Nothing) Then
                     ds.Dispose()
                     ds = Nothing
+                End If
+                If Not (Grap Is Nothing) Then
+                    Grap.Dispose()
+                    Grap = Nothing
                 End If
                 If Not (Bmp1716 Is Nothing) Then
                     Bmp1716.Dispose()

@@ -313,7 +313,7 @@ Friend Class clsXamlParser
     End Sub
 
     Public Sub UpdateOriginalString(ByVal Nodes As List(Of clsLanguageGridRow), ByVal foc As clsFormOrControl)
-        If mMLProject.WindowsStoreApp Then
+        If foc.MLProject.WindowsStoreApp Then
             mFoc = foc
             mCompName = mFoc.InternalName
             mMLProject = mFoc.MLProject

@@ -66,7 +66,7 @@ Friend Enum enumNodeType As Integer
     ''' Adds ntMaskNamedResource to ntSimpleProperty: 262144 + 8963 = 271107.
     ''' </summary>
     ntNamedResourceProperty = 271107
-    ntNamedResourcePropertyDisabled = 8707
+    ntNamedResourcePropertyDisabled = 270851
     ntStringArrayObject = 8196
     ntStringArrayElement = 8965
     ntStringArrayElementDisabled = 8709

@@ -119,7 +119,7 @@ Partial Public Class ctlToolWindow
                     ParseFileData = New clsFileCodeInfo
                     ParseFileData.InitFromFileCodeModel(MLProject, ProjItem.Pit)
                 Else
-                    Dim FileName As String = Node.ComponentName
+                    Dim FileName As String = ProjItem.Pit.FileNames(0).ToLower
                     If MLProject.FuntionsInSourceFile.ContainsKey(FileName) Then
                         ParseFileData = MLProject.FuntionsInSourceFile(FileName)
                     End If
@@ -327,6 +327,7 @@ Partial Public Class ctlToolWindow
                     ' The file is checked out before any node in it may be edited.
                     CheckOutProjectItem(Pit)
 
+                    Try
                     Using ViewWrapper As New TextViewWrapper(ProjItem.Pit, False)
                         Dim Properties As New List(Of clsLanguageGridRow)
                         Dim NewPositions As Integer = 0
@@ -436,6 +437,12 @@ Partial Public Class ctlToolWindow
                         Next Node
                         ViewWrapper.SaveConditional()
                     End Using
+                    Finally
+                        If MLProject.ManagedCode Then
+                            ParseFileData.Dispose()
+                            ParseFileData = Nothing
+                        End If
+                    End Try
                 End If
                 MLProject.SaveSourceScanResults()
                 IncrementProgressBar()

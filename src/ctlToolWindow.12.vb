@@ -222,7 +222,7 @@ Partial Public Class ctlToolWindow
                                     End If
                                     ' Rows are in statement order, so once a row starts below the
                                     ' cursor line, no later row can match and the pass ends.
-                                    If SourceRow.ParserInfo.StartOfStatement > ln Then
+                                    If SourceRow.ParserInfo IsNot Nothing AndAlso SourceRow.ParserInfo.StartOfStatement > ln Then
                                         DocumentFound = False
                                         GoTo NextFile
                                     End If
@@ -608,7 +608,7 @@ NextRazorFile:
                 Next
             End If
         Finally
-            frmFont.Dispose()
+            If frmFont IsNot Nothing Then frmFont.Dispose()
             frmFont = Nothing
         End Try
     End Sub

@@ -315,7 +315,9 @@ Partial Public Class ctlToolWindow
                                 strNewText = strNewText.Remove(HtmlStringInfo.InnerPosOffset, HtmlStringInfo.InnerLen)
                                 strNewText = strNewText.Insert(HtmlStringInfo.InnerPosOffset, strNewToInsert)
                             ElseIf IsAspScript(CurrentLanguageNode.NodeType) Then
+                                txtView.FullText = strNewText
                                 DirectCast(CurrentLanguageNode.AssociatedObject, SubStringInfo).QuickUpdateString(CurrentLanguageNode.TextForUpdate, txtView, foc.MLProject.ProgrammingLanguage)
+                                strNewText = txtView.FullText
                             End If
                         Next
                         ' In preview mode the page shows the new text, but the original texts held
@@ -477,7 +479,7 @@ Partial Public Class ctlToolWindow
             If FileNode IsNot Nothing Then
                 Dim ResourceNode As TreeGridNode = FileNode.Nodes.FirstOrDefault(
                                 Function(nd As TreeGridNode)
-                                    Dim ResourceRow As clsWindowsFormsResourceRow = TryCast(nd, clsWindowsFormsResourceRow)
+                                    Dim ResourceRow As clsLanguageGridRow = TryCast(nd, clsLanguageGridRow)
                                     Return ResourceRow IsNot Nothing AndAlso ResourceRow.Name = ResourceName
                                 End Function)
                 If ResourceNode IsNot Nothing Then
@@ -535,7 +537,7 @@ Partial Public Class ctlToolWindow
 
             Dim ResourceRow As clsLanguageGridRow = DirectCast(FileNode.Nodes.FirstOrDefault(
                         Function(nd As TreeGridNode)
-                            Dim ResourceNode As clsWindowsFormsResourceRow = TryCast(nd, clsWindowsFormsResourceRow)
+                            Dim ResourceNode As clsLanguageGridRow = TryCast(nd, clsLanguageGridRow)
                             Return ResourceNode IsNot Nothing AndAlso ResourceNode.Name = ResourceName
                         End Function), clsLanguageGridRow)
             ' An existing row with the same name is reused rather than duplicated, so adding the

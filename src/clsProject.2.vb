@@ -435,7 +435,7 @@ Partial Friend Class clsProject
                                                          OldTranslation.Status, ChangedTranslation, AddStatus, EffectiveStatus)
                         ' Mark lCulture.Dirty = True so that the translation will be stored
                         ' in the next StoreProject call
-                        mLanguages.GetByIetfTag(OldTranslation.IetfTag).Dirty = True
+                        If mLanguages.ExistsByIetfTag(OldTranslation.IetfTag) Then mLanguages.GetByIetfTag(OldTranslation.IetfTag).Dirty = True
                     Next
                     Me.Dirty = True
 

@@ -373,6 +373,7 @@ Partial Public Class ctlToolWindow
                         For Each lt As ITranslation In MLProject.TranslationStore.TranslationsForID(StringID)
                             Text = lt.Text
                             Lang = MLProject.Languages.GetByIetfTag(lt.IetfTag)
+                            If Lang Is Nothing Then Continue For
                             LanguageID = Lang.GdbLanguageId
                             ' The accelerator position is captured before "&" is removed, because
                             ' it is stored with the row. For "&File", i is 0; with no "&", i is -1

@@ -134,9 +134,9 @@ Partial Public Class ctlToolWindow
                                 ' because hiding works on the whole line.
                                 For Each LineMate In Node.OnSameLine
                                     LineMate.IsHidden = NewHiddenState
-                                    ssi = TryCast(LineMate.AssociatedObject, SubStringInfo)
-                                    If ssi IsNot Nothing Then
-                                        ssi.IsHiddenLine = NewHiddenState
+                                    Dim MateInfo As SubStringInfo = TryCast(LineMate.AssociatedObject, SubStringInfo)
+                                    If MateInfo IsNot Nothing Then
+                                        MateInfo.IsHiddenLine = NewHiddenState
                                     End If
                                     LineMate.InvalidateRow()
                                 Next
@@ -695,7 +695,7 @@ Partial Public Class ctlToolWindow
         ShowToolWindow()
 
         Dim DatabaseControlName As String = hni.DatabaseControlName
-        If hni.DatabaseControlName Is Nothing Then
+        If DatabaseControlName IsNot Nothing Then
             MLProject.ProjectInfo.RemoveProperties(ComponentName, DatabaseControlName)
         End If
     End Sub

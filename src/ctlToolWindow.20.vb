@@ -19,9 +19,12 @@ Partial Public Class ctlToolWindow
         InitProgressBar(10, MLString.ml_string(915, "Determining Resource Names"))
         P.TranslationStore.BulkUpdate = True
         P.ProjectInfo.BulkUpdate = True
-        FixInfragisticsResourecNamesCore(foc)
-        P.TranslationStore.BulkUpdate = False
-        P.ProjectInfo.BulkUpdate = False
+        Try
+            FixInfragisticsResourecNamesCore(foc)
+        Finally
+            P.TranslationStore.BulkUpdate = False
+            P.ProjectInfo.BulkUpdate = False
+        End Try
     End Sub
 
     Private Sub FixInfragisticsResourecNamesCore(ByVal foc As clsFormOrControl)

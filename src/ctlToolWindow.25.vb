@@ -343,7 +343,7 @@ Partial Public Class ctlToolWindow
                 ' within that statement.
                 Prs.Parse(Buf, MLProject, Fi, False, Nothing, Nothing)
                 If Not Prs(SrcNode.IndexOnLine).IsNamedResource Then
-                    Prs(SrcNode.IndexOnLine).QuickUpdateString(EscapedString, Vw, enumProgrammingLanguage.clVisualBasic)
+                    Prs(SrcNode.IndexOnLine).QuickUpdateString(EscapedString, Vw, Nd.MLProject.ProgrammingLanguage)
                 End If
 
             Next

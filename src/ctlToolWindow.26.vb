@@ -589,15 +589,14 @@ Partial Public Class ctlToolWindow
             End If
             If Not Cancelled Then
                 Dim AddStatus As ITranslationStore.AddTranslationStatus
-                ' The first cancelled store stops the remaining languages.
+                ' The first cancelled store stops the remaining languages. Only the languages
+                ' stored before it get the new text in the controls.
                 For Each mci In MyProject.Languages
                     AddStatus = MyProject.StoreText(MyRow.StringId, mci, NewText, TranslationStatus)
                     If AddStatus = ITranslationStore.AddTranslationStatus.Cancelled Then
                         Cancelled = True
                         Exit For
                     End If
-                Next
-                For Each mci In MyProject.Languages
                     UpdateControlsTranslationInProject(NewText, mci.IetfTag)
                 Next
 
@@ -644,7 +643,11 @@ Partial Public Class ctlToolWindow
             End If
             Dim tmpID As Integer = MyRow.StringId
             GetNodesForStringIdWithLineCheck(MyRow.MLProject.TranslationStore, tmpID, MyRow, DirtyNodes)
-            If DirtyNodes.Count > 1 Then
+            If MyRow Is Nothing Then
+                Cancelled = True
+                Log("Cancelling RemoveLanguageString(), because current node was removed after a rescan!")
+                Exit Sub
+            ElseIf DirtyNodes.Count > 1 Then
                 DirtyNodes = CheckForMultipleUse2(MyRow, DirtyNodes, String.Format(MLString.ml_string(1369, "Language: {0}"), mci.CultureInfo.DisplayName), NextText, AllowPersitant, True, tmpID, Cancelled)
             End If
             If Not Cancelled Then

@@ -98,8 +98,8 @@ Partial Public Class ctlToolWindow
 
 											'do not add a string which will exceed the 10kb limit per request
 											'Pending nodes should be less than 100 with max 1000 chars in text
-											If CurrentTextLength + Node.TextForOnlineTranslation.Length > 1000 _
-												OrElse PendingNodes.Count > 99 _
+											If PendingNodes.Count > 0 AndAlso (CurrentTextLength + Node.TextForOnlineTranslation.Length > 1000 _
+												OrElse PendingNodes.Count > 99) _
 												Then
 
 												ProcessPendingMicrosoftTranslateAPIv3(PendingNodes, OriginalLanguage, ToLanguage, TimeStamps)
@@ -376,8 +376,8 @@ Partial Public Class ctlToolWindow
 
 										'do not add a string which will exceed the 10kb limit per request
 										'Pending nodes should be less than 128 accorig to docs
-										If CurrentTextLength + Node.TextForOnlineTranslation.Length > 1000 _
-										OrElse PendingNodes.Count >= 128 _
+										If PendingNodes.Count > 0 AndAlso (CurrentTextLength + Node.TextForOnlineTranslation.Length > 1000 _
+										OrElse PendingNodes.Count >= 128) _
 											Then
 
 											ProcessPendingGoogleTranslateAPIv2(PendingNodes, ts, OriginalLanguage, ToLanguage)

@@ -40,6 +40,7 @@ Partial Public Class ctlToolWindow
       Else
         Dim PreviousComments As New Dictionary ( Of String, String )
         Dim PreviousNames As New [Set] ( Of String )
+        Dim ReadFailed As Boolean = False
         ' First pass: with UseResXDataNodes set, values come back as ResXDataNode, which carries
         ' each entry's comment. The second reader below leaves it off, so values arrive plain and
         ' the String type test there works.
@@ -143,6 +144,7 @@ Partial Public Class ctlToolWindow
                 End If
               End While
             Catch ex As Exception
+              ReadFailed = True
               Log ( "Exception {0} reading resource file {1}", ex.GetType.ToString, ResxFileName )
               Log ( ex.Message )
             End Try
@@ -156,8 +158,9 @@ Partial Public Class ctlToolWindow
           Result.Expand()
         End If
         ' For non-local files only, stored properties of this component whose resource name was
-        ' not seen in this scan are removed. Ignored modules never reach this point.
-        If Not IsLocal Then
+        ' not seen in this scan are removed, unless reading the file failed partway. Ignored
+        ' modules never reach this point.
+        If Not IsLocal AndAlso Not ReadFailed Then
           For Each prop In MLProject.ProjectInfo.PropertiesForComponent ( ComponentName )
             If Not PreviousNames.Contains ( prop.ResourceName ) Then
               MLProject.ProjectInfo.RemoveSingleProperty ( ComponentName, prop.Name )

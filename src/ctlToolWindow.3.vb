@@ -17,14 +17,17 @@ Partial Public Class ctlToolWindow
       Try
          ' Only handle the supported project types
          Select Case Proj.Kind.ToUpper()
-            ' Only these project kinds are renamed here. This is a subset of the kinds AddProject
+            ' Only these project kinds are renamed here. These are the kinds AddProject
             ' accepts, so any other kind falls to Case Else and keeps its entry as it was.
             Case "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}", _
                  "{FAE04EC0-301F-11D3-BF4B-00C04F79EFBC}", _
                  "{8BC9CEB8-8B4A-11D0-8D11-00A0C91BC942}", _
                  "{20D4826A-C6FA-45DB-90F4-C717570B9F32}", _
                  "{CB4CE8C6-1BDB-4DC7-A4D3-65A1999772F8}", _
-                 "{E24C65DC-7377-472B-9ABA-BC803B73C61A}"
+                 "{E24C65DC-7377-472B-9ABA-BC803B73C61A}", _
+                 "{D954291E-2A0B-460D-934E-DC6B0785DB48}", _
+                 "{8BB2217D-0F2D-49D1-97BC-3654ED321F3B}", _
+                 "{9A19103F-16F7-4668-BE54-9A1E7A4F7556}"
                ' If the project is already known then update its name
                ' and refresh the project properties
                For Each oProject As Object In cboProjects.Items
@@ -491,6 +494,8 @@ Partial Public Class ctlToolWindow
             If Not NewProject.ResourceDll AndAlso String.Compare(NewProject.ProjectName, "MLRuntime", True) <> 0 Then
                ' Add project to the project list
                cboProjects.Items.Add(NewProject)
+            Else
+               NewProject.Dispose()
             End If
 
             ' Not necessary to add information to the OtherProjects sub-structure

@@ -96,6 +96,15 @@ Partial Public Class ctlToolWindow
             tsmiRegenUnmanagedResAllProjects.Enabled = lSomeUnmanaged
 
             MenuCommandProject = PseudoCurrentProject()
+            tsmiStoreResourcesCurrentProject.Enabled = MenuCommandProject IsNot Nothing
+            tsmiAddLanguageSelectionFormOrControl.Enabled = MenuCommandProject IsNot Nothing
+            If MenuCommandProject Is Nothing Then
+                tsmiStoreResourcesCurrentProject.ShortcutKeyDisplayString = String.Empty
+                tsmiRegenreateUnmanagedRes.Visible = False
+                tsmiSupportForRuntimeLanguageSwitching.Enabled = False
+                tsmiImportResources.Enabled = False
+                Exit Sub
+            End If
             ' The shortcut-key text is used to show the target project's name next to the item,
             ' such as "(MyApp)".
             Dim lStoreResources_StorePdb As String = String.Format("({0})", MenuCommandProject.ProjectName)

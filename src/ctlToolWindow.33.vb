@@ -594,7 +594,7 @@ Partial Public Class ctlToolWindow
                             ss.IsVerbatim = node.ContainsLineBreak
 
                             'Replace named resource with ml_string
-                            ss.QuickInsertMlString(nStringId, tvWrapper, enumProgrammingLanguage.clVisualBasic)
+                            ss.QuickInsertMlString(nStringId, tvWrapper, MLProject.ProgrammingLanguage)
 
                             'Update the source scan cache in the project
                             If AddInSettings.CacheAdditionalInformation Then MLProject.FindBySourceScanID(SrcNode.SourceScanID).SetNamedResourceNull()

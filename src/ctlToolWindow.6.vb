@@ -57,6 +57,10 @@ Partial Public Class ctlToolWindow
 				If LastFoc Is Nothing OrElse String.Compare(LastFoc.InternalName, Component, True) <> 0 Then
 					LastFoc = MLProject.FormsAndControls.FindByInternalName(Component)
 				End If
+				If LastFoc Is Nothing Then
+					IncrementProgressBar()
+					Continue For
+				End If
 
 				Select Case NodeType
 					Case enumNodeType.ntComponent
@@ -226,6 +230,7 @@ Partial Public Class ctlToolWindow
 
 		If CheckError IsNot Nothing Then
 			Log("ScanControlsSingleComponent(): " & CheckError)
+			Return
 		Else
 			CheckError = "Unhandled Error"
 		End If
@@ -416,6 +421,10 @@ Partial Public Class ctlToolWindow
 
 		Catch ex As Exception
 			ShowErrorAndCleanUp(ex, "Unhandled error", True)
+		Finally
+			If ScanInfo.ResSet IsNot Nothing Then
+				ScanInfo.ResSet.Dispose()
+			End If
 		End Try
 
 	End Sub

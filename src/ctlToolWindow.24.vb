@@ -266,7 +266,7 @@ Partial Public Class ctlToolWindow
 
                 Select Case SupportMode
                     Case enumSourceCodeSupport.MLString
-                        si.QuickInsertMlString(SourceScanID, ViewWrapper, enumProgrammingLanguage.clVisualBasic)
+                        si.QuickInsertMlString(SourceScanID, ViewWrapper, pr.ProgrammingLanguage)
                     Case enumSourceCodeSupport.NamedResources
                         Dim LineNo As Integer = si.OuterEndLine
                         If SourceScanID = -1 Then

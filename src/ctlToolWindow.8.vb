@@ -517,7 +517,7 @@ Partial Public Class ctlToolWindow
                                         End If
                                     End If
                                 Else
-                                    s.item(SourceNode.IndexOnLine).QuickInsertMlString(StringId, txt, enumProgrammingLanguage.clVisualBasic)
+                                    s.item(SourceNode.IndexOnLine).QuickInsertMlString(StringId, txt, Proj.ProgrammingLanguage)
                                 End If
 
 

@@ -595,6 +595,7 @@ Partial Public Class ctlToolWindow
                                 Dim foundNode As clsLanguageGridRow = MatchUpNodeSourceCode(Node, tempComponentNode.Nodes, matched)
                                 If foundNode IsNot Nothing Then
                                     Node = foundNode
+                                    ReScanCompleted = True
                                     snode = TryCast(Node, clsSourceNode)
                                     Node.Selected = True
                                     Dim Sel As EnvDTE.TextSelection = textDoc.Selection

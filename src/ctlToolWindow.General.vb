@@ -37,6 +37,7 @@ Partial Public Class ctlToolWindow
         For Each Project In DirtyProjects
             'Build list of dirty forms and components
             DirtyStrings = New [Set](Of String)
+            DirtyAspCoreComponents = New [Set](Of String)
             For Each Node As clsLanguageGridRow In DirtyNodes
                 If Node.MLProject Is Project Then
                     If IsNamedResource(Node.NodeType) Then

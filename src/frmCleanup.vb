@@ -137,9 +137,10 @@ Public Class frmCleanup
             mSelectedProject = Nothing
 
         ElseIf WizPageCurrent Is stepStringIDs Then
-            ' All state for this step is rebuilt each time the step is shown.
+            ' The state for this step is rebuilt each time the step is shown, except the record of
+            ' deleted IDs, which is kept until the dialog closes.
             mMapOfUsedIDs = New Dictionary(Of ITranslationStore, UsedIDsInStore)
-            mRemoved = New List(Of UnusedID)
+            If mRemoved Is Nothing Then mRemoved = New List(Of UnusedID)
             mBlTranslations = New SortableBindingList(Of clsBooleanAndTranslation)
             ArrayOfUsedStringIDs(Nothing, mMapOfUsedIDs)
             For Each UsedInfoForLang In mMapOfUsedIDs.Values
@@ -367,12 +368,13 @@ Public Class frmCleanup
                 End If
             Next
             dgvStrings.Refresh()
-            For Each TransStore In mMapOfUsedIDs.Keys
-                TransStore.BulkUpdate = False
-            Next
         Catch ex As Exception
             Dim Err As New frmError
             Err.ShowError(ex, "Unhandled error")
+        Finally
+            For Each TransStore In mMapOfUsedIDs.Keys
+                TransStore.BulkUpdate = False
+            Next
         End Try
     End Sub
 

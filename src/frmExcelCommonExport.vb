@@ -98,7 +98,7 @@ Friend Class frmExcelCommonExport
         Dim Extension As String = If(TypeOf Format Is clsOpenXmlStructuredFormat, ".xlsm", ".xlsx")
         Dim Directory As String
         If GeneralSettings.ExcelDirectoryMode = clsAddInSettings.ExportPathMode.UseProjectDirectory Then
-            Directory = mMLProject.DataDirectory
+            Directory = If(Format.MultipleProject, Path.GetDirectoryName(oDte.Solution.FileName), mMLProject.DataDirectory)
         Else
             Directory = AddInSettings.ExcelRecentDirectory
         End If

@@ -80,7 +80,7 @@ Friend Class frmExcelCommonImport
                 End If
             Else
                 If GeneralSettings.ExcelDirectoryMode = clsAddInSettings.ExportPathMode.UseProjectDirectory Then
-                    FileName = mMLProject.DataDirectory + "\" + _
+                    FileName = Path.GetDirectoryName(oDte.Solution.FileName) + "\" + _
                         Path.GetFileNameWithoutExtension(oDte.Solution.FileName) + ".xlsx"
                 Else
                     FileName = AddInSettings.ExcelRecentDirectory + "\" + _
@@ -180,7 +180,7 @@ Friend Class frmExcelCommonImport
 
                     ' Setting SelectedIndex raises SelectedIndexChanged, which loads the sheet and
                     ' its languages.
-                    If SheetToBeSelected = -1 Then
+                    If SheetToBeSelected = -1 AndAlso cboTables.Items.Count > 0 Then
                         cboTables.SelectedIndex = 0
                     Else
                         cboTables.SelectedIndex = SheetToBeSelected
@@ -545,8 +545,9 @@ Friend Class frmExcelCommonImport
             Me.dgvLanguages.Refresh()
             CheckSelectedLanguages()
         Catch ex As Exception
-            Dim frmError As New frmError
-            frmError.ShowError(ex, "Unhandled error")
+            Using frmError As New frmError()
+                frmError.ShowError(ex, "Unhandled error")
+            End Using
         End Try
     End Sub
 
@@ -560,8 +561,9 @@ Friend Class frmExcelCommonImport
             Me.dgvLanguages.Refresh()
             CheckSelectedLanguages()
         Catch ex As Exception
-            Dim frmError As New frmError
-            frmError.ShowError(ex, "Unhandled error")
+            Using frmError As New frmError()
+                frmError.ShowError(ex, "Unhandled error")
+            End Using
         End Try
     End Sub
 
@@ -592,8 +594,9 @@ Friend Class frmExcelCommonImport
 
             Me.fnSpreadsheetFile.FileName = FileName
         Catch ex As Exception
-            Dim frmError As New frmError
-            frmError.ShowError(ex, "Unhandled error")
+            Using frmError As New frmError()
+                frmError.ShowError(ex, "Unhandled error")
+            End Using
         End Try
     End Sub
 End Class

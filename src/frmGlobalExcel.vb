@@ -667,7 +667,7 @@ Partial Friend Class frmGlobalExcel
                 With Me.spProgress
                     .Text = ml_string(333, "Importing")
                     .Value = 0
-                    .Maximum = numRows - 2
+                    .Maximum = numRows - 1
                     .Minimum = 0
                 End With
                 ' Row 1 holds the IETF tags read by InitLanguageListForImport, so texts start in

@@ -519,6 +519,7 @@ Friend Class frmGlobalSyncString
 
                             Dim GTRow As IGdbGeneralTextsRow = Nothing
                             If Not TextID = -1 Then
+                                gdb.GeneralTexts_FillByStringIDAndLanguageID(mGlobalStringID, GlobalSyncRow.GlobalLangID)
                                 GTRow = gdb.GeneralTexts.FindByTextID(TextID)
                             End If
                             If GTRow Is Nothing Then
@@ -623,7 +624,7 @@ Friend Class frmGlobalSyncString
                 NewRow.GlobalText = ProjectRow.ProjectText
                 NewRow.GlobalLangID = ProjectRow.GlobalLangID
                 NewRow.IetfTag = ProjectRow.IetfTag
-                NewRow.GlobalTextID = ProjectRow.GlobalTextID
+                NewRow.GlobalTextID = -1
                 NewRow.ProjectAccelPos = -1
                 NewRow.GlobalAccelPos = ProjectRow.ProjectAccelPos
 
@@ -815,6 +816,18 @@ Friend Class frmGlobalSyncString
         Return True
     End Function
 
+    Private mCellFonts As New Dictionary(Of String, System.Drawing.Font)
+
+    Private Function CellFontFor(ByVal Row As clsGlobalSyncGridRow) As System.Drawing.Font
+        Dim FontKey As String = Row.FontName & "|" & CStr(Row.FontSize)
+        Dim CellFont As System.Drawing.Font = Nothing
+        If Not mCellFonts.TryGetValue(FontKey, CellFont) Then
+            CellFont = New System.Drawing.Font(Row.FontName, Row.FontSize)
+            mCellFonts.Add(FontKey, CellFont)
+        End If
+        Return CellFont
+    End Function
+
     Private Sub tgvAlternatives_CellValueNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValueEventArgs) Handles tgvAlternatives.CellValueNeeded
         ' The grid runs in virtual mode, so values are fetched per displayed cell from the node at
         ' that virtual index. Text cells use the database language's preferred font and size.
@@ -828,7 +841,7 @@ Friend Class frmGlobalSyncString
 
                 Case enumColumns.colGlobalText
                     e.Value = Row.GlobalText
-                    CellFont = New System.Drawing.Font(Row.FontName, Row.FontSize)
+                    CellFont = CellFontFor(Row)
                     tgvAlternatives.Rows(e.RowIndex).Cells(e.ColumnIndex).Style.Font = CellFont
 
                 Case enumColumns.colAction
@@ -836,7 +849,7 @@ Friend Class frmGlobalSyncString
 
                 Case enumColumns.colProjectText
                     e.Value = Row.ProjectText
-                    CellFont = New System.Drawing.Font(Row.FontName, Row.FontSize)
+                    CellFont = CellFontFor(Row)
                     tgvAlternatives.Rows(e.RowIndex).Cells(e.ColumnIndex).Style.Font = CellFont
 
                 Case enumColumns.colProjectLang
@@ -862,6 +875,7 @@ Friend Class frmGlobalSyncString
                         cmPopup.Show(tgvAlternatives, e.Location)
                     ElseIf hti.ColumnIndex = enumColumns.colAction Then
                         CycleAction(MouseClickRow)
+                        tgvAlternatives.InvalidateColumn(enumColumns.colAction)
                     End If
                 End If
             End If
@@ -895,6 +909,10 @@ Friend Class frmGlobalSyncString
     ''' </summary>
     Private Sub frmGlobalSyncString_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         RemoveHandler MlRuntime.MlRuntime.LanguageChanged, AddressOf ml_UpdateControls
+        For Each CellFont As System.Drawing.Font In mCellFonts.Values
+            CellFont.Dispose()
+        Next
+        mCellFonts.Clear()
     End Sub
 
     Public Sub New()

@@ -393,6 +393,7 @@ Friend Class frmGlobalTranslations
 
       cboSearch.Items.Add(obj.ToString)
     Next
+    keySearchStrings.Close()
 
     '=== Try to select the most recently viewed entry!
     If cboSearch.Items.Count > 0 Then
@@ -442,6 +443,7 @@ Friend Class frmGlobalTranslations
         End If
       End If
     Next
+    keySearchStrings.Close()
 
     cboSearch.Items.Insert(0, NewString)
     cboSearch.Text = cboSearch.Items.Item(0).ToString
@@ -650,6 +652,7 @@ Friend Class frmGlobalTranslations
   Private Sub InitStructures()
 
     '=== Create the column collection from existing languages in the gdb
+    dgvGlobal.Columns.Clear()
     mLangRows = New BindingList(Of clsGdbRow)
 
     Dim gdbLang As IGdbLanguagesRow
@@ -896,6 +899,7 @@ Friend Class frmGlobalTranslations
       mMouseClickColumnIndex = hti.ColumnIndex
       mMouseClickRow = Nothing
       mMouseClickCell = Nothing
+      mMouseClickColumn = Nothing
       If mMouseClickRowIndex >= 0 Then
         mMouseClickRow = dgvGlobal.Rows(mMouseClickRowIndex)
         If mMouseClickColumnIndex >= 0 Then
@@ -981,6 +985,7 @@ Friend Class frmGlobalTranslations
 
   Private Sub cmi_LL_ChangeFontForLanguage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmi_LL_ChangeFontForLanguage.Click
     Try
+      If mMouseClickLanguageRow Is Nothing Then Exit Sub
       Dim column As clsDgvGdbTextColumn = Nothing
       Dim sMsgText As String = String.Empty
       ' The font is chosen even when the language has no visible column. Only a shown column is

@@ -38,6 +38,7 @@ Friend Class frmImportLocalization
         ' passed to GetValue.
         Dim rkSettings As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AddInSettings.RegKeySettings)
         chkCaseSensitive.Checked = CBool(rkSettings.GetValue("ImportCaseSensitive", False))
+        rkSettings.Close()
 
         ' Import stays disabled until a search produces at least one hit.
         btImport.Enabled = False
@@ -74,6 +75,7 @@ Friend Class frmImportLocalization
             If NewStr Is Nothing Then Exit For
             cboRegEx.Items.Add(NewStr)
         Next
+        rk.Close()
 
         If cboRegEx.Items.Count > 0 Then cboRegEx.Text = CStr(cboRegEx.Items.Item(0))
 
@@ -114,6 +116,7 @@ Friend Class frmImportLocalization
                 If i >= 50 Then Exit For
             End If
         Next
+        rk.Close()
 
         cboRegEx.Items.Insert(0, NewString)
         cboRegEx.Text = NewString
@@ -199,6 +202,7 @@ Friend Class frmImportLocalization
                 Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AddInSettings.RegKeySettings)
                 ' CLng(True) is -1. CBool reads any nonzero value back as True.
                 rk.SetValue("ImportCaseSensitive", CLng(CaseSensitive))
+                rk.Close()
 
                 Dim ro As RegexOptions = RegexOptions.None
                 If Not CaseSensitive Then ro = RegexOptions.IgnoreCase
@@ -297,13 +301,13 @@ Friend Class frmImportLocalization
 
     Private Sub btImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btImport.Click
 
+        Dim txt As TextViewWrapper = Nothing
         Try
 
             Dim hit As clsExistingLocalization
             Dim Ind As Integer
             Dim NewPit As ProjectItem
             Dim OldPit As ProjectItem = Nothing
-            Dim txt As TextViewWrapper = Nothing
             Dim oldText As String = Nothing
             Dim newText As StringBuilder = Nothing
             Dim id As Integer
@@ -385,7 +389,7 @@ Friend Class frmImportLocalization
             ' For "Strings.resx" this gives "^Strings\.([a-z\-]*)\.resx$", which captures "de-DE"
             ' from "Strings.de-DE.resx". Only file names are compared, so matching files in any
             ' folder are included.
-            Dim rxPattern As String = "^" & Path.GetFileNameWithoutExtension(fnResx) & "\.([a-z\-]*)\.resx$"
+            Dim rxPattern As String = "^" & Regex.Escape(Path.GetFileNameWithoutExtension(fnResx)) & "\.([a-z\-]*)\.resx$"
             Dim rx As New Regex(rxPattern, RegexOptions.IgnoreCase)
             ' Runs after the source files are saved. An exception here leaves the rewritten code
             ' in place, and Response stays Cancel.
@@ -396,6 +400,8 @@ Friend Class frmImportLocalization
         Catch ex As Exception
             Dim ef As New frmError
             ef.ShowError(ex, "Unhandled error importing existing localization")
+        Finally
+            If txt IsNot Nothing Then txt.Dispose()
         End Try
 
     End Sub
@@ -409,11 +415,11 @@ Friend Class frmImportLocalization
             Select Case Pit.Kind
                 Case "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}"
                     Dim m As Match = rx.Match(Pit.Name)
-                    If m.Success Then
+                    If m.Success AndAlso IsKnownCulture(m.Groups(1).ToString) Then
                         Dim ietfTag As String = CStr(m.Groups(1).ToString)
 
-                        ' An unknown tag throws here and ends the whole import through the handler
-                        ' in btImport_Click.
+                        ' Files whose tag is not a known culture are skipped by the test
+                        ' above.
                         Dim ResourceCulture As New CultureInfo(ietfTag)
 
                         Dim mlCulture As MyCultureInfo
@@ -465,6 +471,15 @@ Friend Class frmImportLocalization
         Next
 
     End Sub
+
+    Private Function IsKnownCulture(ByVal ietfTag As String) As Boolean
+        Try
+            Dim ci As New CultureInfo(ietfTag)
+            Return True
+        Catch ex As CultureNotFoundException
+            Return False
+        End Try
+    End Function
 
     Private Sub dgResults_RowPrePaint(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowPrePaintEventArgs) Handles dgResults.RowPrePaint
 

@@ -74,7 +74,7 @@ Friend Class frmLanguageSwitchingWeb
           ' master page class.
           Select Case DotExtension(FormOrControl.MainPit)
             Case ".aspx", ".master"
-              Dim ClassArray As New clsClassArray(FormOrControl.DesignerPit)
+              Using ClassArray As New clsClassArray(FormOrControl.DesignerPit)
               ComponentClass = ClassArray.FormControlPageClass
               If ComponentClass IsNot Nothing Then
 
@@ -134,7 +134,7 @@ Friend Class frmLanguageSwitchingWeb
 
               End If
               ' Disposed even when no page class was found.
-              ClassArray.Dispose()
+              End Using
 
           End Select
 

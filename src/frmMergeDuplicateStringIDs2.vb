@@ -527,8 +527,9 @@ Friend Class frmMergeDuplicateStringIDs2
         Try
             Help.ShowHelp(Me, AddInSettings.HelpFileName, HelpProvider1.GetHelpKeyword(Me))
         Catch ex As Exception
-            Dim frm As frmError = New frmError
-            frm.ShowError(ex, "Unhandled error")
+            Using frm As New frmError
+                frm.ShowError(ex, "Unhandled error")
+            End Using
         End Try
     End Sub
 

@@ -391,6 +391,7 @@ Friend Class frmOpenDocumentExport
                 ' before SaveTo means this call writes no file.
                 mDoc.TableCollection.Add(mTable)
                 mDoc.SaveTo(FileName)
+                Response = DialogResult.OK
             End If
         Catch ex As Exception
             Dim frm As New frmError

@@ -29,7 +29,7 @@ Friend Class frmOpenDocumentImport
             End If
         Else
             If GeneralSettings.ExcelDirectoryMode = clsAddInSettings.ExportPathMode.UseProjectDirectory Then
-                strSuggestedFileName = mMLProject.DataDirectory & "\" & System.IO.Path.GetFileNameWithoutExtension(oDte.Solution.FileName) & ".ods"
+                strSuggestedFileName = System.IO.Path.GetDirectoryName(oDte.Solution.FileName) & "\" & System.IO.Path.GetFileNameWithoutExtension(oDte.Solution.FileName) & ".ods"
             Else
                 strSuggestedFileName = AddInSettings.ExcelRecentDirectory & "\" & System.IO.Path.GetFileNameWithoutExtension(oDte.Solution.FileName) & ".ods"
             End If
@@ -314,7 +314,7 @@ Friend Class frmOpenDocumentImport
                                     eStringID = SimpleTextFromCellOnRow(r, 0)
                                     If eStringID.Length > 0 AndAlso IsNumeric(eStringID) Then
                                         ' A numeric StringID outside the Integer range throws
-                                        ' here. The Catch below swallows it, which ends this
+                                        ' here. The Catch below reports it, which ends this
                                         ' project's import; the view refresh and the next project
                                         ' still run.
                                         lStringID = CInt(CLng(eStringID))
@@ -394,6 +394,8 @@ Friend Class frmOpenDocumentImport
                             End If
                         Catch ex As Exception
                             ml.TranslationStore.BulkUpdate = False
+                            Dim ef As New frmError
+                            ef.ShowError(ex, "Unhandled error performing Open Document Import")
                         End Try
 
                         ' Update GUI
@@ -612,6 +614,7 @@ Friend Class frmOpenDocumentImport
     End Sub
 
     Private Sub btLangInvert_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btLangInvert.Click
+        If mLangs Is Nothing Then Exit Sub
         Try
 
 
@@ -629,6 +632,7 @@ Friend Class frmOpenDocumentImport
         End Try
     End Sub
     Private Sub SelectDeselectAllLanguages(ByVal Value As Boolean)
+        If mLangs Is Nothing Then Exit Sub
         Try
 
 

@@ -68,6 +68,8 @@ Friend Class frmTranslationMemory
         mOriginalEdited = False
 
         ShowTranslation(Translation)
+        ' Set again after ShowTranslation, whose TextChanged sets tsEdited.
+        mStatus = Status
 
         Tabber.SelectedTab = tpTranslationMemory
 

@@ -165,14 +165,14 @@ Friend Class frmUnusedStringIDs
                 End If
             Next
             dgvStrings.Refresh()
-
-            ' Ends the bulk mode set at the start, after all selected rows are handled.
-            For Each ts In mMapOfUsedIDs.Keys
-                ts.BulkUpdate = False
-            Next
         Catch ex As Exception
             Dim fError = New frmError
             fError.ShowError(ex, "Unhandled error")
+        Finally
+            ' Ends the bulk mode set at the start, whether or not every selected row was handled.
+            For Each ts In mMapOfUsedIDs.Keys
+                ts.BulkUpdate = False
+            Next
         End Try
     End Sub
 

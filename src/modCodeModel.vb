@@ -555,6 +555,7 @@ Module modCodeModel
                 UpdateControlsFunc.AppendLine(String.Format("  {0}.InnerHtml = ml_string ( {1}, ""{2}"" )", Control.TagIdAttribute, cstei.StringId, Text))
               Case clsSourceCodeLanguage.cmcUidLanguageCsharp
                 Dim Text = Replace(OriginalText, "\", "\\")
+                Text = Replace(Text, """", "\""")
                 UpdateControlsFunc.Append(IndentString)
                 UpdateControlsFunc.AppendLine(String.Format("  {0}.InnerHtml = ml.ml_string ( {1}, ""{2}"" ) ;", Control.TagIdAttribute, cstei.StringId, Text))
               Case clsSourceCodeLanguage.cmcUidLanguageCpp
@@ -1403,7 +1404,7 @@ Module modCodeModel
               LineText = ePt.GetText(ePt.LineLength)
               Match = TrimRegex.Match(LineText)
               IndentString = Match.Value & "  "
-              ViewWrapper.InsertLine(ePt, IndentString & "this->Load += gcnew System::EventHandler(this, &" & ClassEl.Name & "::" & HandlerName & ");")
+              ViewWrapper.InsertLine(ePt, IndentString & "this->" & BasicEventName & " += gcnew " & Replace(CppEventHandlerSpec, ".", "::") & "(this, &" & ClassEl.Name & "::" & HandlerName & ");")
             End If
           Else
             ' Found the handler: insert the statement
@@ -1714,7 +1715,7 @@ Module modCodeModel
         FunctionEl = FindMemberFunction(ClassEl, "Page_Load")
       Else
         ' The project kind identifiers below pick which function holds the call. An unknown kind
-        ' leaves FunctionEl as Nothing and reports Not found.
+        ' falls back to the file's code model language.
         Select Case ProjectKind(ViewWrapper.ProjectItem)
           Case "{E24C65DC-7377-472B-9ABA-BC803B73C61A}"
             FunctionEl = FindMemberFunction(ClassEl, "Page_Load")
@@ -1724,6 +1725,13 @@ Module modCodeModel
           Case "{FAE04EC0-301F-11D3-BF4B-00C04F79EFBC}", _
                "{20D4826A-C6FA-45DB-90F4-C717570B9F32}"
             FunctionEl = FindMemberFunction(ClassEl, ClassEl.Name)
+          Case Else
+            Select Case ViewWrapper.ProjectItem.FileCodeModel.Language
+              Case clsSourceCodeLanguage.cmcUidLanguageVbNet
+                FunctionEl = FindMemberFunction(ClassEl, "New")
+              Case clsSourceCodeLanguage.cmcUidLanguageCsharp, clsSourceCodeLanguage.cmcUidLanguageCpp
+                FunctionEl = FindMemberFunction(ClassEl, ClassEl.Name)
+            End Select
         End Select
       End If
 
@@ -2693,7 +2701,7 @@ Module modCodeModel
 
           Select Case MLProject.ProgrammingLanguage
             Case enumProgrammingLanguage.clVisualBasic
-              SplitPoint.Insert("services.AddLocalization(Function(opts) opts.ResourcesPath = ""Resources"")")
+              SplitPoint.Insert("services.AddLocalization(Sub(opts) opts.ResourcesPath = ""Resources"")")
             Case enumProgrammingLanguage.clCSharp
               SplitPoint.Insert("services.AddLocalization(options => options.ResourcesPath = ""Resources"");")
           End Select
@@ -2743,7 +2751,7 @@ Module modCodeModel
               Done = ep.ReplacePattern(
                   EndPoint,   ' to EndPoint
                   "\.\s*AddMvc(\s*\(\s*\))?",           ' SearchText
-                  ".AddMvc().AddViewLocalization(LanguageViewLocationExpanderFormat.Suffix, Function(opts) opts.ResourcesPath = ""Resources"" )",         ' ReplaceText
+                  ".AddMvc().AddViewLocalization(LanguageViewLocationExpanderFormat.Suffix, Sub(opts) opts.ResourcesPath = ""Resources"" )",         ' ReplaceText
                   vsFindOptions.vsFindOptionsRegularExpression)      ' Flags
             Case enumProgrammingLanguage.clCSharp
               Done = ep.ReplacePattern(

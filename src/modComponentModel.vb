@@ -177,6 +177,7 @@ Friend Module modComponentModel
                 ' the designer below then all refer to the parent.
                 If CBool(Pps.Item("IsDependentFile").Value) Then
                     Pit = ParentOfProjectItem(Pit)
+                    Pps = Pit.Properties
                 End If
 
                 Dim ResxFile As String

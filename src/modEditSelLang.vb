@@ -72,9 +72,11 @@ Friend Module modEditSelLang
 
                         Dim P As VSLangProj.VSProject
 
-                        ' The reference scan needs the project object to be a
+                        ' The reference scan runs only when the project object is a
                         ' VSLangProj.VSProject.
-                        P = MLProject.Project.Object
+                        P = TryCast(MLProject.Project.Object, VSLangProj.VSProject)
+
+                        If P IsNot Nothing Then
 
                         For Each Ref As VSLangProj.Reference In P.References
                             ' Reference names are compared case-insensitively, and the first match
@@ -84,6 +86,7 @@ Friend Module modEditSelLang
                                 Exit For
                             End If
                         Next Ref
+                        End If
                     Case Else
 
                 End Select

@@ -507,7 +507,7 @@ Module modGlobal
                 End If
             Next Doc
         Catch ex As Exception
-            Log("Exception {0} closing window {1}", ex.Message, Win.Caption)
+            Log("Exception {0} closing window {1}", ex.Message, If(Win IsNot Nothing, Win.Caption, String.Empty))
         End Try
     End Sub
     ''' <summary>
@@ -958,6 +958,9 @@ Module modGlobal
             ElseIf (c And &HF8) = &HF0 Then
                 CharBytes = 4
                 HasMultiByteChars = True
+            Else
+                LooksLikeUTF8 = False
+                GoTo UtfCheckDone
             End If
             ' Each continuation byte must have the form 10xxxxxx. A sequence cut off by the end of
             ' the file also fails the check, so valid UTF-8 that is truncated mid-character is not
@@ -1023,6 +1026,9 @@ UtfCheckDone:
             ElseIf (c And &HF8) = &HF0 Then
                 CharBytes = 4
                 HasMultiByteChars = True
+            Else
+                LooksLikeUTF8 = False
+                GoTo UtfCheckDone
             End If
             For j As Integer = i + 1 To i + CharBytes - 1
                 If j >= fln Then
@@ -1194,8 +1200,8 @@ UtfCheckDone:
                     Dim cItem As EnvDTE.ColorableItems = FontAndColorsProperty.Item("Plain Text")
                     If cItem Is Nothing Then
                         'Error fallback
-                        PlainTextForeground = SystemColors.Window
-                        PlainTextBackground = SystemColors.WindowText
+                        PlainTextForeground = SystemColors.WindowText
+                        PlainTextBackground = SystemColors.Window
                     Else
                         PlainTextBackground = ColorTranslator.FromOle(Convert.ToInt32(cItem.Background))
                         PlainTextForeground = ColorTranslator.FromOle(Convert.ToInt32(cItem.Foreground))

@@ -94,4 +94,14 @@ Public Class SourceParserTests
             Assert.Equal("    Dim s As String = ""Text""", IO.File.ReadAllLines(IO.Path.Combine(sln.Folder, "App", "Module1.vb"))(1))
         End Using
     End Sub
+    <Fact>
+    Public Sub AFileStartingWithAnAnsiHighCharacterIsReadWithoutHanging()
+        ' "© 2026" in Windows-1252: its first byte is no UTF-8 lead byte.
+        Dim FileName As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllBytes(FileName, New Byte() {&HA9, &H20, &H32, &H30, &H32, &H36})
+        Dim Reading = Threading.Tasks.Task.Run(Function() modGlobal.GetFullText(FileName))
+        Assert.True(Reading.Wait(10000))
+        Assert.EndsWith(" 2026", Reading.Result)
+        IO.File.Delete(FileName)
+    End Sub
 End Class

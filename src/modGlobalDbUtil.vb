@@ -92,8 +92,8 @@ Module modGlobalDbUtil
                 ' Close database if it is open with different connectionstring
                 If (Not gdb Is Nothing AndAlso gdb.ConnectionString <> ConnectionString) Then
                     gdb.Close()
+                    gdb = Nothing
                 End If
-                gdb = Nothing
 
 
                 If (gdb Is Nothing) Then
@@ -143,6 +143,9 @@ Module modGlobalDbUtil
 
                         Case clsAddInSettings.enumGbdConnectionMode.SQLServerCompact
                             clsMessage.ShowMessage(ml_string(962, "Failed to open global database.") & vbNewLine & ml_string(1249, "Database is configured to use the SQL Server Compact file:") & vbNewLine & AddInSettings.GlobalDBSQLCompactFileName & vbNewLine & ml_string(964, "The connection string used was:") & vbNewLine & ConnectionString, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+
+                        Case clsAddInSettings.enumGbdConnectionMode.SQLite
+                            clsMessage.ShowMessage(ml_string(962, "Failed to open global database.") & vbNewLine & ml_string(3702, "Database is configured to use the SQLite file:") & vbNewLine & AddInSettings.GlobalDBSQLiteFileName & vbNewLine & ml_string(964, "The connection string used was:") & vbNewLine & ConnectionString, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
 
                     End Select
                 End If

@@ -590,7 +590,6 @@ Module modNewGridsUtil
             If Node.Nodes.Count > 0 Then
                 If Node.MLProject Is Nothing Then
                     GetHiddenNodesForProject(MLProject, Node.Nodes, FoundNodes)
-                    GetHiddenNodes(Node.Nodes, FoundNodes)
                 ElseIf Object.ReferenceEquals(Node.MLProject, MLProject) Then
                     GetHiddenNodes(Node.Nodes, FoundNodes)
                 End If

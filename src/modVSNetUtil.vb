@@ -79,6 +79,7 @@ Module modVSNetUtil
             End Try
         Next
         For Each Pit In Pits
+            If Pit Is Nothing OrElse Pit.ProjectItems Is Nothing Then Continue For
             Dim TryPit As ProjectItem = GetApplicationDefinitionPitRecursive(Pit.ProjectItems)
             If TryPit IsNot Nothing Then Return TryPit
         Next

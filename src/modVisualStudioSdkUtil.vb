@@ -120,7 +120,7 @@ Module modVisualStudioSdkUtil
                     info.DocData = System.Runtime.InteropServices.Marshal.GetObjectForIUnknown(docData)
                 End If
             Finally
-                System.Runtime.InteropServices.Marshal.Release(docData)
+                If docData <> System.IntPtr.Zero Then System.Runtime.InteropServices.Marshal.Release(docData)
             End Try
         End If
         Return info
@@ -147,6 +147,7 @@ Module modVisualStudioSdkUtil
         Dim HierGuid As Guid = GetType(Microsoft.VisualStudio.Shell.Interop.IVsHierarchy).GUID
         Microsoft.VisualStudio.ErrorHandler.ThrowOnFailure(Solution.CreateProject(SolutionItemsGuid, Nothing, Nothing, "Solution Items", 0, HierGuid, pHier))
         Dim vsHier As Microsoft.VisualStudio.Shell.Interop.IVsHierarchy = CType(System.Runtime.InteropServices.Marshal.GetObjectForIUnknown(pHier), Microsoft.VisualStudio.Shell.Interop.IVsHierarchy)
+        System.Runtime.InteropServices.Marshal.Release(pHier)
         ' Extensibility object
         Dim extObject As [Object] = Nothing
         Microsoft.VisualStudio.ErrorHandler.ThrowOnFailure(vsHier.[GetProperty](Microsoft.VisualStudio.VSConstants.VSITEMID_ROOT, Microsoft.VisualStudio.Shell.Interop.__VSHPROPID.VSHPROPID_ExtObject, extObject))

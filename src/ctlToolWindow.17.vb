@@ -279,15 +279,15 @@ Partial Public Class ctlToolWindow
         Dim Doc As Document = Nothing
         Dim Win As Window = Nothing
 
-        Dim ExistedBefore As Boolean
-        Dim ExistedAfter As Boolean
-        Dim Opened As Boolean
+        Dim HasDesigner As Boolean
+        Dim WasOpen As Boolean
+        Dim ResxWasOpen As Boolean
 
-        GetDesignerWindow(Pit, False, Host, Doc, Win, ExistedBefore, ExistedAfter, Opened)
+        GetDesignerWindow(Pit, False, Host, Doc, Win, HasDesigner, WasOpen, ResxWasOpen)
 
-        ' Only a designer that was already open gets its component selected. A window opened by
-        ' this call is left as it is.
-        If ExistedBefore Then
+        ' The component is selected whenever a designer host was found, whether the designer was
+        ' already open or was opened by this call.
+        If HasDesigner Then
             'look whether the designer contains our component
             Try
                 ' A failure to show the window is logged and ignored, and the selection below

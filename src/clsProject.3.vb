@@ -111,7 +111,7 @@ Partial Class clsProject
             AndAlso Text.Length > 0 AndAlso Text.Length <= gdb.GeneralTexts.MaxTextLength Then
         ' Store the translation in the global database too
 
-        Dim CostToPaste As Integer
+        Dim ExistingTextsForLanguage As Integer
         Dim TrimmedOriginalText As String
         Dim StoredStringId As Integer
         Dim TrimmedText As String
@@ -179,8 +179,8 @@ Partial Class clsProject
 
                 ' Zero existing texts for this global ID and language means this is the first
                 ' translation, and it becomes the preferred one.
-                CostToPaste = gdb.GeneralTexts_GetCountForStringIDAndLanguageID(mci.GdbLanguageId, StoredStringId)
-                If CostToPaste = 0 Then
+                ExistingTextsForLanguage = gdb.GeneralTexts_GetCountForStringIDAndLanguageID(mci.GdbLanguageId, StoredStringId)
+                If ExistingTextsForLanguage = 0 Then
                   bPreferredTranslation = True
                 Else
                   ' Found global string ID
@@ -246,7 +246,7 @@ Partial Class clsProject
 
                   Else
                     ' We just removed a preferred translation, we now have no translations left.
-                    CostToPaste = 0
+                    ExistingTextsForLanguage = 0
                   End If
 
                   ' Both tables are written in every branch above, so deletions and edits reach
@@ -257,7 +257,7 @@ Partial Class clsProject
                 End If
 
                 ' End with:
-                If CostToPaste = 0 Then
+                If ExistingTextsForLanguage = 0 Then
                   gdb.GeneralTexts.Clear()
                   Log("Adding new record to GDB")
 

@@ -68,19 +68,19 @@ Interface IProjectInfo
 
     ReadOnly Property IsReadOnly() As Boolean
 
-    Sub SaveProperty(ByVal pirogue As IControlProperty)
+    Sub SaveProperty(ByVal PropRow As IControlProperty)
 
     Sub SaveProperties()
     ''' <summary>
     ''' IControlProperty is read-only, so each field is changed through these setters, not on the
     ''' object.
     ''' </summary>
-    Sub SetStringID(ByVal pirogue As IControlProperty, ByVal StringID As Integer)
-    Sub SetSelected(ByVal pirogue As IControlProperty, ByVal Selected As Boolean)
-    Sub SetResourceName(ByVal pirogue As IControlProperty, ByVal ResourceName As String)
-    Sub SetHidden(ByVal pirogue As IControlProperty, ByVal Hidden As Boolean)
+    Sub SetStringID(ByVal PropRow As IControlProperty, ByVal StringID As Integer)
+    Sub SetSelected(ByVal PropRow As IControlProperty, ByVal Selected As Boolean)
+    Sub SetResourceName(ByVal PropRow As IControlProperty, ByVal ResourceName As String)
+    Sub SetHidden(ByVal PropRow As IControlProperty, ByVal Hidden As Boolean)
 
-    Sub SetName(ByVal pirogue As IControlProperty, ByVal ResourceName As String)
+    Sub SetName(ByVal PropRow As IControlProperty, ByVal ResourceName As String)
 
     ''' <summary>
     ''' RenameComponent renames a whole component, while RenameControl works inside one named

@@ -111,7 +111,7 @@ Partial Public Class MdbTranslationStore
         Return prow
     End Function
 
-    Private Sub IProjectInfo_SaveProperty(pirogue As IControlProperty) Implements IProjectInfo.SaveProperty
+    Private Sub IProjectInfo_SaveProperty(PropRow As IControlProperty) Implements IProjectInfo.SaveProperty
         If mPdbReadOnly Then
             Log("Not storing StringID for property in read only database")
             Exit Sub
@@ -123,7 +123,7 @@ Partial Public Class MdbTranslationStore
             Try
                 pdbAdoNetConnection.Open()
                 pdbPropsTableAdapter.Connection = pdbAdoNetConnection
-                pdbPropsTableAdapter.Update(DirectCast(pirogue, PropertiesRow))
+                pdbPropsTableAdapter.Update(DirectCast(PropRow, PropertiesRow))
             Finally
                 pdbPropsTableAdapter.Connection = Nothing
                 pdbPropsTableAdapter.Dispose()
@@ -377,10 +377,10 @@ Partial Public Class MdbTranslationStore
     ''' <summary>
     ''' Set the StringID of a property, under bulk-update control
     ''' </summary>
-    Private Sub IProjectInfo_SetStringID(ByVal pirogue As IControlProperty, _
+    Private Sub IProjectInfo_SetStringID(ByVal PropRow As IControlProperty, _
                                          ByVal StringID As Integer) _
                                         Implements IProjectInfo.SetStringID
-        Dim properow As PropertiesRow = DirectCast(pirogue, PropertiesRow)
+        Dim properow As PropertiesRow = DirectCast(PropRow, PropertiesRow)
         If Not Object.ReferenceEquals(properow, Nothing) Then
             If StringID = -1 Then
                 properow.SetStringIDNull()
@@ -395,10 +395,10 @@ Partial Public Class MdbTranslationStore
     ''' Set the value of the Selected field of the table Properties row 
     ''' associated with the given control property information.
     ''' </summary>
-    Private Sub IProjectInfo_SetSelected(ByVal pirogue As IControlProperty, _
+    Private Sub IProjectInfo_SetSelected(ByVal PropRow As IControlProperty, _
                                          ByVal Selected As Boolean) _
                                         Implements IProjectInfo.SetSelected
-        Dim properow As PropertiesRow = DirectCast(pirogue, PropertiesRow)
+        Dim properow As PropertiesRow = DirectCast(PropRow, PropertiesRow)
         If Not Object.ReferenceEquals(properow, Nothing) Then
             properow.Selected = Selected
             If Selected Then properow.Hidden = False
@@ -410,10 +410,10 @@ Partial Public Class MdbTranslationStore
     ''' Set the value of the ResourceName field of the table Properties row 
     ''' associated with the given control property information.
     ''' </summary>
-    Private Sub IProjectInfo_SetResourceName(ByVal pirogue As IControlProperty, _
+    Private Sub IProjectInfo_SetResourceName(ByVal PropRow As IControlProperty, _
                                              ByVal ResourceName As String) _
                                             Implements IProjectInfo.SetResourceName
-        Dim properow As PropertiesRow = DirectCast(pirogue, PropertiesRow)
+        Dim properow As PropertiesRow = DirectCast(PropRow, PropertiesRow)
         If Not Object.ReferenceEquals(properow, Nothing) Then
             If String.IsNullOrEmpty(ResourceName) Then
                 properow.SetResourceNameNull()
@@ -428,10 +428,10 @@ Partial Public Class MdbTranslationStore
     ''' Set the value of the Hidden field of the table Properties row 
     ''' associated with the given control property information.
     ''' </summary>
-    Private Sub IProjectInfo_SetHidden(ByVal pirogue As IControlProperty, _
+    Private Sub IProjectInfo_SetHidden(ByVal PropRow As IControlProperty, _
                                        ByVal Hidden As Boolean) _
                                       Implements IProjectInfo.SetHidden
-        Dim properow As PropertiesRow = DirectCast(pirogue, PropertiesRow)
+        Dim properow As PropertiesRow = DirectCast(PropRow, PropertiesRow)
         If Not Object.ReferenceEquals(properow, Nothing) Then
             properow.Hidden = Hidden
             If Hidden Then
@@ -446,10 +446,10 @@ Partial Public Class MdbTranslationStore
     ''' Change the Name field of the table Properties row 
     ''' associated with the given control property information.
     ''' </summary>
-    Private Sub IProjectInfo_SetName(ByVal pirogue As IControlProperty, _
+    Private Sub IProjectInfo_SetName(ByVal PropRow As IControlProperty, _
                                      ByVal Name As String) _
                                     Implements IProjectInfo.SetName
-        Dim properow As PropertiesRow = DirectCast(pirogue, PropertiesRow)
+        Dim properow As PropertiesRow = DirectCast(PropRow, PropertiesRow)
         If Not Object.ReferenceEquals(properow, Nothing) Then
             properow.Name = Name
         End If

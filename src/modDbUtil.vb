@@ -108,9 +108,9 @@ Friend Module modDbUtil
             'than Name. We prefer to use alias since some components such as Tab control
             'set name automatically and append sequence numbers to their alias
             If CompName.EndsWith(".resx", StringComparison.InvariantCultureIgnoreCase) Then
-                For Each PirogueI As IControlProperty In MLProject.ProjectInfo.PropertiesForComponent(CompName)
-                    If PirogueI.ResourceName = PropName Then
-                        GetPropertyRow = PirogueI
+                For Each PropRow As IControlProperty In MLProject.ProjectInfo.PropertiesForComponent(CompName)
+                    If PropRow.ResourceName = PropName Then
+                        GetPropertyRow = PropRow
                         MLProject.ProjectInfo.SetName(GetPropertyRow, PropName)
                         Exit For
                     End If
@@ -193,7 +193,7 @@ Friend Module modDbUtil
                                             ResourceName As String, OriginalText As String) As Integer
 
 
-        Dim Pirogue As IControlProperty
+        Dim PropRow As IControlProperty
 
         'First assume designer property
         'Note that "Add" sets NeverSelected = False if the property exists in the project database
@@ -203,13 +203,13 @@ Friend Module modDbUtil
         GetOrCreateStringIdForProperty = -1
 
         Try
-            Pirogue = GetPropertyRow(MLProject, CompName, PropName)
+            PropRow = GetPropertyRow(MLProject, CompName, PropName)
 
             ' A row whose StringID is -1 is handled like a missing row, but the existing row is
             ' updated below rather than a second one being added.
-            If Not Pirogue Is Nothing AndAlso Pirogue.StringID <> -1 Then
+            If Not PropRow Is Nothing AndAlso PropRow.StringID <> -1 Then
 
-                Return Pirogue.StringID
+                Return PropRow.StringID
 
             Else
 
@@ -229,13 +229,13 @@ Friend Module modDbUtil
                     ' -1 and is not selected, and no text is stored.
                     If HasContent(OriginalText) = False Then
                         'Assign a StringID of -1, but put an entry in the stringtable marked as new
-                        If Pirogue Is Nothing Then
-                            Pirogue = MLProject.ProjectInfo.AddProperty(CompName, PropName, GetOrCreateStringIdForProperty, False, ResourceName, False)
+                        If PropRow Is Nothing Then
+                            PropRow = MLProject.ProjectInfo.AddProperty(CompName, PropName, GetOrCreateStringIdForProperty, False, ResourceName, False)
                             Log("Storing: Component={0}, Property={1}, ResourceName={2}, StringID={3}",
                                 CompName, PropName, ResourceName, GetOrCreateStringIdForProperty)
                         Else
-                            MLProject.ProjectInfo.SetStringID(Pirogue, GetOrCreateStringIdForProperty)
-                            MLProject.ProjectInfo.SetSelected(Pirogue, False)
+                            MLProject.ProjectInfo.SetStringID(PropRow, GetOrCreateStringIdForProperty)
+                            MLProject.ProjectInfo.SetSelected(PropRow, False)
                         End If
                     Else
 
@@ -252,12 +252,12 @@ Friend Module modDbUtil
 
                         End If
 
-                        If Pirogue Is Nothing Then
-                            Pirogue = MLProject.ProjectInfo.AddProperty(CompName, PropName, GetOrCreateStringIdForProperty, True, ResourceName, False)
+                        If PropRow Is Nothing Then
+                            PropRow = MLProject.ProjectInfo.AddProperty(CompName, PropName, GetOrCreateStringIdForProperty, True, ResourceName, False)
                             Log("Storing: Component={0}, Property={1}, ResourceName={2}, StringID={3}",
                                 CompName, PropName, ResourceName, GetOrCreateStringIdForProperty)
                         Else
-                            MLProject.ProjectInfo.SetStringID(Pirogue, GetOrCreateStringIdForProperty)
+                            MLProject.ProjectInfo.SetStringID(PropRow, GetOrCreateStringIdForProperty)
                         End If
 
                     End If
@@ -368,7 +368,7 @@ Friend Module modDbUtil
 
     End Function
 
-    Friend Function SetPropertyWithString(MLProject As clsProject, pirogue As IControlProperty,
+    Friend Function SetPropertyWithString(MLProject As clsProject, PropRow As IControlProperty,
                                           ResourceName As String, Text As String) As Integer
 
         'Used to update a property with associated Text
@@ -386,10 +386,10 @@ Friend Module modDbUtil
 
         ' The row is updated even when the result is -1. It always ends selected, not hidden, and
         ' carrying ResourceName.
-        MLProject.ProjectInfo.SetStringID(pirogue, SetPropertyWithString)
-        MLProject.ProjectInfo.SetSelected(pirogue, True)
-        MLProject.ProjectInfo.SetHidden(pirogue, False)
-        MLProject.ProjectInfo.SetResourceName(pirogue, ResourceName)
+        MLProject.ProjectInfo.SetStringID(PropRow, SetPropertyWithString)
+        MLProject.ProjectInfo.SetSelected(PropRow, True)
+        MLProject.ProjectInfo.SetHidden(PropRow, False)
+        MLProject.ProjectInfo.SetResourceName(PropRow, ResourceName)
 
 
     End Function
@@ -410,29 +410,29 @@ Friend Module modDbUtil
 
     Friend Sub AddPropertyWithExistingStringId(MLProject As clsProject, CompName As String, PropName As String,
                                         ResourceName As String, StringID As Integer)
-        Dim pirogue As IControlProperty
+        Dim PropRow As IControlProperty
 
         'Update a control property. Works eg for Label. StringID can be -1 but should
         'not be Nothing
 
         'AddProperty ensures that NeverSelected = False
-        pirogue = GetPropertyRow(MLProject, CompName, PropName)
+        PropRow = GetPropertyRow(MLProject, CompName, PropName)
         ' An existing row keeps its other settings and only takes the new StringID. A missing row
         ' is added already selected.
-        If pirogue IsNot Nothing Then
+        If PropRow IsNot Nothing Then
             'Should be -1 here but won't crash even if it is invalid.
-            MLProject.ProjectInfo.SetStringID(pirogue, StringID)
+            MLProject.ProjectInfo.SetStringID(PropRow, StringID)
         Else
-            pirogue = MLProject.ProjectInfo.AddProperty(CompName, PropName, StringID, True, ResourceName, False)
+            PropRow = MLProject.ProjectInfo.AddProperty(CompName, PropName, StringID, True, ResourceName, False)
             Log("Storing: Component={0}, Property={1}, ResourceName={2}, StringID={3}",
                 CompName, PropName, ResourceName, StringID)
         End If
 
         ' These run for new and existing rows alike, so the row always ends selected, not hidden,
         ' and with ResourceName, which may be Nothing.
-        MLProject.ProjectInfo.SetSelected(pirogue, True)
-        MLProject.ProjectInfo.SetHidden(pirogue, False)
-        MLProject.ProjectInfo.SetResourceName(pirogue, ResourceName)
+        MLProject.ProjectInfo.SetSelected(PropRow, True)
+        MLProject.ProjectInfo.SetHidden(PropRow, False)
+        MLProject.ProjectInfo.SetResourceName(PropRow, ResourceName)
 
     End Sub
 

@@ -15,7 +15,7 @@ Friend Class ResxTranslationStore
     ''' </summary>
     Private mProjectStringIDs As Wintellect.PowerCollections.OrderedDictionary(Of Integer, IStringID)
     Private mProjectLanguages As List(Of ILanguage)
-    Private mProjectTranslations_0 As List(Of ITranslation) 'The list of all the translations
+    Private mProjectTranslationList As List(Of ITranslation) 'The list of all the translations
     ''' <summary>
     ''' One string ID maps to several translations, at most one per language file that holds
     ''' text for it.
@@ -38,7 +38,7 @@ Friend Class ResxTranslationStore
         mProject = Project
         mProjectStringIDs = New Wintellect.PowerCollections.OrderedDictionary(Of Integer, IStringID)
         mProjectLanguages = New List(Of ILanguage)
-        mProjectTranslations_0 = New List(Of ITranslation)
+        mProjectTranslationList = New List(Of ITranslation)
         mProjectTranslations = New Wintellect.PowerCollections.OrderedMultiDictionary(Of Integer, ITranslation)(False)
 
         ' Open main ResX file to find out which strings are present. Because of weakness of ResX file format, they can be scattered in many files but we search for entries named _W for ID W
@@ -127,7 +127,7 @@ Friend Class ResxTranslationStore
                                     ' changes show through it.
                                     Dim NewTrans As New ResxTranslation(mProjectStringIDs(ID), Text, Lang.IetfTag, status)
                                     mProjectTranslations.Add(ID, NewTrans)
-                                    mProjectTranslations_0.Add(NewTrans)
+                                    mProjectTranslationList.Add(NewTrans)
                                 End If
                             End If
                         End If
@@ -272,7 +272,7 @@ Friend Class ResxTranslationStore
 
     Public ReadOnly Property ProjectTranslations As ICollection(Of ITranslation) Implements ITranslationStore.ProjectTranslations
         Get
-            Return Me.mProjectTranslations_0
+            Return Me.mProjectTranslationList
         End Get
     End Property
 

@@ -706,7 +706,7 @@ Class clsOpenXmlStructuredFormat
           NewCell = mUtil.InsertCellInWorksheet(CInt(enumControlsWorksheetColumns.csType), Line, ControlsSheet)
           NewCell.CellValue = New CellValue("Component")
           NewCell.DataType = CellValues.String
-          NewCell.StyleIndex = CUInt(mUtil.CellFormat_ComponentHeader)
+          NewCell.StyleIndex = mUtil.CellFormat_ComponentHeader
 
           NewCell = mUtil.InsertCellInWorksheet(CInt(enumControlsWorksheetColumns.csComponent), Line, ControlsSheet)
           ' The header row shows RelativeComponentName. Text rows carry ComponentName, which the
@@ -714,7 +714,7 @@ Class clsOpenXmlStructuredFormat
           ' be swapped.
           NewCell.CellValue = New CellValue(ComponentNode.RelativeComponentName)
           NewCell.DataType = CellValues.String
-          NewCell.StyleIndex = CUInt(mUtil.CellFormat_ComponentHeader)
+          NewCell.StyleIndex = mUtil.CellFormat_ComponentHeader
 
 
           ' Merge the cells of the component header row
@@ -732,7 +732,7 @@ Class clsOpenXmlStructuredFormat
             NewCell = mUtil.InsertCellInWorksheet(ii, Line, ControlsSheet)
             NewCell.CellValue = New CellValue()
             NewCell.DataType = CellValues.String
-            NewCell.StyleIndex = CUInt(mUtil.CellFormat_ComponentHeader)
+            NewCell.StyleIndex = mUtil.CellFormat_ComponentHeader
           Next
 
           Line += 1
@@ -779,7 +779,7 @@ Class clsOpenXmlStructuredFormat
                 NewCell.CellValue = New CellValue("")
               End If
               NewCell.DataType = CellValues.String
-              NewCell.StyleIndex = CUInt(mUtil.CellFormat_LanguageText)
+              NewCell.StyleIndex = mUtil.CellFormat_LanguageText
             End If
 
             ' the language sub rows
@@ -812,7 +812,7 @@ Class clsOpenXmlStructuredFormat
               NewCell = mUtil.InsertCellInWorksheet(NextColumn, Line, ControlsSheet)
               NewCell.CellValue = New CellValue(TranslationText)
               NewCell.DataType = CellValues.String
-              NewCell.StyleIndex = CUInt(mUtil.CellFormat_LanguageText)
+              NewCell.StyleIndex = mUtil.CellFormat_LanguageText
             Next
 
             ' Add the comment
@@ -971,14 +971,14 @@ Class clsOpenXmlStructuredFormat
           NewCell = mUtil.InsertCellInWorksheet(CInt(enumSourceWorksheetColumns.csType), Line, SourceSheet)
           NewCell.CellValue = New CellValue("Component")
           NewCell.DataType = CellValues.String
-          NewCell.StyleIndex = CUInt(mUtil.CellFormat_ComponentHeader)
+          NewCell.StyleIndex = mUtil.CellFormat_ComponentHeader
 
           NewCell = mUtil.InsertCellInWorksheet(CInt(enumSourceWorksheetColumns.csComponent), Line, SourceSheet)
           ' Same split as in ExportControls: RelativeComponentName in the header row,
           ' ComponentName on text rows for the importer.
           NewCell.CellValue = New CellValue(ComponentNode.RelativeComponentName)
           NewCell.DataType = CellValues.String
-          NewCell.StyleIndex = CUInt(mUtil.CellFormat_ComponentHeader)
+          NewCell.StyleIndex = mUtil.CellFormat_ComponentHeader
 
           ' Merge the cells of the component header row
           Dim FirstColumn As String = mUtil.GetExcelColumnName(CInt(enumSourceWorksheetColumns.csComponent))
@@ -993,7 +993,7 @@ Class clsOpenXmlStructuredFormat
             NewCell = mUtil.InsertCellInWorksheet(ii, Line, SourceSheet)
             NewCell.CellValue = New CellValue()
             NewCell.DataType = CellValues.String
-            NewCell.StyleIndex = CUInt(mUtil.CellFormat_ComponentHeader)
+            NewCell.StyleIndex = mUtil.CellFormat_ComponentHeader
           Next
 
           Line += 1
@@ -1028,7 +1028,7 @@ Class clsOpenXmlStructuredFormat
                 NewCell.CellValue = New CellValue("")
               End If
               NewCell.DataType = CellValues.String
-              NewCell.StyleIndex = CUInt(mUtil.CellFormat_LanguageText)
+              NewCell.StyleIndex = mUtil.CellFormat_LanguageText
             End If
 
             ' the language sub rows
@@ -1057,7 +1057,7 @@ Class clsOpenXmlStructuredFormat
               NewCell = mUtil.InsertCellInWorksheet(NextColumn, Line, SourceSheet)
               NewCell.CellValue = New CellValue(TranslationText)
               NewCell.DataType = CellValues.String
-              NewCell.StyleIndex = CUInt(mUtil.CellFormat_LanguageText)
+              NewCell.StyleIndex = mUtil.CellFormat_LanguageText
             Next
 
             ' Add the comment

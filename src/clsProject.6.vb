@@ -256,7 +256,7 @@ Partial Friend Class clsProject
         Dim ResultStatus As ITranslation.enumTranslationStatus
         If File.Exists(MultilangResx_2) Then
             Using rr As New ResXResourceReader(MultilangResx_2, mTypeResolver)
-                Dim dict As IResourceReader = CType(rr, IResourceReader)
+                Dim dict As IResourceReader = rr
                 If dict IsNot Nothing Then
                     ' Relative file references inside the resx are resolved against the global
                     ' resx directory.
@@ -303,7 +303,7 @@ Partial Friend Class clsProject
             MultilangResx_2 = String.Format("{0}\MultiLang.{1}.resx", mGlobalResxDirectory, L.IetfTag)
             If File.Exists(MultilangResx_2) Then
                 Using rr As New ResXResourceReader(MultilangResx_2, mTypeResolver)
-                    Dim dict As IResourceReader = CType(rr, IResourceReader)
+                    Dim dict As IResourceReader = rr
                     If dict IsNot Nothing Then
                         rr.BasePath = mGlobalResxDirectory
                         rr.UseResXDataNodes = True

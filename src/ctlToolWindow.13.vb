@@ -154,7 +154,7 @@ Partial Public Class ctlToolWindow
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
                                 Case enumCopyScope.csComponent
-                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControls).FindByInternalName(CopyInfo.ComponentName)
+                                    Dim foc As clsFormOrControl = CopyInfo.MLProject.FormsAndControls.FindByInternalName(CopyInfo.ComponentName)
                                     If foc IsNot Nothing Then
                                         AllForms.Add(foc)
                                     End If
@@ -207,7 +207,7 @@ Partial Public Class ctlToolWindow
                             Dim All As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
                                 Case enumCopyScope.csComponent
-                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControls).FindByInternalName(CopyInfo.ComponentName)
+                                    Dim foc As clsFormOrControl = CopyInfo.MLProject.FormsAndControls.FindByInternalName(CopyInfo.ComponentName)
                                     If foc IsNot Nothing Then
                                         All.Add(foc)
                                     End If
@@ -232,7 +232,7 @@ Partial Public Class ctlToolWindow
                             Dim AllForms As New List(Of clsFormOrControl)
                             Select Case CopyInfo.Scope1
                                 Case enumCopyScope.csComponent
-                                    Dim foc As clsFormOrControl = DirectCast(CopyInfo.MLProject.FormsAndControls, clsFormsAndControls).FindByInternalName(CopyInfo.ComponentName)
+                                    Dim foc As clsFormOrControl = CopyInfo.MLProject.FormsAndControls.FindByInternalName(CopyInfo.ComponentName)
                                     If foc IsNot Nothing Then
                                         AllForms.Add(foc)
                                     End If

@@ -160,9 +160,9 @@ Partial Public Class ctlToolWindow
                                             ' text has one, so that texts without "&" never gain
                                             ' one.
                                             If Text.Contains("&") Then
-                                                NewText = CType(rows(0), IGdbGeneralTextsNeutralRow).TextWithAccelerator
+                                                NewText = rows(0).TextWithAccelerator
                                             Else
-                                                NewText = CType(rows(0), IGdbGeneralTextsNeutralRow).LanguageText
+                                                NewText = rows(0).LanguageText
                                             End If
 
                                             ' Trailing blanks are trimmed only when the text ends
@@ -287,9 +287,9 @@ Partial Public Class ctlToolWindow
 
                     If rows.Length > 0 Then
                         If origText.Contains("&") Then
-                            Text = CType(rows(0), IGdbGeneralTextsNeutralRow).TextWithAccelerator
+                            Text = rows(0).TextWithAccelerator
                         Else
-                            Text = CType(rows(0), IGdbGeneralTextsNeutralRow).LanguageText
+                            Text = rows(0).LanguageText
                         End If
 
                         If Text.EndsWith("     ") Then

@@ -79,7 +79,7 @@ Partial Public Class ctlToolWindow
                         Else
                             Dim ts As ITranslationStore = proj.TranslationStore
                             If ts IsNot Nothing Then
-                                sid = CInt(node.StringId)
+                                sid = node.StringId
                                 t = Nothing
                                 If IsEnabled(node.NodeType) AndAlso sid <> -1 AndAlso SelectedLanguageIetfTag.Length <> 0 Then
                                     t = ts.TranslationForIDAndLang(sid, SelectedLanguageIetfTag)

@@ -83,7 +83,7 @@ Partial Public Class ctlToolWindow
          cboProjects.Items.Add(SelectProjects)
          ' Solution.Projects is a COM collection indexed from 1 to Count.
          For i As Integer = 1 To oDte.Solution.Projects.Count
-            Dim foundProj As EnvDTE.Project = TryCast(oDte.Solution.Projects.Item(i), EnvDTE.Project)
+            Dim foundProj As EnvDTE.Project = oDte.Solution.Projects.Item(i)
             If foundProj IsNot Nothing Then
                AddProject(foundProj)
             End If

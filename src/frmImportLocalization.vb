@@ -416,7 +416,7 @@ Friend Class frmImportLocalization
                 Case "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}"
                     Dim m As Match = rx.Match(Pit.Name)
                     If m.Success AndAlso IsKnownCulture(m.Groups(1).ToString) Then
-                        Dim ietfTag As String = CStr(m.Groups(1).ToString)
+                        Dim ietfTag As String = m.Groups(1).ToString
 
                         ' Files whose tag is not a known culture are skipped by the test
                         ' above.

@@ -180,7 +180,7 @@ Friend Class frmLanguageSwitchingWeb
       ' AddCallToInitCultureFunction Function
       With mComponentList
         For i = 0 To .Count - 1
-          With CType(.Item(i), clsWebLangSwitchingCompListItem)
+          With .Item(i)
             If .Selected Then
               FormOrCtl = .FormOrControl
               ' Master pages are never changed by Add; both columns are marked false with the same
@@ -245,7 +245,7 @@ Friend Class frmLanguageSwitchingWeb
       ' RemoveCallToInitCultureProjectItem Function
       With mComponentList
         For i = 0 To .Count - 1
-          With CType(.Item(i), clsWebLangSwitchingCompListItem)
+          With .Item(i)
             If .Selected Then
               Dim DesignerPit As ProjectItem = .FormOrControl.DesignerPit
               Using Viewwrapper As New TextViewWrapper(DesignerPit, False)

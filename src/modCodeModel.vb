@@ -2460,7 +2460,7 @@ Module modCodeModel
         If Element.Kind = vsCMElement.vsCMElementVariable Then
           ' An existing field is recognised by its exact full type name, and its name is then
           ' reused for the assignment.
-          If DirectCast(TryCast(Element, CodeVariable), CodeVariable).Type.AsFullName = LocalizerType Then
+          If TryCast(Element, CodeVariable).Type.AsFullName = LocalizerType Then
             VariableExists = True
             VariableName = Element.Name
             Exit For

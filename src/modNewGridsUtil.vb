@@ -1469,15 +1469,15 @@ Module modNewGridsUtil
     ''' 30 scrolls so that row 30 is on top. An index outside the grid is ignored.
     ''' </summary>
     Friend Sub EnsureRowVisible(ByVal tgv As TreeGridView, ByVal Index As Integer)
-        If Index >= 0 AndAlso Index < CType(tgv, DataGridView).RowCount Then
+        If Index >= 0 AndAlso Index < tgv.RowCount Then
             Dim FirstRowIndex As Integer
             Dim LastRowIndex As Integer
-            FirstRowIndex = CType(tgv, DataGridView).FirstDisplayedScrollingRowIndex
-            LastRowIndex = FirstRowIndex + CType(tgv, DataGridView).DisplayedRowCount(False)
+            FirstRowIndex = tgv.FirstDisplayedScrollingRowIndex
+            LastRowIndex = FirstRowIndex + tgv.DisplayedRowCount(False)
             If Index < FirstRowIndex OrElse Index >= LastRowIndex Then
-                CType(tgv, DataGridView).FirstDisplayedScrollingRowIndex = Index
+                tgv.FirstDisplayedScrollingRowIndex = Index
                 ' The row also becomes current, but only when a scroll was needed.
-                CType(tgv, DataGridView).CurrentCell = tgv.Rows(Index).Cells(0)
+                tgv.CurrentCell = tgv.Rows(Index).Cells(0)
             End If
         End If
     End Sub

@@ -312,7 +312,6 @@ Partial Friend Class clsRcFile
         spProgressGlobal.Text = String.Format("Scanning dialogs and menus in {0}", Path.GetFileName(mFullPath))
         Log("Scanning resource file {0}", mFullPath)
 
-        ' This call added 2009-06-26 to fix bug 100
         mTemplateMap = New TwoLevelTemplateMap(mMLProject)
 
         For Each FullPath In AllFiles

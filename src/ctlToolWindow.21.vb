@@ -629,7 +629,6 @@ Partial Public Class ctlToolWindow
 
                     End If
 
-                    ' #1700
                     If MLProject.ManagedCode AndAlso MLProject.NativeSupport Then
                         If Not FormOrControl Is Nothing Then
 
@@ -691,7 +690,6 @@ Partial Public Class ctlToolWindow
                             ' Recalculate LineNumber, BottomUp sorting
                             XamlParser.SelectOrDeselectNodes(NewState, Nodes, FormOrControl)
                         End If
-                        ' #1971
                         If MLProject.AlternativeSupport OrElse _
                             MLProject.RuntimeSwitching Then
                             FormOrControl.MlUpdateControlsDirty = True

@@ -583,7 +583,7 @@ Partial Public Class ctlToolWindow
 			InitProgressBar(redundantResources.Count, String.Format(MLString.ml_string(1387, "Scanning additional resource files: {0}"), MLProject.ProjectName))
 
 			For Each foc In redundantResources
-				'Bug #779: skip the project-level resource file hosted in a web or MAUI project. They are scanned with a different mechanism for some reason
+				'Skip the project-level resource file hosted in a web or MAUI project. They are scanned with a different mechanism for some reason
 				If String.Compare(foc.MainPit.Name, "multilang.resx", ignoreCase:=True) <> 0 Then
 					ScanSingleAdditionalResourceFileGlobal(MLProject, foc)
 				End If

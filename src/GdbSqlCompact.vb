@@ -24,10 +24,10 @@ Partial Public Class GdbSqlCompact
         Return AdapterLanguages.Fill(Languages)
     End Function
 
-    Private Function Languages_Update(elrogue As IGdbLanguagesRow) As Integer Implements IGlobalDatabase.Languages_Update
+    Private Function Languages_Update(LangRow As IGdbLanguagesRow) As Integer Implements IGlobalDatabase.Languages_Update
         ' DirectCast only accepts a LanguagesRow of this dataset type; a row from another
         ' IGdbLanguagesRow implementation raises InvalidCastException.
-        Return AdapterLanguages.Update(DirectCast(elrogue, LanguagesRow))
+        Return AdapterLanguages.Update(DirectCast(LangRow, LanguagesRow))
     End Function
 
     Private Function GeneralTexts_Fill() As Integer Implements IGlobalDatabase.GeneralTexts_Fill

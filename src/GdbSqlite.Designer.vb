@@ -642,8 +642,8 @@ Public Partial Class GdbSqlite
         Return AdapterLanguages.Fill(Me.Languages)
     End Function
 
-    Private Function IGlobalDatabase_Languages_Update(elrogue As IGdbLanguagesRow) As Integer Implements IGlobalDatabase.Languages_Update
-        Return AdapterLanguages.Update(DirectCast(elrogue, LanguagesRow))
+    Private Function IGlobalDatabase_Languages_Update(LangRow As IGdbLanguagesRow) As Integer Implements IGlobalDatabase.Languages_Update
+        Return AdapterLanguages.Update(DirectCast(LangRow, LanguagesRow))
     End Function
 
     Private Function IGlobalDatabase_GeneralTexts_Fill() As Integer Implements IGlobalDatabase.GeneralTexts_Fill

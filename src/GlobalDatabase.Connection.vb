@@ -116,8 +116,8 @@ Partial Public Class GlobalDatabase
         Return AdapterLanguages.Fill(Languages)
     End Function
 
-    Private Function Languages_Update(elrogue As IGdbLanguagesRow) As Integer Implements IGlobalDatabase.Languages_Update
-        Return AdapterLanguages.Update(DirectCast(elrogue, LanguagesRow))
+    Private Function Languages_Update(LangRow As IGdbLanguagesRow) As Integer Implements IGlobalDatabase.Languages_Update
+        Return AdapterLanguages.Update(DirectCast(LangRow, LanguagesRow))
     End Function
 
     Private Function GeneralTexts_Fill() As Integer Implements IGlobalDatabase.GeneralTexts_Fill

@@ -15,14 +15,14 @@ Friend Module modEditSelLang
 
         If MLProject.ManagedCode Then
             Dim strFile As String
-            Dim PitceI As EnvDTE.ProjectItem
+            Dim Pit As EnvDTE.ProjectItem
             Dim blnUsingMLRuntime As Boolean
 
             'Set blnUsingMLRuntime = Boolean value for #if condition
             'Find #if line
             'Replace word after if in place
 
-            PitceI = Nothing
+            Pit = Nothing
             ' Kind is upper-cased so that it matches the upper-case GUIDs below.
             Select Case MLProject.Project.Kind.ToUpper
                 Case "{F184B08F-C81C-45F6-A57F-5ABD9991F28F}"
@@ -55,10 +55,10 @@ Friend Module modEditSelLang
 
             If strFile.Length > 0 Then
                 ' The item is found by file name alone; the template's folder is not used.
-                PitceI = MLProject.GetPit(Path.GetFileName(strFile))
+                Pit = MLProject.GetPit(Path.GetFileName(strFile))
             End If
 
-            If Not PitceI Is Nothing Then
+            If Not Pit Is Nothing Then
 
                 blnUsingMLRuntime = False
                 Select Case MLProject.Project.Kind.ToUpper
@@ -91,7 +91,7 @@ Friend Module modEditSelLang
 
                 End Select
 
-                Using TVW As New TextViewWrapper(PitceI, False)
+                Using TVW As New TextViewWrapper(Pit, False)
 
                     Dim CodeStart As EnvDTE.EditPoint
                     Dim Pe As EnvDTE.EditPoint
@@ -158,14 +158,14 @@ Friend Module modEditSelLang
         If MLProject.WPFProject Then
 
             Dim strFile As String
-            Dim PitceI As EnvDTE.ProjectItem
+            Dim Pit As EnvDTE.ProjectItem
             Dim blnUsingMLRuntime As Boolean
 
             'Set blnUsingMLRuntime = Boolean value for #if condition
             'Find #if line
             'Replace word after if in place
 
-            PitceI = Nothing
+            Pit = Nothing
 
             strFile = ""
             Select Case MLProject.ProgrammingLanguage
@@ -177,10 +177,10 @@ Friend Module modEditSelLang
 
             ' Other languages leave strFile empty, so nothing is edited.
             If HasContent(strFile) Then
-                PitceI = MLProject.GetPit(Path.GetFileName(strFile))
+                Pit = MLProject.GetPit(Path.GetFileName(strFile))
             End If
 
-            If Not PitceI Is Nothing Then
+            If Not Pit Is Nothing Then
 
                 blnUsingMLRuntime = False
 
@@ -195,7 +195,7 @@ Friend Module modEditSelLang
                     End If
                 Next Ref
 
-                Using TVW As New TextViewWrapper(PitceI, False)
+                Using TVW As New TextViewWrapper(Pit, False)
 
                     Dim CodeStart As EnvDTE.EditPoint
                     Dim Pe As EnvDTE.EditPoint

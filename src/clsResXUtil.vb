@@ -837,9 +837,9 @@ Friend Class clsResXUtil
                                         resXReaderWithOriginalData.UseResXDataNodes = True
                                         Dim dic As IDictionaryEnumerator = irResXReaderWithOriginalData.GetEnumerator
                                         While dic.MoveNext()
-                                            Dim ratedResource As DictionaryEntry = CType(dic.Current, DictionaryEntry)
-                                            If Not writtenResources.Contains(ratedResource.Key.ToString) Then
-                                                Dim dataNode As ResXDataNode = CType(ratedResource.Value, ResXDataNode)
+                                            Dim originalResource As DictionaryEntry = CType(dic.Current, DictionaryEntry)
+                                            If Not writtenResources.Contains(originalResource.Key.ToString) Then
+                                                Dim dataNode As ResXDataNode = CType(originalResource.Value, ResXDataNode)
                                                 Dim copyDataNode As Boolean = True
                                                 ' A backup string entry is dropped when
                                                 ' CleanUpResourceStrings is set or its name is in
@@ -1026,9 +1026,9 @@ Friend Class clsResXUtil
                                 resXReaderWithOriginalData.UseResXDataNodes = True
                                 Dim dic As IDictionaryEnumerator = irResXReaderWithOriginalData.GetEnumerator
                                 While dic.MoveNext()
-                                    Dim ratedResource As DictionaryEntry = CType(dic.Current, DictionaryEntry)
-                                    If Not writtenResources.Contains(CStr(ratedResource.Key)) Then
-                                        Dim dataNode As ResXDataNode = CType(ratedResource.Value, ResXDataNode)
+                                    Dim originalResource As DictionaryEntry = CType(dic.Current, DictionaryEntry)
+                                    If Not writtenResources.Contains(CStr(originalResource.Key)) Then
+                                        Dim dataNode As ResXDataNode = CType(originalResource.Value, ResXDataNode)
 
                                         If dataNode.FileRef IsNot Nothing AndAlso dataNode.FileRef.FileName.StartsWith(bakDirectory) Then
                                             'Adjust file ref to the new directory the ResX file is written to

@@ -73,7 +73,7 @@ Partial Friend Class clsRcFile
             Exit Sub
         End If
 
-        Dim six As String = mMLProject.OriginalIetfTag
+        Dim OriginalIetfTag As String = mMLProject.OriginalIetfTag
 
         Dim srA As StreamReader
         Dim swR As StreamWriter
@@ -157,7 +157,7 @@ Partial Friend Class clsRcFile
                     End If
                     ' The root file keeps the original-language blocks and the blocks without a
                     ' culture.
-                    If CiName = six OrElse String.IsNullOrEmpty(CiName) Then
+                    If CiName = OriginalIetfTag OrElse String.IsNullOrEmpty(CiName) Then
                         ' original language also goes to root
                         swR.WriteLine(lineIn)
                     End If

@@ -578,11 +578,11 @@ Partial Public Class ctlToolWindow
 			MLProject.RemoveNodesFromStringIDIndex(MLProject.RootNodeResources.Nodes)
 			MLProject.RootNodeResources.Nodes.Clear()
 			' Snapshot of the global resources; its count is the progress total.
-			Dim redundantResources = MLProject.FormsAndControls.GlobalResources.ToList()
+			Dim globalResources = MLProject.FormsAndControls.GlobalResources.ToList()
 			' scan all additional resource files
-			InitProgressBar(redundantResources.Count, String.Format(MLString.ml_string(1387, "Scanning additional resource files: {0}"), MLProject.ProjectName))
+			InitProgressBar(globalResources.Count, String.Format(MLString.ml_string(1387, "Scanning additional resource files: {0}"), MLProject.ProjectName))
 
-			For Each foc In redundantResources
+			For Each foc In globalResources
 				'Skip the project-level resource file hosted in a web or MAUI project. They are scanned with a different mechanism for some reason
 				If String.Compare(foc.MainPit.Name, "multilang.resx", ignoreCase:=True) <> 0 Then
 					ScanSingleAdditionalResourceFileGlobal(MLProject, foc)

@@ -249,13 +249,13 @@ Partial Friend Class clsProject
     ''' </summary>
     Private Sub ImportMissingMultiLangResources()
 
-        Dim MultilangResx_1 As String = "MultiLang.resx"
-        Dim MultilangResx_2 As String = mGlobalResxDirectory & "\" & MultilangResx_1
+        Dim MultilangResxName As String = "MultiLang.resx"
+        Dim MultilangResxPath As String = mGlobalResxDirectory & "\" & MultilangResxName
         Dim ResultText As String = Nothing
         Dim AddStatus As ITranslationStore.AddTranslationStatus
         Dim ResultStatus As ITranslation.enumTranslationStatus
-        If File.Exists(MultilangResx_2) Then
-            Using rr As New ResXResourceReader(MultilangResx_2, mTypeResolver)
+        If File.Exists(MultilangResxPath) Then
+            Using rr As New ResXResourceReader(MultilangResxPath, mTypeResolver)
                 Dim dict As IResourceReader = rr
                 If dict IsNot Nothing Then
                     ' Relative file references inside the resx are resolved against the global
@@ -300,9 +300,9 @@ Partial Friend Class clsProject
         ' The per-language pass runs after the neutral one. IDs already created above therefore
         ' keep the comment from the neutral file.
         For Each L As ILanguage In mTranslationStore.AllLanguages
-            MultilangResx_2 = String.Format("{0}\MultiLang.{1}.resx", mGlobalResxDirectory, L.IetfTag)
-            If File.Exists(MultilangResx_2) Then
-                Using rr As New ResXResourceReader(MultilangResx_2, mTypeResolver)
+            MultilangResxPath = String.Format("{0}\MultiLang.{1}.resx", mGlobalResxDirectory, L.IetfTag)
+            If File.Exists(MultilangResxPath) Then
+                Using rr As New ResXResourceReader(MultilangResxPath, mTypeResolver)
                     Dim dict As IResourceReader = rr
                     If dict IsNot Nothing Then
                         rr.BasePath = mGlobalResxDirectory

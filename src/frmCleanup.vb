@@ -148,7 +148,7 @@ Public Class frmCleanup
                 ' so each entry needs at least one project.
                 Dim IetfLanguage As String = UsedInfoForLang.ProjectList(0).OriginalIetfTag
                 Dim ts As ITranslationStore = UsedInfoForLang.TransStore
-                Dim OppList As ICollection(Of ITranslation) = ts.TranslationsForLang(IetfLanguage, ITranslationStore.SortTranslations.stStringIDAscending)
+                Dim OriginalTranslations As ICollection(Of ITranslation) = ts.TranslationsForLang(IetfLanguage, ITranslationStore.SortTranslations.stStringIDAscending)
                 ' This joins the project names with commas, for example "ProjA,ProjB", for the
                 ' Projects column.
                 Dim ProjectString As String = ""
@@ -160,11 +160,11 @@ Public Class frmCleanup
                     End If
                 Next
 
-                For Each Opp As ITranslation In OppList
+                For Each Translation As ITranslation In OriginalTranslations
                     ' Only translations whose ID is not marked as used in this store are offered
                     ' for deletion.
-                    If Not UsedInfoForLang.UsedIDs(Opp.ID) Then
-                        mBlTranslations.Add(New clsBooleanAndTranslation(Opp, ts, ProjectString))
+                    If Not UsedInfoForLang.UsedIDs(Translation.ID) Then
+                        mBlTranslations.Add(New clsBooleanAndTranslation(Translation, ts, ProjectString))
                     End If
                 Next
             Next

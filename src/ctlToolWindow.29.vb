@@ -28,8 +28,7 @@ Partial Public Class ctlToolWindow
       Dim ModuleIsIgnored As Boolean = MLProject.ProjectInfo.IsIgnoredModule ( ComponentName )
       Result = FindOrCreateEmptyComponentNode ( MLProject.RootNodeResources.Nodes, ComponentName, cf,
                                                 Function ( ) 
-                                                  Dim NewNode = New clsLanguageGridRow ( enumNodeType.ntMainResourceFile, MLProject, ComponentName, ComponentName, cf, Nothing )
-                                                  Return NewNode
+                                                  Return New clsLanguageGridRow ( enumNodeType.ntMainResourceFile, MLProject, ComponentName, ComponentName, cf, Nothing )
                                                               End Function)
       Result.AspNetCoreResx = IsAspCore
       Result.ClassName = ClassName

@@ -452,8 +452,7 @@ Friend Class frmGlobalTranslations
   '=== Return the key string
   Private Function KeyString(ByVal Index As Integer) As String
     ' Names are zero-padded to three digits, so index 7 gives "Search007".
-    Dim ThisKeyString As String = "Search" & Format(Index, "000")
-    Return ThisKeyString
+    Return "Search" & Format(Index, "000")
   End Function
 
   '=== Search the grid

@@ -1333,8 +1333,7 @@ UtfCheckDone:
                             ""auth_provider_x509_cert_url"": ""https://www.googleapis.com/oauth2/v1/certs"",
                             ""client_x509_cert_url"": ""https://www.googleapis.com/robot/v1/metadata/x509/YOUR_SERVICE_ACCOUNT%40YOUR_PROJECT_ID.iam.gserviceaccount.com""
                           }")
-        Dim GTranslateClient As TranslationClient = TranslationClient.Create(Google.Apis.Auth.OAuth2.GoogleCredential.FromJson(js.Value))
-        Return GTranslateClient
+        Return TranslationClient.Create(Google.Apis.Auth.OAuth2.GoogleCredential.FromJson(js.Value))
     End Function
 
     ' OLE Shortcuts
@@ -1356,8 +1355,7 @@ UtfCheckDone:
         End Function
 
         Public Shared Function Convert(Image As Drawing.Image) As stdole.IPictureDisp
-            Dim Pic As stdole.IPictureDisp = CType(System.Windows.Forms.AxHost.GetIPictureFromPicture(Image), stdole.IPictureDisp)
-            Return Pic
+            Return CType(System.Windows.Forms.AxHost.GetIPictureFromPicture(Image), stdole.IPictureDisp)
         End Function
 
         Public Shared Function ToOLEFont(f As Drawing.Font) As stdole.StdFont

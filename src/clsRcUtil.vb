@@ -170,7 +170,7 @@ Class clsRcUtil
             Dim CurrentMinStringId As Integer = mRcFiles.Item(0).MinStringID
 
             ' If first .rc file has MinStringId unset, set it to same as normal managed projects.
-            If CurrentMinStringId = 65536 Then
+            If CurrentMinStringId = clsRcFile.UNDEFINED_STRING_ID Then
                 CurrentMinStringId = 128
                 mRcFiles.Item(0).MinStringID = CurrentMinStringId
             End If
@@ -183,7 +183,7 @@ Class clsRcUtil
                 ' If MinStringId is still unset for this .rc file, set it to
                 ' 4096 above the previous one.  Also round it down to a
                 ' multiple of 16 as required by .rc file string tables.
-                If NextMinStringId = 65536 Then
+                If NextMinStringId = clsRcFile.UNDEFINED_STRING_ID Then
                     NextMinStringId = CurrentMinStringId + 4096
                     mRcFiles.Item(i + 1).MinStringID = NextMinStringId
                 End If

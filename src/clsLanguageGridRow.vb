@@ -150,11 +150,11 @@ Friend Class clsLanguageGridRow
       ' enabled over disabled. Other types keep their ImageIndex.
       If IsTranslatable(mNodeType) Then
         If IsRequired(mNodeType) Then
-          ImageIndex = 108
+          ImageIndex = enumToolbarImages.tiCheckedDisabled
         ElseIf IsEnabled(mNodeType) Then
-          ImageIndex = 89
+          ImageIndex = enumToolbarImages.tiChecked
         Else
-          ImageIndex = 88
+          ImageIndex = enumToolbarImages.tiUnchecked
         End If
       End If
       ' The base row is hidden only when nothing is pending, translation is disabled and at least

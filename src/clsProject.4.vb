@@ -745,7 +745,7 @@ Partial Friend Class clsProject
 
             FileNode = New clsLanguageGridRow(enumNodeType.ntComponent, Me, Component, Component, file, Nothing)
 
-            FileNode.ImageIndex = 87
+            FileNode.ImageIndex = enumToolbarImages.tiClosedFolder
             FileNode.ClassName = ClassName
 
             ' The new node is inserted alphabetically rather than appended, so the grid stays

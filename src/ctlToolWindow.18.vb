@@ -299,13 +299,13 @@ Partial Public Class ctlToolWindow
         ComponentNode.OriginalText = ""
         Select Case foc.UiType
             Case enumFormOrControl.WebPage
-                ComponentNode.ImageIndex = 83
+                ComponentNode.ImageIndex = enumToolbarImages.tiWebPage
             Case enumFormOrControl.WebControl
-                ComponentNode.ImageIndex = 82
+                ComponentNode.ImageIndex = enumToolbarImages.tiWebControl
             Case enumFormOrControl.MasterPage
-                ComponentNode.ImageIndex = 84
+                ComponentNode.ImageIndex = enumToolbarImages.tiMasterPage
             Case Else
-                ComponentNode.ImageIndex = 87
+                ComponentNode.ImageIndex = enumToolbarImages.tiClosedFolder
         End Select
 
         ' The cached current language is restored before any child rows are built, because the

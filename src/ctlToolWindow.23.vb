@@ -433,7 +433,7 @@ Partial Public Class ctlToolWindow
 
         ' Every other node type has already returned above, so only the three container types
         ' reach this icon change.
-        node.ImageIndex = 87
+        node.ImageIndex = enumToolbarImages.tiClosedFolder
     End Sub
 
     ''' <summary>
@@ -450,7 +450,7 @@ Partial Public Class ctlToolWindow
                 Return
         End Select
 
-        node.ImageIndex = 86
+        node.ImageIndex = enumToolbarImages.tiOpenFolder
     End Sub
 
     ''' <summary>

@@ -127,7 +127,7 @@ Partial Public Class ctlToolWindow
                                 '-- ignore within controls tree --
                                 MyNode = FindComponentInControlsTreeByInternalName(MyProject, FileToSet)
                                 If Not MyNode Is Nothing Then
-                                    MyNode.ImageIndex = 93
+                                    MyNode.ImageIndex = enumToolbarImages.tiNoEntry
                                     ' Ignored modules stay visible, with the ignored image, unless
                                     ' the setting hides them.
                                     MyNode.IsHidden = AddInSettings.HideIgnoredModules
@@ -135,13 +135,13 @@ Partial Public Class ctlToolWindow
                                 '-- ignore within source code tree --
                                 MyNode = FindComponentInSourceTreeByInternalName(MyProject, FileToSet)
                                 If Not MyNode Is Nothing Then
-                                    MyNode.ImageIndex = 93
+                                    MyNode.ImageIndex = enumToolbarImages.tiNoEntry
                                     MyNode.IsHidden = AddInSettings.HideIgnoredModules
                                 End If
                                 '-- ignore within resources tree --
                                 MyNode = FindComponentInResourcesTreeByInternalName(MyProject, FileToSet)
                                 If Not MyNode Is Nothing Then
-                                    MyNode.ImageIndex = 93
+                                    MyNode.ImageIndex = enumToolbarImages.tiNoEntry
                                     MyNode.IsHidden = AddInSettings.HideIgnoredModules
                                 End If
                             Else

@@ -34,7 +34,7 @@ Partial Public Class ctlToolWindow
       Result.ClassName = ClassName
       Result.Collapse()
       If ModuleIsIgnored Then
-        Result.ImageIndex = 93
+        Result.ImageIndex = enumToolbarImages.tiNoEntry
         Result.IsHidden = AddInSettings.HideIgnoredModules
       Else
         Dim PreviousComments As New Dictionary ( Of String, String )

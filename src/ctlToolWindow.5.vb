@@ -230,7 +230,7 @@ Partial Public Class ctlToolWindow
         Dim sn As clsSourceNode = FindOrCreateEmptyComponentNode(prj.RootNodeSource.Nodes, ComponentName, cf, Function() New clsSourceNode(enumNodeType.ntSourceFile, prj, ComponentName, ComponentName, cf))
 
         If IsIgnored Then
-            sn.ImageIndex = 93
+            sn.ImageIndex = enumToolbarImages.tiNoEntry
             sn.IsHidden = AddInSettings.HideIgnoredModules
             SetProgressBar(ProgressBase + ProgressSteps)
             Return sn

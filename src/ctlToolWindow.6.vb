@@ -189,7 +189,7 @@ Partial Public Class ctlToolWindow
 			InsertNodeAlphabetically(ControlsRoot.Nodes, BaseNode)
 		End If
 
-		BaseNode.ImageIndex = 93
+		BaseNode.ImageIndex = enumToolbarImages.tiNoEntry
 		' Whether an ignored module shows depends on the setting at the moment it is ignored.
 		BaseNode.IsHidden = AddInSettings.HideIgnoredModules
 

@@ -42,7 +42,7 @@ Partial Public Class ctlToolWindow
                     End If
                 End If
             End If
-        ElseIf e.ColumnIndex >= 4 AndAlso e.RowIndex >= 0 Then
+        ElseIf e.ColumnIndex >= enumTgvColumns.FirstLanguage AndAlso e.RowIndex >= 0 Then
             Dim ol As clsDgvLanguageTextColumn = TryCast(gv.Columns(e.ColumnIndex), clsDgvLanguageTextColumn)
             Dim cl As clsDgvLanguageTextCell = TryCast(cell, clsDgvLanguageTextCell)
 
@@ -205,7 +205,7 @@ Partial Public Class ctlToolWindow
                     e.Cancel = True
                 ElseIf Not IsEnabled(node.NodeType) Then
                     e.Cancel = True
-                ElseIf e.ColumnIndex >= 4 AndAlso e.ColumnIndex <> gCommentCol Then
+                ElseIf e.ColumnIndex >= enumTgvColumns.FirstLanguage AndAlso e.ColumnIndex <> gCommentCol Then
                     If gdb Is Nothing Then
                         ShowTip(ml_string(954, "Translation Memory not available. Check configuration of global database."))
                     Else
@@ -220,7 +220,7 @@ Partial Public Class ctlToolWindow
 
     Private Sub tgv_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles tgvControls.CellContentClick, tgvSource.CellContentClick, tgvResources.CellContentClick
         Try
-            If e.ColumnIndex = 0 Then
+            If e.ColumnIndex = enumTgvColumns.Hidden Then
                 If mUIEnabled And ActiveProjects.Count > 0 Then
                     Dim tv As TreeGridView = CType(sender, TreeGridView)
                     Dim node As clsLanguageGridRow = TryCast(tv.GetNodeForVirtualIndex(e.RowIndex), clsLanguageGridRow)
@@ -247,7 +247,7 @@ Partial Public Class ctlToolWindow
                         End If
                     End If
                 End If
-            ElseIf e.ColumnIndex = 3 Then
+            ElseIf e.ColumnIndex = enumTgvColumns.Flags Then
                 If mUIEnabled And ActiveProjects.Count > 0 Then
                     Dim tgv As TreeGridView = CType(sender, TreeGridView)
                     Dim node As clsLanguageGridRow = CType(tgv.GetNodeForVirtualIndex(e.RowIndex), clsLanguageGridRow)
@@ -267,7 +267,7 @@ Partial Public Class ctlToolWindow
 
     Private Sub tgv_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles tgvControls.CellEndEdit, tgvSource.CellEndEdit, tgvResources.CellEndEdit
         Try
-            If e.ColumnIndex >= 4 AndAlso e.ColumnIndex <> gCommentCol Then
+            If e.ColumnIndex >= enumTgvColumns.FirstLanguage AndAlso e.ColumnIndex <> gCommentCol Then
                 Dim proj As clsProject = Nothing
                 Dim node As clsLanguageGridRow = Nothing
                 Dim LangCell As clsDgvLanguageTextCell = Nothing
@@ -323,14 +323,14 @@ Partial Public Class ctlToolWindow
     End Sub
 
     Private Sub tgv_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles tgvControls.CellPainting, tgvSource.CellPainting, tgvResources.CellPainting
-        ' RowIndex -1 is the header. Column 3's header is drawn without its text and shows a
+        ' RowIndex -1 is the header. The flags column's header is drawn without its text and shows a
         ' 16-pixel image centred by the -8 offsets: a cell 24 wide at X 100 puts the image at X
         ' 104.
-        If e.RowIndex = -1 AndAlso e.ColumnIndex = 3 Then
+        If e.RowIndex = -1 AndAlso e.ColumnIndex = enumTgvColumns.Flags Then
             ' Paint the cell without its content
             e.Paint(e.ClipBounds, DataGridViewPaintParts.All And Not DataGridViewPaintParts.ContentForeground)
             ' Find image index for current cell
-            Dim imageIndex As Integer = 90
+            Dim imageIndex As Integer = enumToolbarImages.tiFlag
             ' Draw image
             e.Graphics.DrawImageUnscaled(ilToolbar.Images(imageIndex), e.CellBounds.X + e.CellBounds.Width / 2 - 8, e.CellBounds.Y + e.CellBounds.Height / 2 - 8)
             ' Mark paint event as handled
@@ -363,7 +363,7 @@ Partial Public Class ctlToolWindow
                     proj = node.MLProject
                     If proj Is Nothing Then Exit Sub
 
-                    If e.ColumnIndex = 1 Then
+                    If e.ColumnIndex = enumTgvColumns.Name Then
                         If gv Is tgvResources Then
                             If Not String.IsNullOrEmpty(s) Then
                                 Dim ResourceMap As Dictionary(Of String, Dictionary(Of String, clsResourceString)) = proj.NamespaceResourceMap
@@ -432,7 +432,7 @@ Partial Public Class ctlToolWindow
                                 End If
                             End If
                         End If
-                    ElseIf e.ColumnIndex >= 4 Then
+                    ElseIf e.ColumnIndex >= enumTgvColumns.FirstLanguage Then
                         Dim lc As clsDgvLanguageTextCell = Nothing
                         Dim LangColumn As clsDgvLanguageTextColumn = Nothing
                         Try

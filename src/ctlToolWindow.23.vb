@@ -79,15 +79,15 @@ Partial Public Class ctlToolWindow
 
             ' Is this a column for a language (not the comment column)?
             If e.Button = System.Windows.Forms.MouseButtons.Right AndAlso
-               hit.ColumnIndex >= 4 AndAlso
+               hit.ColumnIndex >= enumTgvColumns.FirstLanguage AndAlso
                hit.ColumnIndex <> gCommentCol Then
                 bLanguageColumn = True
             ElseIf MouseClickNode IsNot Nothing AndAlso modGlobal.IsTranslatable(MouseClickNode.NodeType) Then
                 ' A right-click on the first column shows the sun/moon menu
                 If e.Button = System.Windows.Forms.MouseButtons.Right AndAlso
-                   hit.ColumnIndex = 0 Then
+                   hit.ColumnIndex = enumTgvColumns.Hidden Then
                     bOnSunMoon = True
-                ElseIf hit.ColumnIndex = 1 Then
+                ElseIf hit.ColumnIndex = enumTgvColumns.Name Then
                     Dim nodeCell As TreeGridCell = TryCast(MouseClickCell, TreeGridCell)
                     If nodeCell IsNot Nothing Then
                         ' The check box menu is only used when the click landed on the node's

@@ -262,8 +262,8 @@ Friend Class frmOpenDocumentImport
                                         ' is added only if at least one of this project's rows has
                                         ' text in its column. This keeps projects from gaining
                                         ' empty languages.
-                                        For Each projectionRowInMultiProjectName As Integer In item.Value
-                                            r = mTable.RowCollection.Item(projectionRowInMultiProjectName)
+                                        For Each lineNumberInExcelSheet As Integer In item.Value
+                                            r = mTable.RowCollection.Item(lineNumberInExcelSheet)
                                             cellContent = SimpleTextFromCellOnRow(r, lst.ExcelColumn)
                                             If cellContent.Length > 0 Then
                                                 newLanguageFromSheet = True

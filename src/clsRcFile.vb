@@ -385,7 +385,7 @@ Partial Friend Class clsRcFile
         Dim ResourceName As String
         Dim SecondTokenString As String
         Dim TokenAsNumber As Integer
-        Dim ResourceIDOkay As Boolean, LCIDMatchPermutation As Boolean
+        Dim ResourceIDOkay As Boolean, IdFromSymbol As Boolean
         Dim TextTokens As String()
         Dim MlPdb As ITranslationStore = mMLProject.TranslationStore
         Dim OriginalString As String = Nothing
@@ -601,7 +601,7 @@ Partial Friend Class clsRcFile
                                         If StringTableEncountered Then
                                             ' We can now start reading strings...
                                             ResourceName = TextTokens(0)
-                                            LCIDMatchPermutation = False
+                                            IdFromSymbol = False
 
                                             If TextTokens.Length > 1 Then
                                                 SecondTokenString = TextTokens(1)
@@ -649,7 +649,7 @@ Partial Friend Class clsRcFile
                                                 If mResourceHSymbols.ContainsKey(ResourceName) Then
                                                     TokenAsNumber = mResourceHSymbols(ResourceName)
                                                     ResourceIDOkay = True
-                                                    LCIDMatchPermutation = True
+                                                    IdFromSymbol = True
                                                 Else
                                                     Log("Unknown resource symbol {0}", ResourceName)
                                                 End If
@@ -674,7 +674,7 @@ Partial Friend Class clsRcFile
                                                 ' The symbol name is stored only when the ID came
                                                 ' from a symbol. A numeric ID leaves any existing
                                                 ' resource name unchanged.
-                                                If LCIDMatchPermutation Then
+                                                If IdFromSymbol Then
                                                     mMLProject.TranslationStore.SetResourceName(TokenAsNumber, ResourceName)
                                                 End If
 

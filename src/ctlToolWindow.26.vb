@@ -224,10 +224,10 @@ Partial Public Class ctlToolWindow
                 ElseIf Not FAC Is Nothing AndAlso FAC.UiType = enumFormOrControl.GlobalResourceFile Then
                     ScanSingleAdditionalResourceFileGlobal(MyProject, FAC)
                 ElseIf Not FAC Is Nothing AndAlso FAC.UiType = enumFormOrControl.AspCoreResourceFile Then
-                    Dim lazyRow = ScanSingleAdditionalResourceFileAspCore(MyProject, FAC.MainFile)
+                    Dim ComponentResourcesNode = ScanSingleAdditionalResourceFileAspCore(MyProject, FAC.MainFile)
 
                     ' mark ResourceNodes as 'Required', if Necessary
-                    modNewGridsUtil.MarkRequiredResourcesAspNetCore2(MyProject, lazyRow)
+                    modNewGridsUtil.MarkRequiredResourcesAspNetCore2(MyProject, ComponentResourcesNode)
                 Else
                     Dim MyFile = MyProject.FormsAndControls.Files.FindByInternalName(MouseClickNode.ComponentName)
                     If Not MyFile Is Nothing Then

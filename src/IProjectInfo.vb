@@ -80,7 +80,7 @@ Interface IProjectInfo
     Sub SetResourceName(ByVal PropRow As IControlProperty, ByVal ResourceName As String)
     Sub SetHidden(ByVal PropRow As IControlProperty, ByVal Hidden As Boolean)
 
-    Sub SetName(ByVal PropRow As IControlProperty, ByVal ResourceName As String)
+    Sub SetName(ByVal PropRow As IControlProperty, ByVal Name As String)
 
     ''' <summary>
     ''' RenameComponent renames a whole component, while RenameControl works inside one named

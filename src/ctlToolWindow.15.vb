@@ -592,13 +592,13 @@ SkipClass:
                                                     ByVal FullName As String, ByVal CplrName As String, ByVal ExtendedProp As Boolean, ByVal ItemLevel As Integer, ByVal Text As String)
 
 
-        Dim IsDisabled As Boolean = False
-        Dim InDb As Boolean = False
-        Dim MissingTranslations As Boolean = False
+        Dim Hidden As Boolean = False
+        Dim Selected As Boolean = False
+        Dim InProjectDB As Boolean = False
         Dim StringIdX As Integer = -1
 
         Dim InternalName As String = foc.InternalName
-        StringIdX = modDbUtil.GetStringIDForProperty(foc.MLProject, InternalName, FullName, InDb, IsDisabled, MissingTranslations)
+        StringIdX = modDbUtil.GetStringIDForProperty(foc.MLProject, InternalName, FullName, Selected, Hidden, InProjectDB)
 
         ' Nothing is added when the database has no id and there is no text.
         If StringIdX <> -1 OrElse Not String.IsNullOrEmpty(Text) Then
@@ -613,26 +613,26 @@ SkipClass:
                 End If
             Next
 
-            ' The database is written only when an original language is defined, no translations
-            ' are flagged missing and the text is not empty. Otherwise InDb keeps the lookup
+            ' The database is written only when the property is not yet in the project database, an
+            ' original language is defined and the text is not empty. Otherwise Selected keeps the lookup
             ' result and picks the node type.
-            If Not MissingTranslations AndAlso foc.MLProject.OriginalLanguageDefined AndAlso Not String.IsNullOrEmpty(Text) Then
+            If Not InProjectDB AndAlso foc.MLProject.OriginalLanguageDefined AndAlso Not String.IsNullOrEmpty(Text) Then
                 StringIdX = modDbUtil.GetOrCreateStringIdForProperty(foc.MLProject, InternalName, FullName, ResName2, Text)
                 modDbUtil.MarkDirtyLanguages(foc.MLProject, foc, StringIdX)
-                InDb = True
+                Selected = True
             End If
 
             Dim PropertyNodeType As enumNodeType
-            ' Extended versus simple comes from the caller; InDb decides whether the disabled
+            ' Extended versus simple comes from the caller; Selected decides whether the disabled
             ' variant is used.
             If ExtendedProp Then
-                If InDb Then
+                If Selected Then
                     PropertyNodeType = enumNodeType.ntExtendedProperty
                 Else
                     PropertyNodeType = enumNodeType.ntExtendedPropertyDisabled
                 End If
             Else
-                If InDb Then
+                If Selected Then
                     PropertyNodeType = enumNodeType.ntSimpleProperty
                 Else
                     PropertyNodeType = enumNodeType.ntSimplePropertyDisabled
@@ -645,8 +645,8 @@ SkipClass:
             CompNode.Nodes.Add(PropertyNode)
 
             PropertyNode.OriginalText = Text
-            ' A string disabled in the database shows as a hidden node.
-            PropertyNode.IsHidden = IsDisabled
+            ' A property hidden in the database shows as a hidden node.
+            PropertyNode.IsHidden = Hidden
             PropertyNode.FullName = FullName
             PropertyNode.StringId = StringIdX
             PropertyNode.SimpleName = PropName

@@ -25,8 +25,8 @@ Partial Public Class ctlToolWindow
         Dim Name As String
 
         Dim Culture As MyCultureInfo
-        Dim Disabled As Boolean = False
-        Dim ReadOnlyProperty As Boolean = False
+        Dim Selected As Boolean = False
+        Dim InProjectDB As Boolean = False
         Dim Hidden As Boolean = False
         Dim newNodeType As enumNodeType = enumNodeType.ntUndefined
         Dim ComponentName As String = foc.InternalName
@@ -40,7 +40,7 @@ Partial Public Class ctlToolWindow
             Case enumAspNodeType.Text
                 Name = MLString.ml_string(1057, "Static text")
                 newNodeType = enumNodeType.ntHtmlStringDisabled
-                Disabled = False
+                Selected = False
                 node = New clsHtmlNode(newNodeType, prj, Name, ComponentName, foc.MainFile, hni)
                 ComponentNode.Nodes.Add(node)
 
@@ -93,7 +93,7 @@ Partial Public Class ctlToolWindow
                     Dim ssi As SubStringInfo = hni.ScriptNodes(0)
                     newNodeType = enumNodeType.ntHtmlStringResource
                     Name = MLString.ml_string(1057, "Static text")
-                    Disabled = True
+                    Selected = True
                     node = New clsHtmlNode(newNodeType, prj, Name, ComponentName, foc.MainFile, hni)
                     ComponentNode.Nodes.Add(node)
 
@@ -147,11 +147,11 @@ Partial Public Class ctlToolWindow
                 node.OriginalText = hni.Text
                 If IsTranslatable(newNodeType) Then
                     If hni.DatabaseNameValid Then
-                        StringId = GetStringIDForProperty(prj, ComponentName, hni.DatabaseName, Disabled, Hidden, ReadOnlyProperty)
+                        StringId = GetStringIDForProperty(prj, ComponentName, hni.DatabaseName, Selected, Hidden, InProjectDB)
                     Else
                         ' Without a valid database name no id is looked up, so StringId stays -1
                         ' unless the resource lookup below creates one.
-                        Disabled = False
+                        Selected = False
                     End If
                     ' OldID records whether the id existed before resource import. A value of -1
                     ' means the id is new, so resource text may fill every language. Otherwise
@@ -224,10 +224,10 @@ Partial Public Class ctlToolWindow
                         End If
                     End If
 
-                    ' The Disabled flag decides both the node type's enabled flag and the string
+                    ' The Selected flag decides both the node type's enabled flag and the string
                     ' type written back to the parse info, which later decides how the string is
                     ' treated.
-                    If Disabled Then
+                    If Selected Then
                         SetEnabled(newNodeType)
                         hni.StringType = enumHtmlStringType.Translate
                     Else

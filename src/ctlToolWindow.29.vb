@@ -94,16 +94,16 @@ Partial Public Class ctlToolWindow
                     Dim OriginalText As String = Ent.Value
                     Dim StringId As Integer = -1
                     Dim IsHidden As Boolean = False
-                    Dim SeemsOK As Boolean = False
+                    Dim InProjectDB As Boolean = False
                     Dim ResourceEnabled As Boolean = False
                     Dim FullName As String = ResourceName
                     ' Every string resource that passes the ">>" filter is recorded, even when no
                     ' row is created for it. The pruning below relies on this set.
                     PreviousNames.Add ( ResourceName )
-                    StringId = GetStringIDForProperty ( MLProject, ComponentName, FullName, ResourceEnabled, IsHidden, SeemsOK )
+                    StringId = GetStringIDForProperty ( MLProject, ComponentName, FullName, ResourceEnabled, IsHidden, InProjectDB )
                     ' A new ID is only created when an original language is defined and the text
                     ' is non-empty. Otherwise StringId keeps whatever the lookup returned.
-                    If Not SeemsOK Then
+                    If Not InProjectDB Then
                       If MLProject.OriginalLanguageDefined AndAlso Not String.IsNullOrEmpty ( OriginalText ) Then
                         StringId = GetOrCreateStringIdForProperty ( MLProject, ComponentName, FullName, ResourceName, OriginalText )
                         MarkDirty ( StringId )

@@ -34,7 +34,7 @@ Partial Public Class ctlToolWindow
         Dim ValueMayDiffer As Boolean
         Dim StringId As Integer
         Dim IsHidden As Boolean = False
-        Dim Dirty As Boolean = False
+        Dim Selected As Boolean = False
         Dim Exists As Boolean = False
         Dim CollectionIndex As String
         Dim IetfTag = foc.InternalName
@@ -85,7 +85,7 @@ Partial Public Class ctlToolWindow
                     ' original-language text, so a value equal to the text keeps the generated
                     ' name.
                     If Info.ScanResourceNames Then
-                        Dim CtrlProp = GetStringIDForProperty(prj, IetfTag, FullNameDot, Dirty, IsHidden, Exists, StringId)
+                        Dim CtrlProp = GetStringIDForProperty(prj, IetfTag, FullNameDot, Selected, IsHidden, Exists, StringId)
                         sVal = GetLangTextForCtrl(prj.TranslationStore, StringId, prj.OriginalIetfTag)
                         Dim ResName As String = CStr(pdController.GetValue(Ctrl))
                         If ResName IsNot Nothing AndAlso ResName.Length > 0 Then
@@ -109,7 +109,7 @@ Partial Public Class ctlToolWindow
                             sVal = ml_string(247, "Error")
                             ValueMayDiffer = True
                         End Try
-                        StringId = GetStringIDForProperty(prj, IetfTag, FullNameDot, Dirty, IsHidden, Exists)
+                        StringId = GetStringIDForProperty(prj, IetfTag, FullNameDot, Selected, IsHidden, Exists)
                     End If
                     ' A property gets a node only if it already has a stored string or a non-empty
                     ' value now. Empty, unknown properties are skipped.
@@ -147,7 +147,7 @@ Partial Public Class ctlToolWindow
 
                         SimpleProp.OriginalText = sVal
                         If ValueMayDiffer Then
-                            Dirty = False
+                            Selected = False
                         Else
                             ' A string seen for the first time gets an id, but only if it is
                             ' non-empty and the original language is defined. Every language is
@@ -162,20 +162,20 @@ Partial Public Class ctlToolWindow
                                     foc.RescanResourceNames = True
                                 End If
                                 ' ****************************************************************************************
-                                Dirty = True
+                                Selected = True
                             End If
                             SimpleProp.StringId = StringId
                         End If
-                        ' Dirty picks the enabled node type. Otherwise the disabled variant of the
+                        ' Selected picks the enabled node type. Otherwise the disabled variant of the
                         ' same kind is used.
                         If isExtended Then
-                            If Dirty Then
+                            If Selected Then
                                 SimpleProp.NodeType = enumNodeType.ntExtendedProperty
                             Else
                                 SimpleProp.NodeType = enumNodeType.ntExtendedPropertyDisabled
                             End If
                         Else
-                            If Dirty Then
+                            If Selected Then
                                 SimpleProp.NodeType = enumNodeType.ntSimpleProperty
                             Else
                                 SimpleProp.NodeType = enumNodeType.ntSimplePropertyDisabled
@@ -199,7 +199,7 @@ Partial Public Class ctlToolWindow
                                     ShortNameDotActual = ShortNameDot & ArrayProp
                                     CompilerNameDotActual = CompilerNameDot & ArrayProp
                                     If Info.ScanResourceNames Then
-                                        Dim CtrlProp = GetStringIDForProperty(prj, IetfTag, FullNameDot, Dirty, IsHidden, Exists, StringId)
+                                        Dim CtrlProp = GetStringIDForProperty(prj, IetfTag, FullNameDot, Selected, IsHidden, Exists, StringId)
                                         sVal = GetLangTextForCtrl(prj.TranslationStore, StringId, prj.OriginalIetfTag)
                                         Dim ResName As String = sArr(i)
                                         If ResName IsNot Nothing AndAlso ResName.Length > 0 Then
@@ -210,7 +210,7 @@ Partial Public Class ctlToolWindow
                                         End If
                                     Else
                                         sVal = sArr(i)
-                                        StringId = GetStringIDForProperty(prj, IetfTag, FullNameDot, Dirty, IsHidden, Exists)
+                                        StringId = GetStringIDForProperty(prj, IetfTag, FullNameDot, Selected, IsHidden, Exists)
                                     End If
                                     Dim ArrayElementProp As New clsControlsNode(enumNodeType.ntStringArrayElement, _
                                                                                 foc.MLProject, FullNameDot, IetfTag, foc.MainFile)
@@ -232,10 +232,10 @@ Partial Public Class ctlToolWindow
                                     If Not Exists AndAlso prj.OriginalLanguageDefined AndAlso Not String.IsNullOrEmpty(sVal) Then
                                         StringId = GetOrCreateStringIdForProperty(prj, IetfTag, FullNameDot, ShortNameDotActual, sVal)
                                         MarkDirtyLanguages(prj, foc, StringId)
-                                        Dirty = True
+                                        Selected = True
                                     End If
                                     ArrayElementProp.StringId = StringId
-                                    If Dirty Then
+                                    If Selected Then
                                         ArrayElementProp.NodeType = enumNodeType.ntStringArrayElement
                                     Else
                                         ArrayElementProp.NodeType = enumNodeType.ntStringArrayElementDisabled
@@ -360,7 +360,7 @@ Partial Public Class ctlToolWindow
                                             ShortNameDotActual = ShortNameDot & fullPropertyName & CStr(idx)
                                         End If
                                         CompilerNameDotActual = CompilerNameDot & ArrayProp
-                                        StringId = GetStringIDForProperty(prj, IetfTag, ArrayFullNameDot, Dirty, IsHidden, Exists)
+                                        StringId = GetStringIDForProperty(prj, IetfTag, ArrayFullNameDot, Selected, IsHidden, Exists)
                                         If StringId <> -1 OrElse Not String.IsNullOrEmpty(sVal) Then
 
                                             Dim ArrStr As New clsControlsNode(enumNodeType.ntStringArrayElement, _
@@ -378,10 +378,10 @@ Partial Public Class ctlToolWindow
                                             If Not Exists AndAlso prj.OriginalLanguageDefined AndAlso Not String.IsNullOrEmpty(sVal) Then
                                                 StringId = GetOrCreateStringIdForProperty(prj, IetfTag, ArrayFullNameDot, ShortNameDotActual, sVal)
                                                 MarkDirtyLanguages(prj, foc, StringId)
-                                                Dirty = True
+                                                Selected = True
                                             End If
                                             ArrStr.StringId = StringId
-                                            If Dirty Then
+                                            If Selected Then
                                                 ArrStr.NodeType = enumNodeType.ntStringArrayElement
                                             Else
                                                 ArrStr.NodeType = enumNodeType.ntStringArrayElementDisabled

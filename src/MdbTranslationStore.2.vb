@@ -60,14 +60,14 @@ Partial Public Class MdbTranslationStore
             Dim intStringId As Integer = Integer.Parse(nodeStringID.InnerText)
 
             ' Each translation of a flagged string is submitted again through AddTranslation with
-            ' its C#-unescaped text, keeping its language tag and status. The error text and
+            ' its C#-unescaped text, keeping its language tag and status. The old text and
             ' result states are not checked.
             For Each Trl As ITranslation In TranslationsForID(intStringId)
-                Dim strErrDes As String = Nothing
-                Dim NewStatus As ITranslationStore.AddTranslationStatus
-                Dim NewTranslationState As ITranslation.enumTranslationStatus
+                Dim OldText As String = Nothing
+                Dim AddStatus As ITranslationStore.AddTranslationStatus
+                Dim OldStatus As ITranslation.enumTranslationStatus
                 Dim strEscapedText As String = modEscape.UnEscape(Trl.Text, enumProgrammingLanguage.clCSharp, False)
-                AddTranslation(intStringId, Trl.IetfTag, strEscapedText, Trl.Status, strErrDes, NewStatus, NewTranslationState)
+                AddTranslation(intStringId, Trl.IetfTag, strEscapedText, Trl.Status, OldText, AddStatus, OldStatus)
             Next
 
         Next

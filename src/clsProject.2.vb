@@ -428,11 +428,11 @@ Partial Friend Class clsProject
                     Dim HighestStringID As Integer = Math.Max(MaxStringIdFromMainStore, MaxStringIdFromSolutionStore) + 1
                     mTranslationStore.NewStringID(HighestStringID, OldStringId.Comment, OldStringId.ResourceName)
                     Dim AddStatus As ITranslationStore.AddTranslationStatus
-                    Dim EffectiveStatus As ITranslation.enumTranslationStatus
+                    Dim OldStatus As ITranslation.enumTranslationStatus
                     For Each OldTranslation As ITranslation In mTranslationStore.TranslationsForID(StringId)
-                        Dim ChangedTranslation As String = Nothing
+                        Dim OldText As String = Nothing
                         mTranslationStore.AddTranslation(HighestStringID, OldTranslation.IetfTag, OldTranslation.Text, _
-                                                         OldTranslation.Status, ChangedTranslation, AddStatus, EffectiveStatus)
+                                                         OldTranslation.Status, OldText, AddStatus, OldStatus)
                         ' Mark lCulture.Dirty = True so that the translation will be stored
                         ' in the next StoreProject call
                         If mLanguages.ExistsByIetfTag(OldTranslation.IetfTag) Then mLanguages.GetByIetfTag(OldTranslation.IetfTag).Dirty = True
@@ -781,14 +781,14 @@ Partial Friend Class clsProject
         ReturnValue = GetNewStringIDValue(Comment)
 
         For Each lTranslation As ITranslation In mTranslationStore.TranslationsForID(StringID)
-            Dim OutCulture As String = Nothing
-            Dim AddTranslationStatus As ITranslationStore.AddTranslationStatus
-            Dim Tsatus As ITranslation.enumTranslationStatus
+            Dim OldText As String = Nothing
+            Dim AddStatus As ITranslationStore.AddTranslationStatus
+            Dim OldStatus As ITranslation.enumTranslationStatus
             mTranslationStore.AddTranslation(ReturnValue, _
                                              lTranslation.IetfTag, lTranslation.Text, lTranslation.Status, _
-                                             OutCulture, _
-                                             AddTranslationStatus,
-                                             Tsatus)
+                                             OldText, _
+                                             AddStatus,
+                                             OldStatus)
         Next
 
         mTranslationStore.BulkUpdate = BulkUpdate

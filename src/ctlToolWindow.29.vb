@@ -389,9 +389,9 @@ Partial Public Class ctlToolWindow
                   ' entry out of date as well.
                   SetOutOfDate(TransStore, StringID, Trans.Text)
                   Dim Status As ITranslationStore.AddTranslationStatus
-                  Dim StatusText As ITranslation.enumTranslationStatus
-                  Dim TranslationText As String = Nothing
-                  TransStore.AddTranslation(StringID, OriginalIetfTag, FN.OriginalText, ITranslation.enumTranslationStatus.tsOriginalText, TranslationText, Status, StatusText)
+                  Dim OldStatus As ITranslation.enumTranslationStatus
+                  Dim OldText As String = Nothing
+                  TransStore.AddTranslation(StringID, OriginalIetfTag, FN.OriginalText, ITranslation.enumTranslationStatus.tsOriginalText, OldText, Status, OldStatus)
                   FN.MLProject.Dirty = True
                   FN.MLProject.OriginalLanguage.Dirty = True
                   ' Only controls and ASP nodes mark their form's original language dirty. The

@@ -30,7 +30,7 @@ Partial Public Class ctlToolWindow
         Try
             Log("FindGlobalTranslations")
             Dim OriginalLanguage As MyCultureInfo = MLProject.OriginalLanguage
-            Dim EnabledLanguageCountDecremented As Boolean = False
+            Dim Cancelled As Boolean = False
 
             ' Get original language GDB-IDs
             Dim OriginalLanguageID As Integer
@@ -184,13 +184,13 @@ Partial Public Class ctlToolWindow
                                             ' translation is not stored, so the language keeps
                                             ' relying on its fallback.
                                             If TranslationForLanguage Is Nothing OrElse NewText <> TranslationForLanguage.Text Then
-                                                UpdateLanguageString(Node, NewText, ITranslation.enumTranslationStatus.tsGlobalDatabase, language, True, enumMultipleUsageBehaviour.MultipleUsageAlwaysForGlobalOrOnline, False, EnabledLanguageCountDecremented)
+                                                UpdateLanguageString(Node, NewText, ITranslation.enumTranslationStatus.tsGlobalDatabase, language, True, enumMultipleUsageBehaviour.MultipleUsageAlwaysForGlobalOrOnline, False, Cancelled)
                                                 ' The store collects each dirty form's rows itself, not only this last string's.
                                                 DirtyNodes = Nothing
                                                 ' The flag starts False and is only changed by the
                                                 ' call above. Once it is True, the whole search
                                                 ' ends, and Finally still restores the project list.
-                                                If EnabledLanguageCountDecremented Then
+                                                If Cancelled Then
                                                     Exit Sub
                                                 End If
                                             Else

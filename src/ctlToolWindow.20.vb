@@ -288,11 +288,11 @@ Partial Public Class ctlToolWindow
     Private Sub ImportLocalResxForWindowsForms(ByVal MLProject As clsProject, ByVal SelectedLanguages As MyCultureInfoCollection)
         Log("ImportLocalResxForWindowsForms")
 
-        Dim StringsModified As Boolean
+        Dim Cancelled As Boolean
         Dim pic As Integer
         pic = MLProject.FormsAndControls.WithDesignerSelectedCount
         Dim foc As clsFormOrControl
-        StringsModified = False
+        Cancelled = False
         ' Open documents are saved first so the .resx files read below match what the editor
         ' shows.
         oDte.ExecuteCommand("File.SaveAll")
@@ -346,8 +346,8 @@ Partial Public Class ctlToolWindow
                                             ' value in the .resx never creates one. Unchanged text
                                             ' is not rewritten.
                                             If Not s.Equals(old) Then
-                                                UpdateLanguageString(crow, s, ITranslation.enumTranslationStatus.tsImportedLocalization, ml, False, enumMultipleUsageBehaviour.MultipleUsageOnlyIfNoPreviousTranslation, False, StringsModified)
-                                                If StringsModified Then
+                                                UpdateLanguageString(crow, s, ITranslation.enumTranslationStatus.tsImportedLocalization, ml, False, enumMultipleUsageBehaviour.MultipleUsageOnlyIfNoPreviousTranslation, False, Cancelled)
+                                                If Cancelled Then
                                                     Exit Sub
                                                 End If
                                             End If

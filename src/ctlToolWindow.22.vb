@@ -345,7 +345,7 @@ Partial Public Class ctlToolWindow
                     Dim gv As TreeGridView = Nothing
                     Dim cell As DataGridViewCell = Nothing
                     Dim proj As clsProject = Nothing
-                    Dim DirtySource As Boolean = False
+                    Dim Cancelled As Boolean = False
                     Dim node As clsLanguageGridRow = Nothing
                     Dim s As String = CStr(e.Value)
                     ' A cleared cell pushes Nothing. It is normalised to "" so the comparisons and
@@ -453,12 +453,12 @@ Partial Public Class ctlToolWindow
                                             s = UnEscape(s, proj.ProgrammingLanguage, node.IsVerbatim)
                                         End If
                                     End If
-                                    UpdateLanguageString(node, s, lc.NewEditStatus, lang, False, enumMultipleUsageBehaviour.MultipleUsageAlwaysForGlobalOrOnline, True, DirtySource)
-                                    ' DirtySource starts False and is read only after
+                                    UpdateLanguageString(node, s, lc.NewEditStatus, lang, False, enumMultipleUsageBehaviour.MultipleUsageAlwaysForGlobalOrOnline, True, Cancelled)
+                                    ' Cancelled starts False and is read only after
                                     ' UpdateLanguageString, so only that call can make it True. In
                                     ' that case only the row is redrawn; otherwise the dirty
                                     ' resources are stored.
-                                    If DirtySource Then
+                                    If Cancelled Then
                                         node.InvalidateRow()
                                     Else
                                         StoreDirtyResourcesForDirtyNodes(True)

@@ -261,8 +261,8 @@ Partial Public Class ctlToolWindow
 		' is not written, so its status does not change to online translation.
 		If NewText <> OldText Then
 			Dim ReplicationMode As enumMultipleUsageBehaviour = enumMultipleUsageBehaviour.MultipleUsageAlwaysForGlobalOrOnline
-			Dim UsedMultiUseSolutionInMetaProject As Boolean = False
-			UpdateLanguageString(Node, NewText, ITranslation.enumTranslationStatus.tsOnlineTranslation, ToLanguage, True, ReplicationMode, False, UsedMultiUseSolutionInMetaProject)
+			Dim Cancelled As Boolean = False
+			UpdateLanguageString(Node, NewText, ITranslation.enumTranslationStatus.tsOnlineTranslation, ToLanguage, True, ReplicationMode, False, Cancelled)
 			' The store collects each dirty form's rows itself, not only this last string's.
 			DirtyNodes = Nothing
 		End If

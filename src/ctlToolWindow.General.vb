@@ -519,7 +519,7 @@ Partial Public Class ctlToolWindow
         Dim NewText As String
         Dim MLProject As clsProject
         Dim NewStatus As ITranslation.enumTranslationStatus
-        Dim ModifiedLine As Boolean
+        Dim Cancelled As Boolean
         Dim CurrentTranslation As ITranslation
 
         Try
@@ -542,7 +542,7 @@ Partial Public Class ctlToolWindow
                 ' Only OK writes the text and stores resources. Cancel leaves everything
                 ' unchanged.
                 If Res = DialogResult.OK Then
-                    UpdateLanguageString(MouseClickNode, NewText, NewStatus, MLProject.Languages.GetByIetfTag(MouseClickIetfTag), False, enumMultipleUsageBehaviour.ShowDialogForAnyStatus, True, ModifiedLine)
+                    UpdateLanguageString(MouseClickNode, NewText, NewStatus, MLProject.Languages.GetByIetfTag(MouseClickIetfTag), False, enumMultipleUsageBehaviour.ShowDialogForAnyStatus, True, Cancelled)
                     StoreDirtyResources(MLProject, True)
                 End If
 

@@ -457,8 +457,8 @@ Partial Public Class ctlToolWindow
                         End If
 
                         If HadJavaScript = False AndAlso MLProject.UsesJavaScript Then
-                            Dim Scanned As Boolean = False
-                            MLProject.AddMlStringModule(Scanned)
+                            Dim MlStringModuleAdded As Boolean = False
+                            MLProject.AddMlStringModule(MlStringModuleAdded)
                         End If
 
                         ' Saving happens inside the Using block, while the text view is still

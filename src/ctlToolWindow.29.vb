@@ -177,10 +177,10 @@ Partial Public Class ctlToolWindow
   ''' plus text otherwise.
   ''' </summary>
   Private Sub AddAttributeClass ( ByVal MLProject As clsProject, ByVal NewName As String, ByVal BaseName As String )
-    Dim ModifiedFile As Boolean = False
+    Dim MlStringModuleAdded As Boolean = False
     Dim ml_pit As ProjectItem = MLProject.GetPit(MLProject.MlStringModuleName)
     If ml_pit Is Nothing Then
-      MLProject.AddMlStringModule(ModifiedFile)
+      MLProject.AddMlStringModule(MlStringModuleAdded)
       ml_pit = MLProject.GetPit(MLProject.MlStringModuleName)
     End If
     If ml_pit IsNot Nothing Then

@@ -403,7 +403,7 @@ Partial Public Class ctlToolWindow
                 Exit Sub
             End If
 
-            Dim lCreatePdbFile As Boolean = False
+            Dim lMlStringModuleAdded As Boolean = False
             Dim lCurrentAlternativeSupportValue As Boolean = lProject.AlternativeSupport
             Dim lCurrentResxForOriginalLangValue As Boolean = lProject.ResxForOriginalLang
             Dim lCurrentMfcPerLanguageRcFile As Boolean = lProject.MfcPerLanguageRcFile
@@ -428,7 +428,7 @@ Partial Public Class ctlToolWindow
                         For Each lLanguage As MyCultureInfo In lProject.Languages
                             lLanguage.Dirty = True
                         Next
-                        lProject.AddMlStringModule(lCreatePdbFile)
+                        lProject.AddMlStringModule(lMlStringModuleAdded)
                     Else
                         DeleteMultiLangeResX(lProject)
                     End If
@@ -466,7 +466,7 @@ Partial Public Class ctlToolWindow
                 ' projects handle it through GenerateMultilangResx above.
                 If Not lProject.ManagedCode Then
                     If lProject.SupportSourceCode AndAlso Not lCurrentSupportSourceCode Then
-                        lProject.AddMlStringModule(lCreatePdbFile)
+                        lProject.AddMlStringModule(lMlStringModuleAdded)
                     ElseIf Not lProject.SupportSourceCode AndAlso lCurrentSupportSourceCode Then
                         lProject.RemoveMlStringModule(True)
                     End If

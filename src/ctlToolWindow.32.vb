@@ -379,10 +379,10 @@ Partial Public Class ctlToolWindow
     Private Sub tsmiFilterUsingRegularExpressionsCurrentProject_Click(sender As Object, e As EventArgs) Handles tsmiFilterUsingRegularExpressions.Click, cmiFilterUsingRegex.Click, cmiCBFilterRegEx.Click, cmiSMFilterRegEx.Click
         Try
             Dim pattern As String = Nothing
-            Dim bHideInHtml As enumFilterAction
-            Dim bHideControlLinesInSource As Boolean
-            Dim bHideResxLinesInSource As Boolean
-            Dim bExcludeHiddenFiles As enumSearchOption
+            Dim FilterAction As enumFilterAction
+            Dim CaseSensitive As Boolean
+            Dim Prompted As Boolean
+            Dim ComparedToWhat As enumSearchOption
             Dim result As DialogResult = DialogResult.Cancel
 
             ' The filter acts on the source-code grid, so that tab is brought to the front before
@@ -391,20 +391,20 @@ Partial Public Class ctlToolWindow
 
             Using frmHideByRegEx As New frmHideByRegEx
                 result = frmHideByRegEx.ShowFilterDialog(pattern,
-                                                         bHideInHtml,
-                                                         bHideControlLinesInSource,
-                                                         bHideResxLinesInSource,
-                                                         bExcludeHiddenFiles)
+                                                         FilterAction,
+                                                         CaseSensitive,
+                                                         Prompted,
+                                                         ComparedToWhat)
             End Using
 
             ' The filter settings are used only after OK. On any other result they stay at their
             ' defaults and nothing is filtered.
             If result = System.Windows.Forms.DialogResult.OK Then
                 FilterInSourceCode(pattern,
-                                   bHideInHtml,
-                                   bHideControlLinesInSource,
-                                   bHideResxLinesInSource,
-                                   bExcludeHiddenFiles)
+                                   FilterAction,
+                                   CaseSensitive,
+                                   Prompted,
+                                   ComparedToWhat)
             End If
         Catch ex As Exception
             ShowErrorAndCleanUp(ex, "Unhandled error", True)

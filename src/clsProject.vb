@@ -1270,14 +1270,14 @@ Partial Friend Class clsProject
 
     Public Function OpenDataStore() As System.Windows.Forms.DialogResult
         Dim sXmlFilePath As String = Nothing
-        Dim bCreateXml As Boolean = False
+        Dim bXmlFileFound As Boolean = False
         Dim sAccessFilePath As String = Nothing
-        Dim bCreateAccess As Boolean = False
+        Dim bAccessFileFound As Boolean = False
         Dim sSqlCompactFilePath As String = Nothing
-        Dim bCreateSqlCompact As Boolean = False
-        Dim sPw As String = Nothing
-        Dim sTranslationStorePw As String = Nothing
-        Dim bWithPassword As Boolean = False
+        Dim bSqlCompactFileFound As Boolean = False
+        Dim sXmlProjectInfoName As String = Nothing
+        Dim sXmlTranslationStoreName As String = Nothing
+        Dim bXmlFilePairFound As Boolean = False
         Dim bStoreOK As Boolean = False
         Dim bProjectOk As Boolean = False
         Dim oDs As System.Windows.Forms.DialogResult = DialogResult.OK
@@ -1285,14 +1285,14 @@ Partial Friend Class clsProject
         '-----------------------------------------------------------------------
         '  Create a 'ML DataStore'. If it does not exist, ask for permission
         '-----------------------------------------------------------------------
-        Me.FindDataStore(sXmlFilePath, bCreateXml, sAccessFilePath,
-                         bCreateAccess, sSqlCompactFilePath, bCreateSqlCompact, sPw, sTranslationStorePw, bWithPassword)
+        Me.FindDataStore(sXmlFilePath, bXmlFileFound, sAccessFilePath,
+                         bAccessFileFound, sSqlCompactFilePath, bSqlCompactFileFound, sXmlProjectInfoName, sXmlTranslationStoreName, bXmlFilePairFound)
 
-        ' The password case is tested first, so it wins over any XML, Access or SQL Compact
-        ' path that FindDataStore also reported. Each project gets its own PdbXml_ProjectInfo
-        ' for project info. The translation store is shared by all projects through
-        ' SolutionLevelTS.
-        If bWithPassword Then
+        ' The solution-level XML pair is tested first, so it wins over any XML, Access or SQL
+        ' Compact path that FindDataStore also reported. Each project gets its own
+        ' PdbXml_ProjectInfo for project info. The translation store is shared by all projects
+        ' through SolutionLevelTS.
+        If bXmlFilePairFound Then
             '-----------------------------------------------------------------------
             '   A project level XML file is used.
             '
@@ -1302,7 +1302,7 @@ Partial Friend Class clsProject
             '-----------------------------------------------------------------------
             mProjectStorage = enumProjectStorage.SolutionLevelXML
             mProjectInfo = New PdbXml_ProjectInfo()
-            bProjectOk = mProjectInfo.InitForProject(mProj, oDte, False, sPw)
+            bProjectOk = mProjectInfo.InitForProject(mProj, oDte, False, sXmlProjectInfoName)
 
             ' An existing shared store is reused as it is, without calling InitForProject
             ' again, and counts as opened.
@@ -1315,7 +1315,7 @@ Partial Friend Class clsProject
                 '   For the first project: create a 'TS reader/writer' to access
                 '-------------------------------------------------------------------
                 mTranslationStore = New PdbXml_TranslationStore()
-                bStoreOK = mTranslationStore.InitForProject(mProj, oDte, False, sTranslationStorePw)
+                bStoreOK = mTranslationStore.InitForProject(mProj, oDte, False, sXmlTranslationStoreName)
 
                 ' The store is cached only after InitForProject succeeds, so a failed open is
                 ' retried by the next project instead of being shared.
@@ -1327,7 +1327,7 @@ Partial Friend Class clsProject
                 End If
             End If
 
-        ElseIf bCreateXml Then
+        ElseIf bXmlFileFound Then
             mProjectStorage = enumProjectStorage.SingleXML
             mProjectInfo = New MdbTranslationStore
             ' With a single file, one object serves as both project info and translation
@@ -1338,7 +1338,7 @@ Partial Friend Class clsProject
 
             bStoreOK = mTranslationStore.InitForProject(mProj, oDte, False, sXmlFilePath)
 
-        ElseIf bCreateAccess Then
+        ElseIf bAccessFileFound Then
             ' This uses the same class as the XML branch; only the path from FindDataStore
             ' differs.
             mProjectStorage = enumProjectStorage.AccessDatabase
@@ -1347,7 +1347,7 @@ Partial Friend Class clsProject
             bProjectOk = mProjectInfo.InitForProject(mProj, oDte, False, sAccessFilePath)
             bStoreOK = mTranslationStore.InitForProject(mProj, oDte, False, sAccessFilePath)
 
-        ElseIf bCreateSqlCompact Then
+        ElseIf bSqlCompactFileFound Then
             '-----------------------------------------------------------------------
             '   A project level SQL Server Compact Edition database is used.
             '-----------------------------------------------------------------------

@@ -24,8 +24,8 @@ Partial Public Class ctlToolWindow
 
     Private Sub ProjectInit(MLProject As clsProject, MultipleProjectDialogShown As Boolean)
         Dim Proceed As DialogResult = DialogResult.OK
-        Dim CreatedGlobalInfoTable As Boolean = False
-        Dim ProjectReopen As Boolean = False
+        Dim LanguageAdded As Boolean = False
+        Dim WizardWasShown As Boolean = False
 
         Try
             Log("ProjectInit for " + MLProject.Project.Name)
@@ -39,7 +39,7 @@ Partial Public Class ctlToolWindow
             End If
 
             If Proceed = DialogResult.OK Then
-                Proceed = MLProject.InitAttributes(CreatedGlobalInfoTable, MultipleProjectDialogShown, ProjectReopen)
+                Proceed = MLProject.InitAttributes(LanguageAdded, MultipleProjectDialogShown, WizardWasShown)
             End If
 
             If Proceed = DialogResult.OK Then
@@ -84,7 +84,7 @@ Partial Public Class ctlToolWindow
                     End If
                 End If
 
-                If AddInSettings.ShowReselectedDialog AndAlso Not MultipleProjectDialogShown AndAlso Not ProjectReopen Then
+                If AddInSettings.ShowReselectedDialog AndAlso Not MultipleProjectDialogShown AndAlso Not WizardWasShown Then
                     Using frmProjectReopened As New frmProjectReopened
                         frmProjectReopened.ShowInitOptions(MLProject, RescanControls, RescanSource, ImportNamedResources)
                     End Using
@@ -110,10 +110,10 @@ Partial Public Class ctlToolWindow
                 ' scan has newly found JavaScript in the project; if UsesJavaScript was already
                 ' True beforehand, nothing is added here.
                 Dim AddMlStringBasModule As Boolean = MLProject.UsesJavaScript
-                ' CreatedGlobalInfoTable goes in as the ImportResX argument, so a project whose
-                ' global info table was just created also gets its local ResX files imported
-                ' during this first scan.
-                DoubleScan(MLProject, RescanSource, RescanControls, False, CreatedGlobalInfoTable)
+                ' LanguageAdded goes in as the ImportResX argument, so a project that InitAttributes
+                ' just gave new languages also gets its local ResX files imported during this first
+                ' scan.
+                DoubleScan(MLProject, RescanSource, RescanControls, False, LanguageAdded)
 
                 If Not AddMlStringBasModule AndAlso MLProject.UsesJavaScript Then
                     If Not MLProject.SupportSourceCode OrElse MLProject.SourceCodeSupport <> enumSourceCodeSupport.MLString Then ' This is what the running project would need

@@ -695,7 +695,7 @@ Friend Class clsFormsAndControls
     End Sub
 
     Private Sub FindFormsAndControls(ByVal ces As EnvDTE.CodeElements)
-        Dim State As String = Nothing
+        Dim BaseClassName As String = Nothing
         Dim VarType As enumFormOrControl
         Dim CollectionAvailable As Boolean = False
 
@@ -713,13 +713,13 @@ Friend Class clsFormsAndControls
                     ' Only elements defined in this project are classified, so referenced types
                     ' are ignored. Namespaces are still descended into whatever their location.
                     If ce.InfoLocation = EnvDTE.vsCMInfoLocation.vsCMInfoLocationProject Then
-                        VarType = CodeElementFormOrControl(ce, State)
+                        VarType = CodeElementFormOrControl(ce, BaseClassName)
 
                         ' Patch for .NET 2.0 forms labelled as System::Windows::Forms namespace
-                        State = Replace(State, "::", ".")
+                        BaseClassName = Replace(BaseClassName, "::", ".")
 
                         If VarType <> enumFormOrControl.NoneOfThem Then
-                            Log("Detected class {0} with base class {1}", ce.FullName, State)
+                            Log("Detected class {0} with base class {1}", ce.FullName, BaseClassName)
 
                             ' Fix potential Multiply-instanced form or control bug here
                             If mClassNames.Contains(ce.FullName) Then
@@ -792,7 +792,7 @@ Friend Class clsFormsAndControls
                                                 ' NB CodeElements can correspond to multiple files! Check!
                                                 If FindByRelativePath(NewFile.RelativePath) Is Nothing Then ' App_Code contamination solution
                                                     FormOrControl = New clsFormOrControl(NewFile, NewFileSecondary, VarType, mProject, _
-                                                                False, False, State)
+                                                                False, False, BaseClassName)
                                                     Add(FormOrControl)
                                                 End If
                                             End If

@@ -319,7 +319,7 @@ Partial Public Class ctlToolWindow
     ''' after a cancel.
     ''' </summary>
     Private Function UpdateComment(Node As clsLanguageGridRow, NewComment As String) As List(Of clsLanguageGridRow)
-        Dim IncludePropertiesAndResources As Boolean = False
+        Dim ApplyToAll As Boolean = False
         Dim SelectedUsageScope As enumMultipleUsage = enumMultipleUsage.muCancel
         Dim SelectedNodes As List(Of clsLanguageGridRow) = Nothing
         Dim StringId As Integer = Node.StringId
@@ -330,7 +330,7 @@ Partial Public Class ctlToolWindow
         ' The field is WithEvents, so the dialog's events reach this control while it is open. It
         ' is cleared again afterwards.
         UsageForm = New frmMultipleUsage2
-        SelectedUsageScope = UsageForm.ShowMultipleUsage(Node, AllStringIDNodes, False, False, MLString.ml_string(1103, "Comment"), NewComment, SelectedNodes, IncludePropertiesAndResources)
+        SelectedUsageScope = UsageForm.ShowMultipleUsage(Node, AllStringIDNodes, False, False, MLString.ml_string(1103, "Comment"), NewComment, SelectedNodes, ApplyToAll)
         UsageForm.Dispose()
         UsageForm = Nothing
 

@@ -204,12 +204,12 @@ Partial Public Class ctlToolWindow
 
 #Region "Import Resources"
     Private Sub ImportResourcesForUnmanagedProjects(ByVal MLProject As clsProject)
-        Dim RaiseDirtyEvent As Boolean = False
+        Dim StringsImported As Boolean = False
         ' The flag is read back after the import. If it is still False, nothing is stored and the
         ' grids are not repainted.
-        MLProject.RcUtil.ImportAllRcStrings(RaiseDirtyEvent)
+        MLProject.RcUtil.ImportAllRcStrings(StringsImported)
         ClearCompareToResXMode()
-        If RaiseDirtyEvent Then
+        If StringsImported Then
             StoreDirtyResources(MLProject, True)
             tgvControls.Invalidate()
             tgvSource.Invalidate()

@@ -330,7 +330,7 @@ Partial Public Class ctlToolWindow
                     Try
                     Using ViewWrapper As New TextViewWrapper(ProjItem.Pit, False)
                         Dim Properties As New List(Of clsLanguageGridRow)
-                        Dim NewPositions As Integer = 0
+                        Dim CumulativeLineOffset As Integer = 0
 
                         For Each Prop As clsLanguageGridRow In Component.Nodes
                             Properties.Add(Prop)
@@ -417,7 +417,7 @@ Partial Public Class ctlToolWindow
                                             Case enumFilterAction.faSelect
                                                 If Not SelectOrDeselectSourceNodeCore(True, Source, ViewWrapper,
                                                                                       ProjItem, ParseFileData,
-                                                                                      NewPositions) Then
+                                                                                      CumulativeLineOffset) Then
                                                     ' A failed select or deselect skips the rest of this
                                                     ' component, along with its SaveConditional,
                                                     ' scan-result save and progress step. Leaving the
@@ -427,7 +427,7 @@ Partial Public Class ctlToolWindow
                                             Case enumFilterAction.faDeselect
                                                 If Not SelectOrDeselectSourceNodeCore(False, Source, ViewWrapper,
                                                                                       ProjItem, ParseFileData,
-                                                                                      NewPositions) Then
+                                                                                      CumulativeLineOffset) Then
                                                     GoTo NextComponent
                                                 End If
                                         End Select

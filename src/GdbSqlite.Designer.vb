@@ -574,13 +574,13 @@ Public Partial Class GdbSqlite
             Log("GDB open (SQLiteConnection)")
             ' Kontrolle Version
 
-            Dim bRR As Boolean = False
-            CheckGlobalDatabaseVersion(Me.mConnection, bRR)
+            Dim GenerateWordIndex As Boolean = False
+            CheckGlobalDatabaseVersion(Me.mConnection, GenerateWordIndex)
             Me.GlobalDatabaseDoctor()
 
             InitGdb(Me.mConnection)
 
-            If bRR Then
+            If GenerateWordIndex Then
                 Using Frm As frmMakeWordIndex = New frmMakeWordIndex()
                     Frm.ShowDialog(modGlobal.controlToolWindow)
                 End Using

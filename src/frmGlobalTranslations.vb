@@ -114,7 +114,7 @@ Friend Class frmGlobalTranslations
 
   Private Sub tbMain_ButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles tbMain.ButtonClick
     Try
-      Dim AddingStringSucceeded As Boolean
+      Dim LanguageAdded As Boolean
       If e.Button Is tbbPlus Then
         AddLanguage()
 
@@ -129,7 +129,7 @@ Friend Class frmGlobalTranslations
 
       ElseIf e.Button Is tbbExcel Then
         Using frmEx As New frmGlobalExcel
-          If (frmEx.ShowExcelDialog(IsLicensed, oOutputPane, AddingStringSucceeded) = DialogResult.OK) Then
+          If (frmEx.ShowExcelDialog(IsLicensed, oOutputPane, LanguageAdded) = DialogResult.OK) Then
             InitGrid()
           End If
         End Using

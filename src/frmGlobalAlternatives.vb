@@ -2,7 +2,7 @@ Friend Class frmGlobalAlternatives
 
     Dim Response As DialogResult
     Dim mStringID As Integer
-    Private mFonts As New Dictionary(Of String, Font)
+    Private mFonts As New clsFontCache
 #Region "Code for showing the alternative translations"
 
     Private Class clsGlobalAlternativesRow
@@ -310,21 +310,11 @@ Friend Class frmGlobalAlternatives
                     e.Value = Node.DisplayText
                     CurrentRow = tgvAlternatives.Rows(e.RowIndex)
                     ' Shows each text in its language's preferred font and size.
-                    CurrentFont = GetCachedFont(Node.FontName, Node.FontSize)
+                    CurrentFont = mFonts.GetFont(Node.FontName, Node.FontSize)
                     CurrentRow.Cells(1).Style.Font = CurrentFont
             End Select
         End If
     End Sub
-
-    Private Function GetCachedFont(ByVal FontName As String, ByVal FontSize As Integer) As Font
-        Dim Key As String = FontName & "|" & FontSize.ToString()
-        Dim F As Font = Nothing
-        If Not mFonts.TryGetValue(Key, F) Then
-            F = New Font(FontName, CSng(FontSize))
-            mFonts.Add(Key, F)
-        End If
-        Return F
-    End Function
 #End Region
 
     ''' <summary>
@@ -355,9 +345,6 @@ Friend Class frmGlobalAlternatives
         ' form alive. A new delegate for the same method and instance compares equal, so this
         ' removes the one added in New.
         RemoveHandler MlRuntime.MlRuntime.LanguageChanged, New MlRuntime.MlRuntime.LanguageChangedEventHandler(AddressOf ml_UpdateControls)
-        For Each F As Font In mFonts.Values
-            F.Dispose()
-        Next
-        mFonts.Clear()
+        mFonts.Dispose()
     End Sub
 End Class

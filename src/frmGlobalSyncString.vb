@@ -816,17 +816,7 @@ Friend Class frmGlobalSyncString
         Return True
     End Function
 
-    Private mCellFonts As New Dictionary(Of String, System.Drawing.Font)
-
-    Private Function CellFontFor(ByVal Row As clsGlobalSyncGridRow) As System.Drawing.Font
-        Dim FontKey As String = Row.FontName & "|" & CStr(Row.FontSize)
-        Dim CellFont As System.Drawing.Font = Nothing
-        If Not mCellFonts.TryGetValue(FontKey, CellFont) Then
-            CellFont = New System.Drawing.Font(Row.FontName, Row.FontSize)
-            mCellFonts.Add(FontKey, CellFont)
-        End If
-        Return CellFont
-    End Function
+    Private mCellFonts As New clsFontCache
 
     Private Sub tgvAlternatives_CellValueNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValueEventArgs) Handles tgvAlternatives.CellValueNeeded
         ' The grid runs in virtual mode, so values are fetched per displayed cell from the node at
@@ -841,7 +831,7 @@ Friend Class frmGlobalSyncString
 
                 Case enumColumns.colGlobalText
                     e.Value = Row.GlobalText
-                    CellFont = CellFontFor(Row)
+                    CellFont = mCellFonts.GetFont(Row.FontName, Row.FontSize)
                     tgvAlternatives.Rows(e.RowIndex).Cells(e.ColumnIndex).Style.Font = CellFont
 
                 Case enumColumns.colAction
@@ -849,7 +839,7 @@ Friend Class frmGlobalSyncString
 
                 Case enumColumns.colProjectText
                     e.Value = Row.ProjectText
-                    CellFont = CellFontFor(Row)
+                    CellFont = mCellFonts.GetFont(Row.FontName, Row.FontSize)
                     tgvAlternatives.Rows(e.RowIndex).Cells(e.ColumnIndex).Style.Font = CellFont
 
                 Case enumColumns.colProjectLang
@@ -909,10 +899,7 @@ Friend Class frmGlobalSyncString
     ''' </summary>
     Private Sub frmGlobalSyncString_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         RemoveHandler MlRuntime.MlRuntime.LanguageChanged, AddressOf ml_UpdateControls
-        For Each CellFont As System.Drawing.Font In mCellFonts.Values
-            CellFont.Dispose()
-        Next
-        mCellFonts.Clear()
+        mCellFonts.Dispose()
     End Sub
 
     Public Sub New()

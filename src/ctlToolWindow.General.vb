@@ -26,7 +26,7 @@ Partial Public Class ctlToolWindow
         Dim DirtyProjects As New [Set](Of clsProject)
         Dim DirtyStrings As [Set](Of String)
         Dim foc As clsFormOrControl
-        Dim DirtyAspCoreComponents As New [Set](Of String)
+        Dim DirtyAspCoreComponents As [Set](Of String)
 
         'Build list of affected projects
         For Each node As clsLanguageGridRow In DirtyNodes

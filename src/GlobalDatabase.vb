@@ -385,9 +385,11 @@ Partial Public Class GlobalDatabase
             If Word.Length > 0 Then
                 ' Numbers are not indexed.
                 If Not IsNumeric(Word) Then
-                    Dim wt As WordsDataTable = Nothing
+                    ' The table is made before it is filled, so that it holds the rows read even when
+                    ' the fill throws.
+                    Dim wt As New WordsDataTable
                     Try
-                        wt = mAdapterWords.GetDataByWord(Word, GdbNeutralId)
+                        mAdapterWords.FillByWord(wt, Word, GdbNeutralId)
                     Catch cx As ConstraintException
                         '-- Probably, the word or set of words existed before, but marked as ignored --
                         '-- We have now fixed this and can try again to insert the word.

@@ -102,7 +102,7 @@ Partial Public Class ctlToolWindow
                         If xamlRow IsNot Nothing Then
                             Dim ResourceName As String = Nothing
 
-                            ResourceName = MLProject.GetOrFabricateResourceName(row.StringId, Text)
+                            ResourceName = MLProject.GetOrFabricateResourceName(row.StringId, row.OriginalText)
 
                             ' Note that ComponentName and FullName.... the new "FullName" will be "ComponentName.ResourceName"
                             xamlRow.ResourceName = ResourceName

@@ -455,14 +455,16 @@ Friend Class frmAddLanguageSelect2
                                              , vsCMElement.vsCMElementClass _
                                              , mMLProject.Project.CodeModel.CodeElements _
                                              )
-      StartupHandler = RecursiveFindCodeElement(WpfStartupName _
-                                 , vsCMElement.vsCMElementFunction _
-                                 , appClass.Members _
-                                 , enumShared.IsNotShared _
-                                 , enumScanClasses.Yes _
-                                 , False _
-                                 , 0 _
-                                 )
+      If appClass IsNot Nothing Then
+        StartupHandler = RecursiveFindCodeElement(WpfStartupName _
+                                   , vsCMElement.vsCMElementFunction _
+                                   , appClass.Members _
+                                   , enumShared.IsNotShared _
+                                   , enumScanClasses.Yes _
+                                   , False _
+                                   , 0 _
+                                   )
+      End If
     End If
     If StartupHandler Is Nothing Then
       AddAppDefnStartupHandlerAction.SetInitialState(clsActionListItem.enumActionState.asNotDone, MLString.ml_string(1000, "Required"))
@@ -655,14 +657,16 @@ Friend Class frmAddLanguageSelect2
                                              , vsCMElement.vsCMElementClass _
                                              , mMLProject.Project.CodeModel.CodeElements _
                                              )
-      StartupHandler = RecursiveFindCodeElement("OnLaunched" _
-                                 , vsCMElement.vsCMElementFunction _
-                                 , appClass.Members _
-                                 , enumShared.IsNotShared _
-                                 , enumScanClasses.Yes _
-                                 , False _
-                                 , 0 _
-                                 )
+      If appClass IsNot Nothing Then
+        StartupHandler = RecursiveFindCodeElement("OnLaunched" _
+                                   , vsCMElement.vsCMElementFunction _
+                                   , appClass.Members _
+                                   , enumShared.IsNotShared _
+                                   , enumScanClasses.Yes _
+                                   , False _
+                                   , 0 _
+                                   )
+      End If
     End If
     If StartupHandler Is Nothing Then
       AddAppDefnStartupHandlerAction.SetInitialState(clsActionListItem.enumActionState.asNotDone, MLString.ml_string(1000, "Required"))
@@ -1330,6 +1334,12 @@ Friend Class frmAddLanguageSelect2
                 Dim appClass As CodeClass = RecursiveFindCodeElementEx(WpfClassName _
                                                                          , vsCMElement.vsCMElementClass _
                                                                          , AppCodePit.FileCodeModel.CodeElements)
+                ' A class that the code file does not hold fails the step, as for Windows Store.
+                If appClass Is Nothing Then
+                  Log("Failed to find class {0}", WpfClassName)
+                  ali.SetFinalState(clsActionListItem.enumActionState.asDone, MLString.ml_string(1310, "Failed"))
+                  Continue For
+                End If
                 StartupHandler = RecursiveFindCodeElement(WpfStartupName, vsCMElement.vsCMElementFunction _
                   , appClass.Members, enumShared.IsNotShared, enumScanClasses.Yes, False, 0)
                 If StartupHandler Is Nothing Then
@@ -1363,6 +1373,12 @@ Friend Class frmAddLanguageSelect2
                 Dim appClass As CodeClass = RecursiveFindCodeElementEx(WpfClassName _
                                                                          , vsCMElement.vsCMElementClass _
                                                                          , AppCodePit.FileCodeModel.CodeElements)
+                ' A class that the code file does not hold fails the step, as for Windows Store.
+                If appClass Is Nothing Then
+                  Log("Failed to find class {0}", WpfClassName)
+                  ali.SetFinalState(clsActionListItem.enumActionState.asDone, MLString.ml_string(1310, "Failed"))
+                  Continue For
+                End If
                 StartupHandler = RecursiveFindCodeElement(WpfStartupName, vsCMElement.vsCMElementFunction _
                   , appClass.Members, enumShared.IsNotShared, enumScanClasses.Yes, False, 0)
                 ' Looked up again because the previous step may have added the handler during this

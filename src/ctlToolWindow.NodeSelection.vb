@@ -52,15 +52,6 @@ Partial Public Class ctlToolWindow
 
         If NewState <> OldState Then
             If NewState Then
-                Node.Enabled = True
-                StringInfo.StringType = enumHtmlStringType.Translate
-                ' The meta resource key is written into the page before the StringID is looked up,
-                ' so it is in place even when the read-only check below returns.
-                InsertMetaResourceKeyEx(Node, False, ViewWrapper)
-                If IsSameBasicType(NodeType, enumNodeType.ntHtmlStringEnabled) Then
-                    Node.Name = StringInfo.ResourceName
-                End If
-
                 Dim OriginalText As String = StringInfo.Text
                 ' Existing text reuses its StringID; -1 means no StringID holds this text yet.
                 StringId = GetExistingStringIdForText(MLProject, OriginalText)
@@ -80,6 +71,14 @@ Partial Public Class ctlToolWindow
                                             ITranslation.enumTranslationStatus.tsOriginalText)
                         NewStringId = True
                     End If
+                End If
+                Node.Enabled = True
+                StringInfo.StringType = enumHtmlStringType.Translate
+                ' The meta resource key is written into the page only once the StringID is known,
+                ' so the read-only check above returns with the node and the page unchanged.
+                InsertMetaResourceKeyEx(Node, False, ViewWrapper)
+                If IsSameBasicType(NodeType, enumNodeType.ntHtmlStringEnabled) Then
+                    Node.Name = StringInfo.ResourceName
                 End If
                 Node.StringId = StringId
 

@@ -419,7 +419,9 @@ Friend Class clsOpenXmlMultipleProjectSimple
                                 })
 
         CommentColumn = iColumn
-        mUtil.InsertHeaderCellInWorksheet(CommentColumn, sheetRoot, ml_string(1103, "Comment"))
+        ' The header stays "Comment" in every UI language: CheckWorksheetFormat and
+        ' GetLanguagesFromWorksheet take only that word, or a culture name, as a header.
+        mUtil.InsertHeaderCellInWorksheet(CommentColumn, sheetRoot, "Comment")
 
         ColumnDefinition.Append(New Column With {
                                 .Min = CUInt(CommentColumn),

@@ -324,7 +324,8 @@ Partial Public Class ctlToolWindow
         Try
             ' Web projects and projects with alternative support are reset designer by designer
             ' through copy operations. All other projects go through the queued designer actions
-            ' in the Else branch.
+            ' in the Else branch, which puts the designers of all of them into one queue.
+            Dim QueuedDesigners As Integer = -1
             For Each proj As clsProject In ActiveProjects
                 If proj.WebProject OrElse proj.AlternativeSupport Then
                     For Each foc As clsFormOrControl In proj.FormsAndControls.WithDesigner
@@ -376,14 +377,12 @@ Partial Public Class ctlToolWindow
                     'Open all designers in source language
                     Dim oPia As New clsProjectItemArray(proj.Project, clsProjectItemArray.enumFilter.AllExceptResX)
 
-                    'Initialise action list
-                    ActionList = New clsActionList
-
-                    ' The UI is disabled and the progress bar sized before the queue starts. The
-                    ' bar's maximum is oPia.Count, and each item queues exactly one progress step.
-                    EnableUserInterface(False, True)
-                    ShowProgressBar()
-                    InitProgressBar(oPia.Count, ml_string(355, "Setting all designers back to default language"))
+                    'Initialise action list, once for all projects
+                    If QueuedDesigners < 0 Then
+                        ActionList = New clsActionList
+                        QueuedDesigners = 0
+                    End If
+                    QueuedDesigners += oPia.Count
 
                     ' Each item queues four actions in this order: open its designer, set the
                     ' designer language to Nothing, save if needed, then advance the progress bar.
@@ -394,12 +393,18 @@ Partial Public Class ctlToolWindow
                         ActionList.AddNewAction(enumActionType.atSaveConditional)
                         ActionList.AddNewAction(enumActionType.atIncrementProgress)
                     Next
-
-                    ' Only the first action is started here. The loop itself does not wait for the
-                    ' queue to finish.
-                    DoNextAction()
                 End If
             Next
+
+            ' The UI is disabled and the progress bar sized before the queue starts. The bar's
+            ' maximum is the number of queued items, and each item queues exactly one progress
+            ' step. Only the first action is started here; the queue goes on by itself.
+            If QueuedDesigners >= 0 Then
+                EnableUserInterface(False, True)
+                ShowProgressBar()
+                InitProgressBar(QueuedDesigners, ml_string(355, "Setting all designers back to default language"))
+                DoNextAction()
+            End If
 
         Catch Ex As Exception
             ShowErrorAndCleanUp(Ex, "Unhandled error", True)

@@ -998,8 +998,8 @@ UtfCheckDone:
         'Set when multi-byte sequences are found
         Dim HasMultiByteChars As Boolean = False
         ' Same scan as CheckUtf8Encoding, but it returns an Encoding. ASCII is returned for files
-        ' under 3 bytes and for anything that is neither BOM-marked nor multi-byte UTF-8, so
-        ' callers never get a code-page encoding from here.
+        ' under 3 bytes and for plain 7-bit text; a file that is neither BOM-marked nor UTF-8 gets
+        ' the system ANSI code page, as GetStreamReader reads it.
         If fln < 3 Then
             ' No point checking encoding.
             Return System.Text.Encoding.ASCII
@@ -1045,8 +1045,10 @@ UtfCheckDone:
 UtfCheckDone:
         If LooksLikeUTF8 AndAlso HasMultiByteChars Then
             Return System.Text.Encoding.UTF8
-        Else
+        ElseIf LooksLikeUTF8 Then
             Return System.Text.Encoding.ASCII
+        Else
+            Return System.Text.Encoding.Default
         End If
     End Function
 

@@ -44,16 +44,25 @@ Public Class ExcelWorkbookTests
             Next
 
             ' Excel Export offers the multiple-project format for several projects, every language ticked.
+            ' The package's own UI is German, where its comment header reads "Kommentar".
             Dim Xlsx As String = Path.Combine(sln.Folder, "App.xlsx")
             DialogTests.InitSettings()
-            Using Dialog As New frmExcelCommonExport
-                DialogTests.Drive(Function()
-                                      If Not Dialog.Visible Then Return False
-                                      Dialog.fnSpreadsheetFile.FileName = Xlsx
-                                      Return DialogTests.Click(Dialog.btExport)
-                                  End Function)
-                Assert.Equal(DialogResult.OK, Dialog.ShowExcelExport(App, True))
-            End Using
+            Dim SavedResources = MlRuntime.MLString.StringResources, SavedCulture = Threading.Thread.CurrentThread.CurrentUICulture
+            Try
+                MlRuntime.MLString.StringResources = New MlRuntimeTests.GermanOnly(New Dictionary(Of String, String) From {{"_1103", "Kommentar"}})
+                MlRuntime.MlRuntime.SetUiCulture(New Globalization.CultureInfo("de-DE"))
+                Using Dialog As New frmExcelCommonExport
+                    DialogTests.Drive(Function()
+                                          If Not Dialog.Visible Then Return False
+                                          Dialog.fnSpreadsheetFile.FileName = Xlsx
+                                          Return DialogTests.Click(Dialog.btExport)
+                                      End Function)
+                    Assert.Equal(DialogResult.OK, Dialog.ShowExcelExport(App, True))
+                End Using
+            Finally
+                MlRuntime.MLString.StringResources = SavedResources
+                MlRuntime.MlRuntime.SetUiCulture(SavedCulture)
+            End Try
 
             Using Doc As SpreadsheetDocument = SpreadsheetDocument.Open(Xlsx, True)
                 Dim Sheet As WorksheetPart = Doc.WorkbookPart.WorksheetParts.First()

@@ -6,7 +6,7 @@ Imports System.Threading
 Public Class MlRuntimeTests
 
     ' Stands in for the satellite of MultiLang.de.resx: one German resource set.
-    Private Class GermanOnly
+    Friend Class GermanOnly
         Inherits ResourceManager
         Private ReadOnly mSet As ResourceSet
         Public Sub New(ByVal Texts As Dictionary(Of String, String))

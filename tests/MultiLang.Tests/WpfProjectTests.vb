@@ -13,6 +13,9 @@ Public Class WpfProjectTests
 
     <Fact>
     Public Sub StoredXamlTextsAreListedWithTheirGermanAfterAFullRescan()
+        ' The title holds accented characters, in ISO-8859-1 without a BOM.
+        Dim Xaml = Path.Combine(mFolder, "WpfApp", "MainWindow.xaml")
+        File.WriteAllText(Xaml, File.ReadAllText(Xaml).Replace("Order form", "Bestellformular Größe"), System.Text.Encoding.GetEncoding("ISO-8859-1"))
         Using Main As New VsHost.MainForm(mSession)
             Dim Errors As New List(Of String)
             Dim Ctl = OpenToolWindow(mSession, Main, Function(Dialog)
@@ -23,7 +26,7 @@ Public Class WpfProjectTests
             Ctl.cboProjects.SelectedItem = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
             Ctl.tsbAddLanguage.PerformClick()
             Dim German = Ctl.tgvControls.Columns.OfType(Of clsDgvLanguageTextColumn)().Single(Function(c) c.LanguageIetfTag = "de")
-            Dim Texts = {"Order form", "Customer name:", "Enter the name", "Express delivery", "Place order", "Sends the order"}
+            Dim Texts = {"Bestellformular Größe", "Customer name:", "Enter the name", "Express delivery", "Place order", "Sends the order"}
             Dim Row = Function(Text As String) AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = Text)
             ' Two texts are selected and their German typed into their cells; the texts are stored.
             For Each Typed In {({"Customer name:", "Kundenname:"}), ({"Place order", "Bestellung aufgeben"})}
@@ -36,6 +39,8 @@ Public Class WpfProjectTests
                 Assert.True(Ctl.tgvControls.EndEdit())
             Next
             ChooseAndClose(Ctl.tsbRuntimeSupportMenu, Ctl.tsmiStoreResourcesCurrentProject)
+            ' Selecting the texts saved the XAML from disk; its accented characters are kept.
+            Assert.Contains("Title=""Bestellformular Größe""", File.ReadAllText(Xaml, System.Text.Encoding.Default))
 
             ChooseAndClose(Ctl.tsbRefreshMenu, Ctl.tsmiFullRescanCurrentProject)
             Assert.Empty(Errors)

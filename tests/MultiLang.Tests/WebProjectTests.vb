@@ -65,6 +65,30 @@ Public Class WebProjectTests
     End Sub
 
     <Fact>
+    Public Sub APageTextSelectedWithAReadOnlyStoreLeavesThePageAndTheRowAsTheyWere()
+        ' The first opening creates the project's store; it is write-protected before the second.
+        Using Main As New VsHost.MainForm(mSession)
+            OpenProject(Main, Function(d) False)
+            Main.Close()
+        End Using
+        File.SetAttributes(Path.Combine(mFolder, "WebApp", "WebApp_ml.xml"), FileAttributes.ReadOnly)
+        Using Session As New VsHost.HostSession(Path.Combine(mFolder, "WebApp.sln")), Main As New VsHost.MainForm(Session)
+            Dim Ctl = OpenToolWindow(Session, Main, Function(d) False)
+            Dim Project = Assert.Single(Ctl.cboProjects.Items.OfType(Of clsProject)())
+            Ctl.cboProjects.SelectedItem = Project
+            Assert.True(Project.TranslationStore.IsReadOnly)
+            Dim Row = AllRows(Ctl.tgvControls.Nodes).Single(Function(r) r.OriginalText = "Hello web" AndAlso IsTranslatable(r.NodeType))
+            Ctl.SelectOrDeselectControlsNodesAllProjects(True, New List(Of clsLanguageGridRow) From {Row})
+
+            Main.mnuFileSaveAll.PerformClick()
+            Assert.DoesNotContain("LiteralResource0", PageFile("Default.aspx"))
+            Assert.Contains("<h1>Hello web</h1>", PageFile("Default.aspx"))
+            Assert.False(IsEnabled(Row.NodeType))
+            Main.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RuntimeLanguageSwitchingListsThePageAndAddsInitializeCultureToItsClass()
         Using Main As New VsHost.MainForm(mSession)
             Dim Listed As Integer = -1

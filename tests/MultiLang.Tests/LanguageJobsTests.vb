@@ -167,6 +167,55 @@ Public Class LanguageJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub BackToNeutralSetsTheGermanDesignersOfEveryProjectToTheDefaultLanguage()
+        ' Sample2, a copy of the project with a second form (Form2), is in the solution too.
+        Dim Sample2 As String = Path.Combine(mFolder, "Sample2")
+        CopyFromRepository("stubs/VisualStudio/sample/Sample", Sample2)
+        For Each Name In {"Form1.vb", "Form1.Designer.vb"}
+            File.WriteAllText(Path.Combine(Sample2, Name.Replace("Form1", "Form2")), File.ReadAllText(Path.Combine(Sample2, Name)).Replace("Form1", "Form2"))
+        Next
+        File.WriteAllText(Path.Combine(Sample2, "Sample2.vbproj"), File.ReadAllText(Path.Combine(Sample2, "Sample.vbproj")).Replace("<Compile Include=""Messages.vb"" />",
+            "<Compile Include=""Form2.vb""><SubType>Form</SubType></Compile><Compile Include=""Form2.Designer.vb""><DependentUpon>Form2.vb</DependentUpon></Compile><Compile Include=""Messages.vb"" />"))
+        File.Delete(Path.Combine(Sample2, "Sample.vbproj"))
+        mSession.Dte.Solution.AddFromFile(Path.Combine(Sample2, "Sample2.vbproj"))
+        Dim Item As String = Nothing
+        Dim Designers As New List(Of System.ComponentModel.Design.IDesignerHost)
+        Using Main As New VsHost.MainForm(mSession)
+            ' German is added to Sample2, and both its forms' designers are opened and switched to German.
+            Dim Ctl = OpenToolWindow(mSession, Main, Function(Dialog)
+                                                         If ChooseLanguage(Dialog, "de") Then Return True
+                                                         If TypeOf Dialog Is frmSelectProjects Then CType(Dialog, frmSelectProjects).btAll.PerformClick()
+                                                         Dim OpenItem = TryCast(Dialog, VsHost.OpenItemForm)
+                                                         If OpenItem Is Nothing Then Return False
+                                                         OpenItem.lstItems.SelectedItem = Item
+                                                         OpenItem.BeginInvoke(New Action(AddressOf OpenItem.btnDesigner.PerformClick))
+                                                         Return True
+                                                     End Function)
+            Ctl.cboProjects.SelectedItem = Ctl.cboProjects.Items.OfType(Of clsProject)().Single(Function(p) p.ProjectName = "Sample2")
+            Ctl.tsbAddLanguage.PerformClick()
+            For Each Item In {"Sample2\Form1.vb", "Sample2\Form2.vb"}
+                Main.mnuFileOpenItem.PerformClick()
+                Ctl.cboLangauges.SelectedItem = Ctl.cboLangauges.Items.Cast(Of MyCultureInfo)().First(Function(m) m.CultureInfo.Name = "de")
+                Designers.Add(CType(oDte.ActiveWindow.Object, System.ComponentModel.Design.IDesignerHost))
+            Next
+            ' Sample joins Sample2 (after it) through <Select projects>; Back to neutral waits for each German
+            ' designer to reload.
+            Ctl.cboProjects.SelectedIndex = 1
+            Assert.Equal({"Sample2", "Sample"}, ActiveProjects.Select(Function(p) p.ProjectName))
+            Ctl.tsbBackToNeutral.PerformClick()
+            Dim Timeout As Date = Now.AddSeconds(15)
+            While Not Ctl.tsMain.Enabled AndAlso Now < Timeout
+                Application.DoEvents()
+            End While
+            For Each Designer In Designers
+                Dim Root As Object = Designer.RootComponent
+                Assert.Equal(Globalization.CultureInfo.InvariantCulture, System.ComponentModel.TypeDescriptor.GetProperties(Root)("Language").GetValue(Root))
+            Next
+            Main.Close()
+        End Using
+    End Sub
+
     ''' <summary>A local port where nothing listens.</summary>
     Private Shared Function FreePort() As Integer
         Dim Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)

@@ -130,6 +130,9 @@ Public Class DesignerHostStandIn
         mLanguage = value
         Reload()
         RaiseEvent ComponentChanged(Me, New ComponentChangedEventArgs(mRoot, TypeDescriptor.GetProperties(mRoot)("Language"), Old, value))
+        ' As the designer does after it has reloaded, LoadComplete follows once the property set has
+        ' returned: it is posted to the UI thread's message loop.
+        Call New System.Windows.Forms.WindowsFormsSynchronizationContext().Post(Sub(s) RaiseEvent LoadComplete(Me, EventArgs.Empty), Nothing)
     End Sub
 
     ''' <summary>The text property values of every component ("Name.Property" / "$this.Property"), which the package changes.</summary>
